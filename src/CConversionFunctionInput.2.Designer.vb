@@ -1,0 +1,64 @@
+Partial Class CConversionFunctionInput
+    Inherits JALDETO.GUI.CWizardCtrl
+
+    Friend WithEvents PanelPage1 As System.Windows.Forms.Panel
+    Friend WithEvents LabelPage_1_Info As System.Windows.Forms.Label
+    Friend WithEvents PanelPage2 As System.Windows.Forms.Panel
+    Friend WithEvents LabelPage_2_LengthUnit As System.Windows.Forms.Label
+    Friend WithEvents ComboBoxPage_2_ConversionUnit As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboBoxPage_2_Conversion As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboBoxPage_2_LengthUnit As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelPage_2_ConversionUnit As System.Windows.Forms.Label
+    Friend WithEvents LabelPage_2_Conversion As System.Windows.Forms.Label
+    Friend WithEvents PanelPage3 As System.Windows.Forms.Panel
+    Friend WithEvents ButtonPage_3_Next As System.Windows.Forms.Button
+    Friend WithEvents ButtonPage_3_Previous As System.Windows.Forms.Button
+    Friend WithEvents LabelPage_3_R2 As System.Windows.Forms.Label
+    Friend WithEvents LabelPage_3_R1 As System.Windows.Forms.Label
+    Friend WithEvents LabelPage_3_F As System.Windows.Forms.Label
+    Friend WithEvents LabelPage_3_E As System.Windows.Forms.Label
+    Friend WithEvents LabelPage_3_D As System.Windows.Forms.Label
+    Friend WithEvents LabelPage_3_C As System.Windows.Forms.Label
+    Friend WithEvents LabelPage_3_B As System.Windows.Forms.Label
+    Friend WithEvents LabelPage_3_A As System.Windows.Forms.Label
+    Friend WithEvents PanelPage4 As System.Windows.Forms.Panel
+    Friend WithEvents PanelPage5 As System.Windows.Forms.Panel
+
+    Friend WithEvents ButtonPage3_Next As System.Windows.Forms.Button
+    Friend WithEvents ButtonPage3_Previous As System.Windows.Forms.Button
+    Friend WithEvents ComboBox_Page_3_Forms As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelPage3_R2_or_M As System.Windows.Forms.Label
+    Friend WithEvents LabelPage3_R1_or_m As System.Windows.Forms.Label
+    Friend WithEvents LabelPage3_F_or_L As System.Windows.Forms.Label
+    Friend WithEvents LabelPage3_E_or_B As System.Windows.Forms.Label
+    Friend WithEvents LabelPage3_D_or_P As System.Windows.Forms.Label
+    Friend WithEvents LabelPage3_C_or_A As System.Windows.Forms.Label
+    Friend WithEvents LabelPage3_B_or_b As System.Windows.Forms.Label
+    Friend WithEvents LabelPage3_A_or_hMax As System.Windows.Forms.Label
+    Friend WithEvents TextBoxDoublePage3_R2_or_M As CAnsiCFormatter.CommonCtrls.TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_R1_or_m As CAnsiCFormatter.CommonCtrls.TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_F_or_L As CAnsiCFormatter.CommonCtrls.TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_E_or_B As CAnsiCFormatter.CommonCtrls.TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_D_or_P As CAnsiCFormatter.CommonCtrls.TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_C_or_A As CAnsiCFormatter.CommonCtrls.TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_B_or_b As CAnsiCFormatter.CommonCtrls.TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_A_or_hMax As CAnsiCFormatter.CommonCtrls.TextBoxDouble
+    Friend WithEvents PanelPage4ForDataGrid As System.Windows.Forms.Panel
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents PictureBoxPage3_TankForms As System.Windows.Forms.PictureBox
+    Friend WithEvents LabelPage3_R2_or_M_Unit As System.Windows.Forms.Label
+    Friend WithEvents LabelPage3_R1_or_m_Unit As System.Windows.Forms.Label
+    Friend WithEvents LabelPage3_F_or_L_Unit As System.Windows.Forms.Label
+    Friend WithEvents LabelPage3_E_or_B_Unit As System.Windows.Forms.Label
+    Friend WithEvents LabelPage3_D_or_P_Unit As System.Windows.Forms.Label
+    Friend WithEvents LabelPage3_C_or_A_Unit As System.Windows.Forms.Label
+    Friend WithEvents LabelPage3_B_or_b_Unit As System.Windows.Forms.Label
+    Friend WithEvents LabelPage3_A_or_hMax_Unit As System.Windows.Forms.Label
+    Friend WithEvents PanelPage4ButtomSpace As System.Windows.Forms.Panel
+    Friend WithEvents LabelPage3_Density As System.Windows.Forms.Label
+    Friend WithEvents TextBoxDoublePage3_Density As CAnsiCFormatter.CommonCtrls.TextBoxDouble
+    Friend WithEvents LabelPage3_DensityUnit As System.Windows.Forms.Label
+    Friend WithEvents ComboBoxPage3_DensityUnitSelector As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelPage3_Density_UnitSelector As System.Windows.Forms.Label
+    Friend WithEvents C1FlexGridPage4 As C1.Win.C1FlexGrid.C1FlexGrid
+End Class
