@@ -47,7 +47,7 @@ Public Class ElectronicRevision
     ''' DALNOTEC.HART::Electronic Revision
     ''' </summary>
     ''' <param name="a_args">DALNOTEC.HART::Current DTM Revision||DALNOTEC.HART::HartDTM_Revision||DALNOTEC.HART::DeviceHardware||DALNOTEC.HART::DeviceHardwareFrom||DALNOTEC.HART::DeviceHardwareTo||DALNOTEC.HART::DeviceSoftware||DALNOTEC.HART::DeviceSoftwareTo</param>
-    Public Shared Function f(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment) As Boolean
+    Public Shared Function ElectronicRevision_OWX(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment) As Boolean
         ' Returns True when the caller may go on. Argument 0 holds the revision text and arguments
         ' 1 to 3 the lower bounds for its three parts. With seven or more arguments, 4 to 6 are
         ' the upper bounds; otherwise the upper test always passes. Any exception, such as fewer
