@@ -35,14 +35,14 @@ Partial Class CConversionFunctionInput
     Friend WithEvents LabelPage3_C_or_A As System.Windows.Forms.Label
     Friend WithEvents LabelPage3_B_or_b As System.Windows.Forms.Label
     Friend WithEvents LabelPage3_A_or_hMax As System.Windows.Forms.Label
-    Friend WithEvents TextBoxDoublePage3_R2_or_M As CAnsiCFormatter.CommonCtrls.TextBoxDouble
-    Friend WithEvents TextBoxDoublePage3_R1_or_m As CAnsiCFormatter.CommonCtrls.TextBoxDouble
-    Friend WithEvents TextBoxDoublePage3_F_or_L As CAnsiCFormatter.CommonCtrls.TextBoxDouble
-    Friend WithEvents TextBoxDoublePage3_E_or_B As CAnsiCFormatter.CommonCtrls.TextBoxDouble
-    Friend WithEvents TextBoxDoublePage3_D_or_P As CAnsiCFormatter.CommonCtrls.TextBoxDouble
-    Friend WithEvents TextBoxDoublePage3_C_or_A As CAnsiCFormatter.CommonCtrls.TextBoxDouble
-    Friend WithEvents TextBoxDoublePage3_B_or_b As CAnsiCFormatter.CommonCtrls.TextBoxDouble
-    Friend WithEvents TextBoxDoublePage3_A_or_hMax As CAnsiCFormatter.CommonCtrls.TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_R2_or_M As TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_R1_or_m As TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_F_or_L As TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_E_or_B As TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_D_or_P As TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_C_or_A As TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_B_or_b As TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_A_or_hMax As TextBoxDouble
     Friend WithEvents PanelPage4ForDataGrid As System.Windows.Forms.Panel
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents PictureBoxPage3_TankForms As System.Windows.Forms.PictureBox
@@ -56,7 +56,7 @@ Partial Class CConversionFunctionInput
     Friend WithEvents LabelPage3_A_or_hMax_Unit As System.Windows.Forms.Label
     Friend WithEvents PanelPage4ButtomSpace As System.Windows.Forms.Panel
     Friend WithEvents LabelPage3_Density As System.Windows.Forms.Label
-    Friend WithEvents TextBoxDoublePage3_Density As CAnsiCFormatter.CommonCtrls.TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_Density As TextBoxDouble
     Friend WithEvents LabelPage3_DensityUnit As System.Windows.Forms.Label
     Friend WithEvents ComboBoxPage3_DensityUnitSelector As System.Windows.Forms.ComboBox
     Friend WithEvents LabelPage3_Density_UnitSelector As System.Windows.Forms.Label

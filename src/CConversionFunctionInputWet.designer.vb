@@ -45,7 +45,7 @@ Partial Class CConversionFunctionInputWet
         Me.LabelPage4Conversion = New System.Windows.Forms.Label()
         Me.ButtonPage4_AddPoint = New System.Windows.Forms.Button()
         Me.Label_Page4_ConversionUnit = New System.Windows.Forms.Label()
-        Me.TextBoxDoubleConversionValue = New JALDETO.GUI.Controls.TextBoxDouble()
+        Me.TextBoxDoubleConversionValue = New TextBoxDouble()
         Me.LabelPage_1_Info = New System.Windows.Forms.Label()
         Me.PanelPage1 = New System.Windows.Forms.Panel()
         Me.SaveFileDialog1 = New System.Windows.Forms.SaveFileDialog()
@@ -363,7 +363,7 @@ Partial Class CConversionFunctionInputWet
     Friend WithEvents LabelPage_1_Info As System.Windows.Forms.Label
     Friend WithEvents PanelPage1 As System.Windows.Forms.Panel
     Friend WithEvents Label_Page4_ConversionUnit As System.Windows.Forms.Label
-    Friend WithEvents TextBoxDoubleConversionValue As JALDETO.GUI.Controls.TextBoxDouble
+    Friend WithEvents TextBoxDoubleConversionValue As TextBoxDouble
     Friend WithEvents LabelPage4Conversion As System.Windows.Forms.Label
     Friend WithEvents ButtonPage4_AddPoint As System.Windows.Forms.Button
     Friend WithEvents ProgressBar_Page4 As System.Windows.Forms.ProgressBar

@@ -1370,13 +1370,13 @@ Public Class CConversionFunctionInputWet
 
 #Region "Implmentation of IComunicationConsumer"
 
-    Public Sub ReadArguments(ByVal args() As IFunctionArgument)
+    Public Sub ReadArguments(ByVal args() As IFunctionArgument) Implements IComunicationControl.ReadArguments
 
         ReadFromDevice(args)
 
     End Sub
 
-    Public Sub WriteArguments(ByVal args() As IFunctionArgument)
+    Public Sub WriteArguments(ByVal args() As IFunctionArgument) Implements IComunicationControl.WriteArguments
         WriteToDevice(args)
 
     End Sub

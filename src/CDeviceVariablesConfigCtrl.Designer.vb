@@ -39,17 +39,17 @@ Partial Class CDeviceVariablesConfigCtrl
         Me.LabelDistanceLin = New System.Windows.Forms.Label
         Me.cbx_ValueMarks = New System.Windows.Forms.CheckBox
         Me.cbx_Legend = New System.Windows.Forms.CheckBox
-        Me.CColorPickerVolumeFlow = New DALNOTEC.HART.DTMFunctions.CColorPicker
-        Me.CColorPickerVolume = New DALNOTEC.HART.DTMFunctions.CColorPicker
-        Me.CColorPickerUllageVolume = New DALNOTEC.HART.DTMFunctions.CColorPicker
-        Me.CColorPickerUllageMass = New DALNOTEC.HART.DTMFunctions.CColorPicker
-        Me.CColorPickerSensorValue = New DALNOTEC.HART.DTMFunctions.CColorPicker
-        Me.CColorPickerReflection = New DALNOTEC.HART.DTMFunctions.CColorPicker
-        Me.CColorPickerMass = New DALNOTEC.HART.DTMFunctions.CColorPicker
-        Me.CColorPickerLevel = New DALNOTEC.HART.DTMFunctions.CColorPicker
-        Me.CColorPickerLevelLin = New DALNOTEC.HART.DTMFunctions.CColorPicker
-        Me.CColorPickerDistance = New DALNOTEC.HART.DTMFunctions.CColorPicker
-        Me.CColorPickerDistanceLin = New DALNOTEC.HART.DTMFunctions.CColorPicker
+        Me.CColorPickerVolumeFlow = New DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+        Me.CColorPickerVolume = New DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+        Me.CColorPickerUllageVolume = New DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+        Me.CColorPickerUllageMass = New DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+        Me.CColorPickerSensorValue = New DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+        Me.CColorPickerReflection = New DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+        Me.CColorPickerMass = New DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+        Me.CColorPickerLevel = New DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+        Me.CColorPickerLevelLin = New DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+        Me.CColorPickerDistance = New DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+        Me.CColorPickerDistanceLin = New DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
         Me.gbx_AmountOfVisibleValues.SuspendLayout()
         CType(Me.nud_NoOfVisibleValues, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.gbx_Settings.SuspendLayout()
@@ -380,7 +380,7 @@ Partial Class CDeviceVariablesConfigCtrl
     Friend WithEvents cbx_ValueMarks As System.Windows.Forms.CheckBox
     Friend WithEvents cbx_Legend As System.Windows.Forms.CheckBox
     Friend WithEvents LabelDistanceLin As System.Windows.Forms.Label
-    Friend WithEvents CColorPickerDistanceLin As DALNOTEC.HART.DTMFunctions.CColorPicker
+    Friend WithEvents CColorPickerDistanceLin As DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
     Friend WithEvents LabelVolume As System.Windows.Forms.Label
     Friend WithEvents LabelUllageVolume As System.Windows.Forms.Label
     Friend WithEvents LabelUllageMass As System.Windows.Forms.Label
@@ -390,16 +390,16 @@ Partial Class CDeviceVariablesConfigCtrl
     Friend WithEvents LabelLevel As System.Windows.Forms.Label
     Friend WithEvents LabelLevelLin As System.Windows.Forms.Label
     Friend WithEvents LabelDistance As System.Windows.Forms.Label
-    Friend WithEvents CColorPickerVolume As DALNOTEC.HART.DTMFunctions.CColorPicker
-    Friend WithEvents CColorPickerUllageVolume As DALNOTEC.HART.DTMFunctions.CColorPicker
-    Friend WithEvents CColorPickerUllageMass As DALNOTEC.HART.DTMFunctions.CColorPicker
-    Friend WithEvents CColorPickerSensorValue As DALNOTEC.HART.DTMFunctions.CColorPicker
-    Friend WithEvents CColorPickerReflection As DALNOTEC.HART.DTMFunctions.CColorPicker
-    Friend WithEvents CColorPickerMass As DALNOTEC.HART.DTMFunctions.CColorPicker
-    Friend WithEvents CColorPickerLevel As DALNOTEC.HART.DTMFunctions.CColorPicker
-    Friend WithEvents CColorPickerLevelLin As DALNOTEC.HART.DTMFunctions.CColorPicker
-    Friend WithEvents CColorPickerDistance As DALNOTEC.HART.DTMFunctions.CColorPicker
-    Friend WithEvents CColorPickerVolumeFlow As DALNOTEC.HART.DTMFunctions.CColorPicker
+    Friend WithEvents CColorPickerVolume As DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+    Friend WithEvents CColorPickerUllageVolume As DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+    Friend WithEvents CColorPickerUllageMass As DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+    Friend WithEvents CColorPickerSensorValue As DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+    Friend WithEvents CColorPickerReflection As DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+    Friend WithEvents CColorPickerMass As DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+    Friend WithEvents CColorPickerLevel As DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+    Friend WithEvents CColorPickerLevelLin As DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+    Friend WithEvents CColorPickerDistance As DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
+    Friend WithEvents CColorPickerVolumeFlow As DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.CColorPicker
     Friend WithEvents LabelVolumeFlow As System.Windows.Forms.Label
 
 End Class

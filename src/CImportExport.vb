@@ -14,7 +14,7 @@ Imports DALNOTEC.HART.InterlockBlockDataTransfer
 
 Public Class CImportExport
     Inherits JALDETO.GUI.CWizardCtrl
-    Implements DALNOTEC.HART.DTMFunctions.PrFunc_PV.IComunicationControl
+    Implements IComunicationControl
 
     ''' <summary>
     ''' This is set from the file dialog filter. notSelected makes LoadConfigData return False.
@@ -60,7 +60,7 @@ Public Class CImportExport
 
     Dim m_IsConnected As Boolean = False
 
-    Public m_LabelHeadline As JALDETO.IKS.DTM.PrivateFunctions.IFunctionArgument
+    Public m_LabelHeadline As IKS.DTM.PrivateFunctions.IFunctionArgument
 
     Private Const INTERLOCK_BDT_CONTROL_NAME As String = "InterlockBDTImportExportName"
 
@@ -352,7 +352,7 @@ Public Class CImportExport
     ''' SetLanguage runs once inside MyInitialize, before m_IsConnected is set. It runs again here
     ''' afterwards, so the online-only suffixes reflect the real connection state.
     ''' </summary>
-    Public Sub New(ByVal a_args() As JALDETO.IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As JALDETO.IKS.DTM.PrivateFunctions.IAppEnvironment)
+    Public Sub New(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment)
 
         MyBase.New(a_args, a_env)
 
@@ -966,7 +966,7 @@ Public Class CImportExport
 
                 ' This copies every argument from l_ArgIndex to the end. With 100 arguments and
                 ' l_ArgIndex = 40, the array bounds are 0..59, which holds arguments 40..99.
-                Dim l_Args(FunctionArguments.Length - l_ArgIndex - 1) As JALDETO.IKS.DTM.PrivateFunctions.IFunctionArgument
+                Dim l_Args(FunctionArguments.Length - l_ArgIndex - 1) As IKS.DTM.PrivateFunctions.IFunctionArgument
 
                 Dim l_Cnt As Integer = 0
 
@@ -1110,7 +1110,7 @@ Public Class CImportExport
     ''' returns Nothing when no argument has the ID. Every ID passed here must be present in
     ''' FunctionArguments, because callers use the result directly.
     ''' </summary>
-    Private Function GetParamById(ByVal a_ID As Integer) As JALDETO.IKS.DTM.PrivateFunctions.IFunctionArgument
+    Private Function GetParamById(ByVal a_ID As Integer) As IKS.DTM.PrivateFunctions.IFunctionArgument
         For i As Integer = 0 To MyBase.FunctionArguments.Length - 1
             If MyBase.FunctionArguments(i).ID = a_ID.ToString() Then
                 Return MyBase.FunctionArguments(i)
@@ -1784,7 +1784,7 @@ Public Class CImportExport
     ''' <summary>
     ''' This starts only from DoNothing, so a second trigger while a transfer runs is ignored.
     ''' </summary>
-    Private Sub Start_ReadingStandardParameter(ByVal a_args() As JALDETO.IKS.DTM.PrivateFunctions.IFunctionArgument)
+    Private Sub Start_ReadingStandardParameter(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument)
         If MyBase.ICommunication Is Nothing Then
             ResetStateMashine()
             Return
@@ -1855,11 +1855,11 @@ Public Class CImportExport
             m_ComState = MyStateMachine.ReadingTableInformation
 
             Dim l_argIndex As Integer = ArgIndex(FunctionArguments, CONVERSION_TABLE_INFORMATION_INDEX)
-            Dim l_Args(1) As JALDETO.IKS.DTM.PrivateFunctions.IFunctionArgument
+            Dim l_Args(1) As IKS.DTM.PrivateFunctions.IFunctionArgument
             l_Args(0) = MyBase.FunctionArguments(l_argIndex + 1)
             l_Args(1) = MyBase.FunctionArguments(l_argIndex + 2)
             If Not m_IsConnectionOpen Then
-                ICommunication.openConnection(JALDETO.IKS.DTM.PrivateFunctions.TValidateType.Write)
+                ICommunication.openConnection(IKS.DTM.PrivateFunctions.TValidateType.Write)
                 m_IsConnectionOpen = True
             End If
             ReadFromDevice(l_Args)
@@ -1886,7 +1886,7 @@ Public Class CImportExport
 
         If m_ComState = MyStateMachine.ReadDataPairs Then
             Dim l_argIndex As Integer = ArgIndex(FunctionArguments, CONVERSION_TABLE_READ_START_INDEX)
-            Dim l_Args(3) As JALDETO.IKS.DTM.PrivateFunctions.IFunctionArgument
+            Dim l_Args(3) As IKS.DTM.PrivateFunctions.IFunctionArgument
             ' Each pair occupies four consecutive arguments after the COM_READ_START marker:
             ' sensor unit, sensor value, conversion unit, conversion value. With the marker at
             ' index 50 and m_ComReadStep = 3, the offsets are 50 + 1 + 4 * 2 = 59 through 62. The
@@ -1940,11 +1940,11 @@ Public Class CImportExport
             ' The type is written as text into the argument's Value.
             MyBase.FunctionArguments(l_argIndex + 1).Value = m_ConversionTableType.ToString
 
-            Dim l_Args(0) As JALDETO.IKS.DTM.PrivateFunctions.IFunctionArgument
+            Dim l_Args(0) As IKS.DTM.PrivateFunctions.IFunctionArgument
             l_Args(0) = MyBase.FunctionArguments(l_argIndex + 1)
 
             If Not m_IsConnectionOpen Then
-                ICommunication.openConnection(JALDETO.IKS.DTM.PrivateFunctions.TValidateType.Write)
+                ICommunication.openConnection(IKS.DTM.PrivateFunctions.TValidateType.Write)
                 m_IsConnectionOpen = True
             End If
             WriteToDevice(l_Args)
@@ -2024,7 +2024,7 @@ Public Class CImportExport
                 MyBase.FunctionArguments(l_argIndex + 6).IntValue = m_ConversionValueUnit
                 MyBase.FunctionArguments(l_argIndex + 7).DoubleValue = selectedConversionTableBlock.LinearizedDistance(m_ComWriteStep - 1)
 
-                Dim l_Args(4) As JALDETO.IKS.DTM.PrivateFunctions.IFunctionArgument
+                Dim l_Args(4) As IKS.DTM.PrivateFunctions.IFunctionArgument
                 l_Args(0) = MyBase.FunctionArguments(l_argIndex + 3)
                 l_Args(1) = MyBase.FunctionArguments(l_argIndex + 4)
                 l_Args(2) = MyBase.FunctionArguments(l_argIndex + 5)
@@ -2287,7 +2287,7 @@ Public Class CImportExport
         If rgb_Export.Checked Then
             If canContinue Then
                 'select Conversion Type in order to start the reading of the conversion table information
-                Dim l_Args(0) As JALDETO.IKS.DTM.PrivateFunctions.IFunctionArgument
+                Dim l_Args(0) As IKS.DTM.PrivateFunctions.IFunctionArgument
                 ' *** 1-> Conversion table type (STD ADDR 134)
                 l_Args(0) = GetParamById(ID_CONVERSION_TABLE_TYPE)
                 Start_ReadingStandardParameter(l_Args)
@@ -2303,11 +2303,11 @@ Public Class CImportExport
 
 #Region "IComunicationControl"
 
-    Public Sub ReadArguments(ByVal args() As JALDETO.IKS.DTM.PrivateFunctions.IFunctionArgument) Implements IComunicationControl.ReadArguments
+    Public Sub ReadArguments(ByVal args() As IKS.DTM.PrivateFunctions.IFunctionArgument) Implements IComunicationControl.ReadArguments
         Me.ReadFromDevice(args)
     End Sub
 
-    Public Sub WriteArguments(ByVal args() As JALDETO.IKS.DTM.PrivateFunctions.IFunctionArgument) Implements IComunicationControl.WriteArguments
+    Public Sub WriteArguments(ByVal args() As IKS.DTM.PrivateFunctions.IFunctionArgument) Implements IComunicationControl.WriteArguments
         Me.WriteToDevice(args)
     End Sub
 
@@ -2322,7 +2322,7 @@ Public Class CImportExport
                 ResetStateMashine()
                 success = False
             Else
-                MyBase.ICommunication.openConnection(JALDETO.IKS.DTM.PrivateFunctions.TValidateType.Write)
+                MyBase.ICommunication.openConnection(IKS.DTM.PrivateFunctions.TValidateType.Write)
                 m_IsConnectionOpen = True
             End If
         End If

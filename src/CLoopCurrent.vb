@@ -95,7 +95,7 @@ Public Class CLoopCurrent
             End Get
         End Property
 
-        Public Sub SetConfigValue(ByVal astrKey As String, ByVal aValue As Object) Implements MIDETRA.DTM.PrivateFunctions.IAppEnvironment.SetConfigValue
+        Public Sub SetConfigValue(ByVal astrKey As String, ByVal aValue As Object)
 
         End Sub
 

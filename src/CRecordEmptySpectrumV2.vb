@@ -25,8 +25,8 @@ Imports InterlockBlockDataTransfer
 
     End Sub
 
-    Public Sub New(ByVal a_args As Global.MIDETRA.DTM.PrivateFunctions.IFunctionArgument(), _
-                   ByVal a_env As Global.MIDETRA.DTM.PrivateFunctions.IAppEnvironment)
+    Public Sub New(ByVal a_args As MIDETRA.DTM.PrivateFunctions.IFunctionArgument(), _
+                   ByVal a_env As MIDETRA.DTM.PrivateFunctions.IAppEnvironment)
         MyBase.New(a_args, a_env)
 
         m_args = a_args
@@ -1614,7 +1614,7 @@ Imports InterlockBlockDataTransfer
 
 #End Region
     'Damit die Funktionsparameter abgefragt werden können
-    Private m_args As Global.MIDETRA.DTM.PrivateFunctions.IFunctionArgument()
+    Private m_args As MIDETRA.DTM.PrivateFunctions.IFunctionArgument()
 
     'Container for spectrum lines read via blocktransfer
     Private m_SpectrumLines() As Long = {}

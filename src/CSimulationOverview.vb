@@ -168,8 +168,8 @@ Public Class CSimulationOverview
     ' dynamically add labels and buttons
     Public Sub InitializeParameterControls(ByVal a_args() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As MIDETRA.DTM.PrivateFunctions.IAppEnvironment)
 
-        Dim StartIndex As Integer = CommonCtrls.SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_START)
-        Dim EndIndex As Integer = CommonCtrls.SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_END)
+        Dim StartIndex As Integer = SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_START)
+        Dim EndIndex As Integer = SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_END)
         ' Arguments between the markers come in pairs. The first is shown by name and read for its
         ' status, and the second holds the device variable index. With the markers at 5 and 10,
         ' rows are built from (6, 7) and (8, 9).
@@ -216,8 +216,8 @@ Public Class CSimulationOverview
         ' Runs only because the constructor sets InitialParameterReading before calling it.
         If m_MyState = MyStateMachine.InitialParameterReading Then  'just to be sure
 
-            Dim StartIndex As Integer = CommonCtrls.SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_START)
-            Dim EndIndex As Integer = CommonCtrls.SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_END)
+            Dim StartIndex As Integer = SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_START)
+            Dim EndIndex As Integer = SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_END)
             ' Collection items are 1-based while this array is 0-based. With no rows, the array
             ' has zero length.
             Dim FunctionArgumentArray(m_ParameterCollection.Count - 1) As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
@@ -238,8 +238,8 @@ Public Class CSimulationOverview
 #Region "reading UnitParameters"
     Private Sub ReadDeviceVariableUnitCodeForSimulationStop()
         If (m_MyState = MyStateMachine.ReadUnitInfo) Then
-            Dim StartIndex As Integer = CommonCtrls.SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_START)
-            Dim EndIndex As Integer = CommonCtrls.SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_END)
+            Dim StartIndex As Integer = SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_START)
+            Dim EndIndex As Integer = SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_END)
             Dim DeviceVariableID As Integer = -1
             For i As Integer = 1 To m_ParameterCollection.Count
 
@@ -263,7 +263,7 @@ Public Class CSimulationOverview
             m_ClosingElementID = DeviceVariableID
 
             'now read the unit code
-            Dim StartIndexForStopCommands As Integer = CommonCtrls.SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_STOP_COMMANDS_START)
+            Dim StartIndexForStopCommands As Integer = SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_STOP_COMMANDS_START)
 
             'open the connection
             If Not (m_CommConOpen) Then
@@ -294,7 +294,7 @@ Public Class CSimulationOverview
         If m_MyState = MyStateMachine.StopSimulation Then
 
             'stop the simulation and make a re-reading
-            Dim StartIndex As Integer = CommonCtrls.SimpleHelpFunctions.ArgIndex(Me.FunctionArguments, KEY_STOP_COMMANDS_START)
+            Dim StartIndex As Integer = SimpleHelpFunctions.ArgIndex(Me.FunctionArguments, KEY_STOP_COMMANDS_START)
             ' This local array shadows the member, so the member must be reached through Me.
             Dim FunctionArguments(4) As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
             FunctionArguments(0) = Me.FunctionArguments(StartIndex + PARAM_DEVICE_VARIABLE)
@@ -323,8 +323,8 @@ Public Class CSimulationOverview
     Private Sub ReReading(ByVal a_ID As Integer)
         If m_MyState = MyStateMachine.ReReading Then  'just to be sure
 
-            Dim StartIndex As Integer = CommonCtrls.SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_START)
-            Dim EndIndex As Integer = CommonCtrls.SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_END)
+            Dim StartIndex As Integer = SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_START)
+            Dim EndIndex As Integer = SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_END)
             Dim FunctionArgumentArray(0) As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
 
             FunctionArgumentArray(0) = CType(m_ParameterCollection.Item(a_ID), DeviceVariableInfo).FunctionArgument
@@ -347,8 +347,8 @@ Public Class CSimulationOverview
             Case MyStateMachine.InitialParameterReading
                 'read and set the parameters initially
 
-                Dim StartIndex As Integer = CommonCtrls.SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_START)
-                Dim EndIndex As Integer = CommonCtrls.SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_END)
+                Dim StartIndex As Integer = SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_START)
+                Dim EndIndex As Integer = SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_PARAMETER_END)
 
                 'take over the data of the array into the controls
                 For i As Integer = 1 To m_ParameterCollection.Count

@@ -29,7 +29,7 @@ Partial Class CUnlockSIL
         Me.Panel1 = New System.Windows.Forms.Panel
         Me.LabelHeadline = New System.Windows.Forms.Label
         Me.ButtonPerformUnlock = New System.Windows.Forms.Button
-        Me.TextBoxPassword1 = New DALNOTEC.HART.DTMFunctions.TextBoxHex
+        Me.TextBoxPassword1 = New TextBoxHex
         Me.LabelUnlockCode = New System.Windows.Forms.Label
         Me.ComboBoxCurrentSIL = New System.Windows.Forms.ComboBox
         Me.LabelSIL = New System.Windows.Forms.Label
@@ -128,7 +128,7 @@ Partial Class CUnlockSIL
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents LabelHeadline As System.Windows.Forms.Label
     Friend WithEvents ButtonPerformUnlock As System.Windows.Forms.Button
-    Friend WithEvents TextBoxPassword1 As DALNOTEC.HART.DTMFunctions.TextBoxHex
+    Friend WithEvents TextBoxPassword1 As TextBoxHex
     Friend WithEvents LabelUnlockCode As System.Windows.Forms.Label
     Friend WithEvents ComboBoxCurrentSIL As System.Windows.Forms.ComboBox
     Friend WithEvents LabelSIL As System.Windows.Forms.Label

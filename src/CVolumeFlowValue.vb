@@ -33,7 +33,7 @@ Public Class CVolumeFlowValue
         Trends(0).Color = Color.Black
         Trends(0).Unit = "m³/s"
 
-        m_TrendCtrl = New C_Trend.CTrendCurve(Trends)
+        m_TrendCtrl = New CTrendCurve(Trends)
         Me.Controls.Add(m_TrendCtrl)
 
         m_TrendCtrl.Dock = DockStyle.Fill

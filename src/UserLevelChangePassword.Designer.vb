@@ -37,9 +37,9 @@ Partial Class UserLevelChangePassword
         Me.LabelNewPassword = New System.Windows.Forms.Label
         Me.LabelPasswordConfirmation = New System.Windows.Forms.Label
         Me.ButtonChangePassword = New System.Windows.Forms.Button
-        Me.TextBoxOldPassword1 = New DALNOTEC.HART.DTMFunctions.TextBoxHex
-        Me.TextBoxNewPassword1 = New DALNOTEC.HART.DTMFunctions.TextBoxHex
-        Me.TextBoxConfirmationPassword1 = New DALNOTEC.HART.DTMFunctions.TextBoxHex
+        Me.TextBoxOldPassword1 = New TextBoxHex
+        Me.TextBoxNewPassword1 = New TextBoxHex
+        Me.TextBoxConfirmationPassword1 = New TextBoxHex
         Me.Panel1.SuspendLayout()
         Me.SuspendLayout()
         '

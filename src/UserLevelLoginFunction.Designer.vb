@@ -41,7 +41,7 @@ Partial Class UserLevelLoginFunction
         Me.ComboBoxCurrentUserLevel = New System.Windows.Forms.ComboBox()
         Me.ComboBoxNewUserLevel = New System.Windows.Forms.ComboBox()
         Me.ButtonSetNewUserLevel = New System.Windows.Forms.Button()
-        Me.TextBoxPassword1 = New JALDETO.GUI.TextBoxHex()
+        Me.TextBoxPassword1 = New TextBoxHex()
         Me.Panel1.SuspendLayout()
         Me.Panel2.SuspendLayout()
         Me.SuspendLayout()
@@ -175,6 +175,6 @@ Partial Class UserLevelLoginFunction
     Friend WithEvents ComboBoxNewUserLevel As System.Windows.Forms.ComboBox
     Friend WithEvents LabelUserLevelChangeResult As System.Windows.Forms.Label
     Friend WithEvents ButtonSetNewUserLevel As System.Windows.Forms.Button
-    Friend WithEvents TextBoxPassword1 As JALDETO.GUI.TextBoxHex
+    Friend WithEvents TextBoxPassword1 As TextBoxHex
 
 End Class
