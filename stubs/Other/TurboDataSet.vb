@@ -68,3 +68,19 @@ Namespace Global.SAMSON.TurboDataSet
     End Class
 
 End Namespace
+
+' The same data library under its other namespace name: CViewCurrentOutputSettings keeps a field
+' of this type (unused).
+Namespace Global.IXRIRIO.TurboDataSet
+
+    ''' <summary>A table of the data library (see SAMSON.TurboDataSet.CTurboDataTable).</summary>
+    Public Class CTurboDataTable
+        Inherits Global.SAMSON.TurboDataSet.CTurboDataTable
+
+        Friend Sub New(ByVal a_Table As DataTable)
+            MyBase.New(a_Table)
+        End Sub
+
+    End Class
+
+End Namespace
