@@ -138,7 +138,7 @@ Public Class CEmptySpectrumDisplay
 	''' <summary>
 	''' Must be called before any Update method.
 	''' </summary>
-	Public Sub SetStorageManager(ByVal mySorageManager As ProcessValueContainer.Interfaces.IDataManager) Implements ITrendControl.SetDataManager
+	Public Sub SetStorageManager(ByVal mySorageManager As ProcessValueContainer.Interfaces.IDataManager) Implements ITrendControl.SetStorageManager
 		m_DataManager = mySorageManager
 	End Sub
 

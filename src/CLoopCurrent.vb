@@ -95,7 +95,7 @@ Public Class CLoopCurrent
             End Get
         End Property
 
-        Public Sub SetConfigValue(ByVal astrKey As String, ByVal aValue As Object) Implements MIDETRA.DTM.PrivateFunctions.IAppEnvironment.SetConfigValue
+        Public Sub SetConfigValue(ByVal astrKey As String, ByVal aValue As Object)
 
         End Sub
 
@@ -241,7 +241,7 @@ Public Class CLoopCurrent
         End Get
     End Property
 
-    Public Overridable Sub SetLanguage(ByVal a_Translator As JALDETO.GUI.CJaldetoPrivateGUITranslator)
+    Public Overridable Sub SetLanguage(ByVal a_Translator As JALDETO.GUI.CJaldetoPrivateGUITranslator) Implements ITrendControl.SetLanguage
         m_Translator = a_Translator
         m_GroupName = a_Translator.GetEntry(NAME_GROUP)
         m_ControlName = a_Translator.GetEntry(NAME_LOOP_CURRENT)

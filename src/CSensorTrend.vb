@@ -250,7 +250,7 @@ Partial Public Class CSensorTrend
     ''' <summary>
     ''' This equals the designer's AutoScrollMinSize of 400 by 250.
     ''' </summary>
-    Public Function getMinSize() As System.Drawing.Size
+    Public Function getMinSize() As System.Drawing.Size Implements ITrendControl.GetMinSize
         Return Me.AutoScrollMinSize
     End Function
 
@@ -274,7 +274,7 @@ Partial Public Class CSensorTrend
         m_ConfigCtrl.SetLanguage(a_Translator)
     End Sub
 
-    Public Sub SetStorageManager(ByVal myStorageManager As ProcessValueContainer.Interfaces.IDataManager)
+    Public Sub SetStorageManager(ByVal myStorageManager As ProcessValueContainer.Interfaces.IDataManager) Implements ITrendControl.SetStorageManager
         m_StorageManager = myStorageManager 'dataStorage
         ' Collection.Add throws on a duplicate key, so an existing control is reused instead of
         ' being added again.

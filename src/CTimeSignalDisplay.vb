@@ -163,7 +163,7 @@ Partial Public Class CTimeSignalDisplay
         End Get
     End Property
 
-    Public Sub SetLanguage(ByVal a_Translator As CJaldetoPrivateGUITranslator)
+    Public Sub SetLanguage(ByVal a_Translator As CJaldetoPrivateGUITranslator) Implements ITrendControl.SetLanguage
         lbl_ValueNotValid.Text = a_Translator.GetEntry(NAME_VALUE_NOT_AVAILABLE)
         ' Replaces the initial untranslated key, so ControlName and GroupName are only localised
         ' after this call.
