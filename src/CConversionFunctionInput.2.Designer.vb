@@ -35,14 +35,14 @@ Partial Class CConversionFunctionInput
     Friend WithEvents LabelPage3_C_or_A As System.Windows.Forms.Label
     Friend WithEvents LabelPage3_B_or_b As System.Windows.Forms.Label
     Friend WithEvents LabelPage3_A_or_hMax As System.Windows.Forms.Label
-    Friend WithEvents TextBoxDoublePage3_R2_or_M As CAnsiCFormatter.CommonCtrls.TextBoxDouble
-    Friend WithEvents TextBoxDoublePage3_R1_or_m As CAnsiCFormatter.CommonCtrls.TextBoxDouble
-    Friend WithEvents TextBoxDoublePage3_F_or_L As CAnsiCFormatter.CommonCtrls.TextBoxDouble
-    Friend WithEvents TextBoxDoublePage3_E_or_B As CAnsiCFormatter.CommonCtrls.TextBoxDouble
-    Friend WithEvents TextBoxDoublePage3_D_or_P As CAnsiCFormatter.CommonCtrls.TextBoxDouble
-    Friend WithEvents TextBoxDoublePage3_C_or_A As CAnsiCFormatter.CommonCtrls.TextBoxDouble
-    Friend WithEvents TextBoxDoublePage3_B_or_b As CAnsiCFormatter.CommonCtrls.TextBoxDouble
-    Friend WithEvents TextBoxDoublePage3_A_or_hMax As CAnsiCFormatter.CommonCtrls.TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_R2_or_M As TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_R1_or_m As TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_F_or_L As TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_E_or_B As TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_D_or_P As TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_C_or_A As TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_B_or_b As TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_A_or_hMax As TextBoxDouble
     Friend WithEvents PanelPage4ForDataGrid As System.Windows.Forms.Panel
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents PictureBoxPage3_TankForms As System.Windows.Forms.PictureBox
@@ -56,9 +56,27 @@ Partial Class CConversionFunctionInput
     Friend WithEvents LabelPage3_A_or_hMax_Unit As System.Windows.Forms.Label
     Friend WithEvents PanelPage4ButtomSpace As System.Windows.Forms.Panel
     Friend WithEvents LabelPage3_Density As System.Windows.Forms.Label
-    Friend WithEvents TextBoxDoublePage3_Density As CAnsiCFormatter.CommonCtrls.TextBoxDouble
+    Friend WithEvents TextBoxDoublePage3_Density As TextBoxDouble
     Friend WithEvents LabelPage3_DensityUnit As System.Windows.Forms.Label
     Friend WithEvents ComboBoxPage3_DensityUnitSelector As System.Windows.Forms.ComboBox
     Friend WithEvents LabelPage3_Density_UnitSelector As System.Windows.Forms.Label
     Friend WithEvents C1FlexGridPage4 As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents warning_picture As System.Windows.Forms.PictureBox
+    Friend WithEvents label_warnin_msg As System.Windows.Forms.Label
+    Friend WithEvents LabelPage3_H_Unit As System.Windows.Forms.Label
+    Friend WithEvents LabelPage3_H As System.Windows.Forms.Label
+    Friend WithEvents TextBoxDoublePage3_H As TextBoxDouble
+    Friend WithEvents LabelPage3_DegreeUnit As System.Windows.Forms.Label
+    Friend WithEvents ButtonPage4_Import As System.Windows.Forms.Button
+    Friend WithEvents ButtonPage4_Export As System.Windows.Forms.Button
+    Friend WithEvents PanelPage4ForChart As System.Windows.Forms.Panel
+    Friend WithEvents C1ChartPage4 As C1.Win.C1Chart.C1Chart
+    Friend WithEvents ButtonPage4_DeleteRow As System.Windows.Forms.Button
+    Friend WithEvents ButtonPage4_InsertRow As System.Windows.Forms.Button
+    Friend WithEvents LabelPage5_1_Info As System.Windows.Forms.Label
+    Friend WithEvents PanelPage6 As System.Windows.Forms.Panel
+    Friend WithEvents SaveFileDialogPage4 As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents conversion_table_warning_label As System.Windows.Forms.Label
+    Friend WithEvents conversion_table_warning_img As System.Windows.Forms.PictureBox
 End Class

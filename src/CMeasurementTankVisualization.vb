@@ -26,6 +26,13 @@ Partial Public Class CMeasurementTankVisualization
     Private m_DeviceType As Integer
     Private m_ControlType As Integer
 
+    ''' <summary>
+    ''' Control type given to the constructor: 1 draws a level.
+    ''' </summary>
+    Public Enum eMeasurementValueType
+        Level = 1
+    End Enum
+
     Private myColorLiquidBlue As Drawing.Color = Color.FromArgb(0, 92, 169)
     Private myColorSolidGrey As Drawing.Color = Color.FromArgb(178, 176, 161)
 
