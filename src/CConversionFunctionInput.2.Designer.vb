@@ -61,4 +61,22 @@ Partial Class CConversionFunctionInput
     Friend WithEvents ComboBoxPage3_DensityUnitSelector As System.Windows.Forms.ComboBox
     Friend WithEvents LabelPage3_Density_UnitSelector As System.Windows.Forms.Label
     Friend WithEvents C1FlexGridPage4 As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents warning_picture As System.Windows.Forms.PictureBox
+    Friend WithEvents label_warnin_msg As System.Windows.Forms.Label
+    Friend WithEvents LabelPage3_H_Unit As System.Windows.Forms.Label
+    Friend WithEvents LabelPage3_H As System.Windows.Forms.Label
+    Friend WithEvents TextBoxDoublePage3_H As TextBoxDouble
+    Friend WithEvents LabelPage3_DegreeUnit As System.Windows.Forms.Label
+    Friend WithEvents ButtonPage4_Import As System.Windows.Forms.Button
+    Friend WithEvents ButtonPage4_Export As System.Windows.Forms.Button
+    Friend WithEvents PanelPage4ForChart As System.Windows.Forms.Panel
+    Friend WithEvents C1ChartPage4 As C1.Win.C1Chart.C1Chart
+    Friend WithEvents ButtonPage4_DeleteRow As System.Windows.Forms.Button
+    Friend WithEvents ButtonPage4_InsertRow As System.Windows.Forms.Button
+    Friend WithEvents LabelPage5_1_Info As System.Windows.Forms.Label
+    Friend WithEvents PanelPage6 As System.Windows.Forms.Panel
+    Friend WithEvents SaveFileDialogPage4 As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents conversion_table_warning_label As System.Windows.Forms.Label
+    Friend WithEvents conversion_table_warning_img As System.Windows.Forms.PictureBox
 End Class
