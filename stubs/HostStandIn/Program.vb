@@ -113,7 +113,14 @@ Public Module Program
         End If
         Dim l_Items As New List(Of String)
         For Each l_Item As Object In l_Array
-            l_Items.Add(If(l_Item Is Nothing, "Nothing", l_Item.ToString()))
+            If l_Item Is Nothing Then
+                l_Items.Add("Nothing")
+            ElseIf l_Item.GetType().GetMethod("ToString", Type.EmptyTypes).DeclaringType Is GetType(Object) Then
+                ' An object without its own text: its properties.
+                l_Items.Add(String.Join(" ", l_Item.GetType().GetProperties().Select(Function(p) p.Name & "=" & Convert.ToString(p.GetValue(l_Item, Nothing), Globalization.CultureInfo.InvariantCulture))))
+            Else
+                l_Items.Add(l_Item.ToString())
+            End If
         Next
         Return String.Join("; ", l_Items)
     End Function
