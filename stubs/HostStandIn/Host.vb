@@ -38,6 +38,7 @@ Public Class Host
                 l_Values(l_Pair.Key) = l_Pair.Value
             Next
             Device = New DeviceStandIn(l_Values)
+            Device.Behaviours.Add(New DeviceBlockTransfer(Device))
             Environment.Device = Device
         End If
     End Sub
