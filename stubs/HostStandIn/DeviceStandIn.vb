@@ -40,6 +40,7 @@ Public Class DeviceStandIn
     Private ReadOnly m_Values As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
     Private ReadOnly m_Lock As New Object()
     Private m_Generation As Integer
+    Private m_LastAnswer As Tasks.Task = Tasks.Task.FromResult(0)
 
     ''' <summary>The behaviours beyond keeping values.</summary>
     Public ReadOnly Behaviours As New List(Of IDeviceBehaviour)
@@ -170,18 +171,23 @@ Public Class DeviceStandIn
         Return New CommItemEventArgs(a_Item, l_Value, 0, "")
     End Function
 
-    ''' <summary>Runs an answer later, on the caller's synchronization context (the UI thread) when it has one.</summary>
+    ''' <summary>
+    ''' Runs an answer later, on the caller's synchronization context (the UI thread) when it has one;
+    ''' answers keep the order of the requests, as on the device's link.
+    ''' </summary>
     Private Sub Answer(ByVal a_Work As Action)
         Dim l_Context As SynchronizationContext = SynchronizationContext.Current
         Dim l_Delay As Integer = ResponseDelay
-        ThreadPool.QueueUserWorkItem(Sub(state)
-                                         Thread.Sleep(l_Delay)
-                                         If l_Context IsNot Nothing Then
-                                             l_Context.Post(Sub(s) a_Work(), Nothing)
-                                         Else
-                                             a_Work()
-                                         End If
-                                     End Sub)
+        SyncLock m_Lock
+            m_LastAnswer = m_LastAnswer.ContinueWith(Sub(a_Previous)
+                                                         Thread.Sleep(l_Delay)
+                                                         If l_Context IsNot Nothing Then
+                                                             l_Context.Post(Sub(s) a_Work(), Nothing)
+                                                         Else
+                                                             a_Work()
+                                                         End If
+                                                     End Sub, Tasks.TaskScheduler.Default)
+        End SyncLock
     End Sub
 
 End Class
