@@ -34,6 +34,7 @@ Public Class DeviceBlockTransfer
     Public Const PORT_EMPTY_SPECTRUM_RECORD As Integer = &H85
     Public Const PORT_EMPTY_SPECTRUM_WRITE As Integer = 134
     Public Const PORT_ANALYSIS_DATA As Integer = &H87
+    Private Shared ReadOnly PORTS As Integer() = {PORT_EMPTY_SPECTRUM, PORT_TIME_SIGNAL, PORT_EMPTY_SPECTRUM_COMPRESSED, PORT_EMPTY_SPECTRUM_RECORD, PORT_EMPTY_SPECTRUM_WRITE, PORT_ANALYSIS_DATA}
 
     ''' <summary>Response codes: no such port or function; port already open; port not open; device busy.</summary>
     Public Const RESP_INVALID_SELECTION As Byte = 2
@@ -215,7 +216,7 @@ Public Class DeviceBlockTransfer
         SyncLock m_Ports
             Dim l_State As PortState = Nothing
             m_Ports.TryGetValue(l_Port, l_State)
-            If PortData(l_Port) Is Nothing OrElse l_Function < FC_TRANSFER OrElse l_Function > FC_CLOSE Then
+            If Array.IndexOf(PORTS, l_Port) < 0 OrElse l_Function < FC_TRANSFER OrElse l_Function > FC_CLOSE Then
                 l_Code = RESP_INVALID_SELECTION
             ElseIf l_Function = FC_OPEN Then
                 If AccessRestricted Then
