@@ -30,9 +30,9 @@ Partial Public Class CEmptySpectrumDisplayTwoWirePlatform
     Private m_SpectrumData As TEmptySpectrumDataTwoWirePlatform = Nothing
     Private m_DrawSpectrumRunning As Boolean = False  ' At the first creation of the chart, avoid the crash
 
-    Private m_Threshold As C1.Win.C1Chart.Label
-    Private m_MaximumPeak As C1.Win.C1Chart.Label
-    Private m_CorrectedPeak As C1.Win.C1Chart.Label
+    Private m_Threshold As System.Windows.Forms.Label
+    Private m_MaximumPeak As System.Windows.Forms.Label
+    Private m_CorrectedPeak As System.Windows.Forms.Label
 
 
     Private m_TooltipIndex As String = "Index"

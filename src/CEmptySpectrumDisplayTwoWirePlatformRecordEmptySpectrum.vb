@@ -70,9 +70,9 @@ Partial Public Class CEmptySpectrumDisplayTwoWirePlatformRecordEmptySpectrum
     ''' </summary>
     Private m_DrawSpectrumRunning As Boolean = False
 
-    Private m_Threshold As C1.Win.C1Chart.Label
-    Private m_MaximumPeak As C1.Win.C1Chart.Label
-    Private m_CorrectedPeak As C1.Win.C1Chart.Label
+    Private m_Threshold As System.Windows.Forms.Label
+    Private m_MaximumPeak As System.Windows.Forms.Label
+    Private m_CorrectedPeak As System.Windows.Forms.Label
 
     Private m_TooltipIndex As String = "Index"
     Private m_TooltipAmplitude As String = "Amplitude"

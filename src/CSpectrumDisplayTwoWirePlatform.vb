@@ -99,10 +99,10 @@ Public Class CSpectrumDisplayTwoWirePlatform
     Private PreviuosRightMinPeakTriangleTooltip As New TTip
     Private PreviousMaximumPeakMarkerTriangleTooltip As New TTip
     Private PreviousLastEvaluatedPeakMarkerTriangleTooltip As New TTip
-    Private m_ThresholdUp As C1.Win.C1Chart.Label
-    Private m_ThresholdDown As C1.Win.C1Chart.Label
-    Private m_MaximumPeak As C1.Win.C1Chart.Label
-    Private m_CorrectedPeak As C1.Win.C1Chart.Label
+    Private m_ThresholdUp As System.Windows.Forms.Label
+    Private m_ThresholdDown As System.Windows.Forms.Label
+    Private m_MaximumPeak As System.Windows.Forms.Label
+    Private m_CorrectedPeak As System.Windows.Forms.Label
     Private m_SpectrumSeries As ChartDataSeries = Nothing
     Private m_MinPeakRightSeries As ChartDataSeries = Nothing
     Private m_MinPeakLeftSeries As ChartDataSeries = Nothing
