@@ -310,10 +310,10 @@ Namespace Global.C1.Win.C1Chart
             DrawAxisX(g, l_Plot)
             DrawAxisY(g, l_Plot, m_ChartArea.AxisY)
             DrawAxisY(g, l_Plot, m_ChartArea.AxisY2)
-            DrawValueLabelMarkers(g, l_Plot)
             For Each l_Axis As Axis In New Axis() {m_ChartArea.AxisX, m_ChartArea.AxisY, m_ChartArea.AxisY2}
                 DrawScrollBar(g, l_Plot, l_Axis)
             Next
+            DrawValueLabelMarkers(g, l_Plot)
             DrawLegend(g, l_Plot)
 
             If m_ChartArea.Style.Border.BorderStyle = BorderStyleEnum.Solid Then g.DrawRectangle(Pens.Black, l_Plot)

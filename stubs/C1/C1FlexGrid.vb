@@ -148,7 +148,7 @@ Namespace Global.C1.Win.C1FlexGrid
         ''' <summary>Row height in pixels.</summary>
         Public Property DefaultSize() As Integer
             Get
-                Return m_Owner.View.RowTemplate.Height
+                Return m_Owner.DefaultRowSize
             End Get
             Set(ByVal value As Integer)
                 m_Owner.SetRowHeight(value)
@@ -181,10 +181,14 @@ Namespace Global.C1.Win.C1FlexGrid
         Private m_AllowSorting As AllowSortingEnum = AllowSortingEnum.Free
         Private m_ExtendLastCol As Boolean = False
         Private m_ColumnInfo As String = ""
+        Private m_DefaultRowSize As Integer
         Private m_StyleInfo As String = ""
         ' The edit in progress: set when ValidateEdit passed, holds the editor text to store.
         Private m_EditValidated As Boolean = False
         Private m_EditText As String = Nothing
+        ' The position last reported by AfterRowColChange.
+        Private m_LastRow As Integer = -1
+        Private m_LastCol As Integer = -1
 
         ''' <summary>Raised before a user edit is stored; Editor.Text holds the text entered.</summary>
         Public Event ValidateEdit(ByVal sender As Object, ByVal e As ValidateEditEventArgs)
@@ -410,13 +414,25 @@ Namespace Global.C1.Win.C1FlexGrid
             Next
         End Sub
 
+        Friend ReadOnly Property DefaultRowSize() As Integer
+            Get
+                Return m_DefaultRowSize
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Sets the row height. Rows are drawn at least as high as the font needs, so the text
+        ''' stays readable where the font is larger than the height was chosen for.
+        ''' </summary>
         Friend Sub SetRowHeight(ByVal a_Height As Integer)
-            m_View.RowTemplate.Height = a_Height
+            m_DefaultRowSize = a_Height
+            Dim l_Height As Integer = Math.Max(a_Height, Font.Height + 5)
+            m_View.RowTemplate.Height = l_Height
             For Each l_Row As DataGridViewRow In m_View.Rows
-                l_Row.Height = a_Height
+                l_Row.Height = l_Height
             Next
-            ' The fixed row has the same height as the others, but room for its caption.
-            m_View.ColumnHeadersHeight = Math.Max(a_Height, Font.Height + 6)
+            ' The fixed row as high as the others.
+            m_View.ColumnHeadersHeight = l_Height
         End Sub
 #End Region
 
@@ -450,6 +466,11 @@ Namespace Global.C1.Win.C1FlexGrid
         End Sub
 
         Private Sub m_View_CurrentCellChanged(ByVal sender As Object, ByVal e As EventArgs) Handles m_View.CurrentCellChanged
+            ' Rows removed or added around the cursor can move the current cell object without
+            ' changing its position; only a new position counts.
+            If Row = m_LastRow AndAlso Col = m_LastCol Then Return
+            m_LastRow = Row
+            m_LastCol = Col
             RaiseEvent AfterRowColChange(Me, New RangeEventArgs())
         End Sub
 #End Region
