@@ -1,0 +1,173 @@
+' Stand-in for JALDETO.GUI.CWizardCtrl, the GUI framework's step wizard base (outside code that
+' can't be had here).
+Imports IKS.DTM.PrivateFunctions
+Imports JALDETO.GUI.Controls
+
+Namespace Global.JALDETO.GUI
+
+    ''' <summary>
+    ''' A device function control shown as a wizard: a headline with the Caption on top, the
+    ''' subclass's pages in the middle and the wizard bar (Back, Next, Cancel) at the bottom. Steps
+    ''' run from 1 to NoOfSteps.
+    ''' </summary>
+    ''' <remarks>
+    ''' Next asks OnCanMoveNext first and then moves one step on; on the last step it finishes the
+    ''' pass and goes back to step 1, still as a Next press. Back moves one step back, Cancel goes
+    ''' back to step 1. Setting CurrentStep moves the wizard too (even to the step it is on). Every
+    ''' move calls StateChanged with the new step and what caused it.
+    ''' </remarks>
+    Public Class CWizardCtrl
+        Inherits CJaldetoAuxPrivateGUIComm
+
+        Private Const HEADLINE_HEIGHT As Integer = 35
+
+        Private m_Headline As Label
+        Private WithEvents m_ProgressBar As CWizardProgessBar
+        Private m_CurrentStep As Integer = 1
+        Private m_NoOfSteps As Integer = 1
+
+        Public Sub New()
+            MyBase.New()
+            InitializeWizard()
+        End Sub
+
+        Public Sub New(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment)
+            MyBase.New(a_args, a_env)
+            InitializeWizard()
+        End Sub
+
+        Private Sub InitializeWizard()
+            m_Headline = New Label()
+            m_Headline.Dock = DockStyle.Top
+            m_Headline.Height = HEADLINE_HEIGHT
+            m_Headline.TextAlign = ContentAlignment.MiddleLeft
+            m_Headline.Padding = New Padding(8, 0, 0, 0)
+            m_Headline.Font = New Font(m_Headline.Font.FontFamily, 11.0!, FontStyle.Bold)
+            m_ProgressBar = New CWizardProgessBar()
+            m_ProgressBar.Dock = DockStyle.Bottom
+            m_ProgressBar.NoOfSteps = m_NoOfSteps
+            m_ProgressBar.CurrentStep = m_CurrentStep
+            Controls.Add(m_Headline)
+            Controls.Add(m_ProgressBar)
+        End Sub
+
+        ''' <summary>Keeps headline and bar docked first, so pages docked Fill take the space between.</summary>
+        Protected Overrides Sub OnControlAdded(ByVal e As ControlEventArgs)
+            MyBase.OnControlAdded(e)
+            If m_ProgressBar IsNot Nothing AndAlso e.Control IsNot m_ProgressBar AndAlso e.Control IsNot m_Headline Then
+                m_Headline.SendToBack()
+                m_ProgressBar.SendToBack()
+            End If
+        End Sub
+
+        ''' <summary>The wizard's headline text.</summary>
+        Public Property Caption() As String
+            Get
+                Return m_Headline.Text
+            End Get
+            Set(ByVal value As String)
+                m_Headline.Text = value
+            End Set
+        End Property
+
+        ''' <summary>Pixel height of the headline area.</summary>
+        Public ReadOnly Property HeadlineHeight() As Integer
+            Get
+                Return m_Headline.Height
+            End Get
+        End Property
+
+        ''' <summary>The wizard bar with its buttons.</summary>
+        Public ReadOnly Property ProgressBar() As CWizardProgessBar
+            Get
+                Return m_ProgressBar
+            End Get
+        End Property
+
+        ''' <summary>Number of steps; it may change while the wizard runs.</summary>
+        Public Property NoOfSteps() As Integer
+            Get
+                Return m_NoOfSteps
+            End Get
+            Set(ByVal value As Integer)
+                m_NoOfSteps = value
+                m_ProgressBar.NoOfSteps = value
+            End Set
+        End Property
+
+        ''' <summary>The step shown. Setting it moves the wizard there and calls StateChanged.</summary>
+        Public Property CurrentStep() As Integer
+            Get
+                Return m_CurrentStep
+            End Get
+            Set(ByVal value As Integer)
+                MoveTo(value, CWizardProgessBar.StateChangeTrigger.StepSet)
+            End Set
+        End Property
+
+        Public Property NextButtonEnabled() As Boolean
+            Get
+                Return m_ProgressBar.NextButtonEnabled
+            End Get
+            Set(ByVal value As Boolean)
+                m_ProgressBar.NextButtonEnabled = value
+            End Set
+        End Property
+
+        Public Property BackButtonEnabled() As Boolean
+            Get
+                Return m_ProgressBar.BackButtonEnabled
+            End Get
+            Set(ByVal value As Boolean)
+                m_ProgressBar.BackButtonEnabled = value
+            End Set
+        End Property
+
+        Public Property CancelButtonEnabled() As Boolean
+            Get
+                Return m_ProgressBar.CancelButtonEnabled
+            End Get
+            Set(ByVal value As Boolean)
+                m_ProgressBar.CancelButtonEnabled = value
+            End Set
+        End Property
+
+        ''' <summary>Called on every move, after CurrentStep holds the new step; subclasses show the page.</summary>
+        Protected Overridable Sub StateChanged(ByVal a_NewState As Integer, ByVal a_Trigger As CWizardProgessBar.StateChangeTrigger)
+        End Sub
+
+        ''' <summary>Called before a Next move; setting arg.CanMove = False stops it.</summary>
+        Protected Overridable Sub OnCanMoveNext(ByRef arg As CWizardProgessBar.WizardProgressBarEventArg)
+        End Sub
+
+        Private Sub MoveTo(ByVal a_NewStep As Integer, ByVal a_Trigger As CWizardProgessBar.StateChangeTrigger)
+            m_CurrentStep = a_NewStep
+            m_ProgressBar.CurrentStep = a_NewStep
+            StateChanged(a_NewStep, a_Trigger)
+        End Sub
+
+        Private Sub OnNextButtonPressed(ByVal sender As Object, ByVal e As EventArgs) Handles m_ProgressBar.NextButtonPressed
+            Dim l_NewStep As Integer = m_CurrentStep + 1
+            If m_CurrentStep >= m_NoOfSteps Then
+                l_NewStep = 1
+            End If
+            Dim l_Arg As New CWizardProgessBar.WizardProgressBarEventArg(l_NewStep)
+            OnCanMoveNext(l_Arg)
+            If l_Arg.CanMove Then
+                MoveTo(l_NewStep, CWizardProgessBar.StateChangeTrigger.MoveNextButtonPresed)
+            End If
+        End Sub
+
+        Private Sub OnBackButtonPressed(ByVal sender As Object, ByVal e As EventArgs) Handles m_ProgressBar.BackButtonPressed
+            If m_CurrentStep > 1 Then
+                MoveTo(m_CurrentStep - 1, CWizardProgessBar.StateChangeTrigger.MoveBackButtonPresed)
+            End If
+        End Sub
+
+        Private Sub OnCancelButtonPressed(ByVal sender As Object, ByVal e As EventArgs) Handles m_ProgressBar.CancelButtonPressed
+            MoveTo(1, CWizardProgessBar.StateChangeTrigger.CancelButtonPresed)
+        End Sub
+
+    End Class
+
+End Namespace
