@@ -11,8 +11,8 @@ Namespace Global.JALDETO.GUI
     ''' run from 1 to NoOfSteps.
     ''' </summary>
     ''' <remarks>
-    ''' Next asks OnCanMoveNext first and then moves one step on; on the last step it finishes the
-    ''' pass and goes back to step 1, still as a Next press. Back moves one step back, Cancel goes
+    ''' The bar moves the wizard on Next (after OnCanMoveNext) and Back. Next on the last step finishes
+    ''' the pass: after OnCanMoveNext the wizard goes back to step 1, still as a Next press. Cancel goes
     ''' back to step 1. Setting CurrentStep moves the wizard too (even to the step it is on). Every
     ''' move calls StateChanged with the new step and what caused it.
     ''' </remarks>
@@ -101,7 +101,7 @@ Namespace Global.JALDETO.GUI
                 Return m_CurrentStep
             End Get
             Set(ByVal value As Integer)
-                MoveTo(value, CWizardProgessBar.StateChangeTrigger.StepSet)
+                MoveTo(value, CWizardProgessBar.StateChangeTrigger.StateSetByProgram)
             End Set
         End Property
 
@@ -146,26 +146,27 @@ Namespace Global.JALDETO.GUI
             StateChanged(a_NewStep, a_Trigger)
         End Sub
 
-        Private Sub OnNextButtonPressed(ByVal sender As Object, ByVal e As EventArgs) Handles m_ProgressBar.NextButtonPressed
-            Dim l_NewStep As Integer = m_CurrentStep + 1
-            If m_CurrentStep >= m_NoOfSteps Then
-                l_NewStep = 1
-            End If
-            Dim l_Arg As New CWizardProgessBar.WizardProgressBarEventArg(l_NewStep)
+        Private Sub OnProgressBarCanMoveNext(ByVal sender As Object, ByVal e As CWizardProgessBar.WizardProgressBarEventArg) Handles m_ProgressBar.CanMoveNext
+            OnCanMoveNext(e)
+        End Sub
+
+        ''' <summary>The bar has moved by Next or Back.</summary>
+        Private Sub OnProgressBarStateChanged(ByVal a_NewState As Integer, ByVal a_Trigger As CWizardProgessBar.StateChangeTrigger) Handles m_ProgressBar.StateChanged
+            m_CurrentStep = a_NewState
+            StateChanged(a_NewState, a_Trigger)
+        End Sub
+
+        ''' <summary>Next on the last step: the pass is done, the wizard starts again at step 1.</summary>
+        Private Sub OnProgressBarFinishPressed(ByVal sender As Object, ByVal e As EventArgs) Handles m_ProgressBar.FinishPressed
+            Dim l_Arg As New CWizardProgessBar.WizardProgressBarEventArg(m_CurrentStep, 1, CWizardProgessBar.StateChangeTrigger.MoveNextButtonPresed)
             OnCanMoveNext(l_Arg)
             If l_Arg.CanMove Then
-                MoveTo(l_NewStep, CWizardProgessBar.StateChangeTrigger.MoveNextButtonPresed)
+                MoveTo(1, CWizardProgessBar.StateChangeTrigger.MoveNextButtonPresed)
             End If
         End Sub
 
-        Private Sub OnBackButtonPressed(ByVal sender As Object, ByVal e As EventArgs) Handles m_ProgressBar.BackButtonPressed
-            If m_CurrentStep > 1 Then
-                MoveTo(m_CurrentStep - 1, CWizardProgessBar.StateChangeTrigger.MoveBackButtonPresed)
-            End If
-        End Sub
-
-        Private Sub OnCancelButtonPressed(ByVal sender As Object, ByVal e As EventArgs) Handles m_ProgressBar.CancelButtonPressed
-            MoveTo(1, CWizardProgessBar.StateChangeTrigger.CancelButtonPresed)
+        Private Sub OnProgressBarCancelPressed(ByVal sender As Object, ByVal e As EventArgs) Handles m_ProgressBar.CancelPressed
+            MoveTo(1, CWizardProgessBar.StateChangeTrigger.StateSetByProgram)
         End Sub
 
     End Class

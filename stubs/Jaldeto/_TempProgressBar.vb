@@ -1,33 +1,26 @@
-' TEMP, replaced on merge: placeholder for JALDETO.GUI.Controls.CWizardProgessBar, whose stand-in
-' (for the GUI framework's wizard button bar, outside code that can't be had here) is written
-' elsewhere in stubs/Controls/. It only holds what JALDETO.GUI.CWizardCtrl needs from the bar, so
-' the wizard base compiles and runs until the real one is merged; then this file is deleted.
-' What CWizardCtrl uses: NoOfSteps, CurrentStep, Next/Back/CancelButtonEnabled (read and write),
-' the events NextButtonPressed/BackButtonPressed/CancelButtonPressed (EventHandler), the enum
-' StateChangeTrigger (MoveNextButtonPresed, MoveBackButtonPresed, CancelButtonPresed, StepSet) and
-' WizardProgressBarEventArg (New(newState), NewState, CanMove = True at first).
+' TEMP, replaced on merge: placeholder for JALDETO.GUI.Controls.CWizardProgessBar, the stand-in for
+' the GUI framework's wizard button bar (outside code that can't be had here), which is written in
+' stubs/Controls/CWizardProgessBar.vb on another branch. It has only the part of that bar's members
+' that JALDETO.GUI.CWizardCtrl uses, with the same names and signatures, so that the wizard base
+' compiles until the merge; delete this file then.
 
 Namespace Global.JALDETO.GUI.Controls
 
-    ''' <summary>Placeholder wizard bar: Back, Next and Cancel buttons and the step shown.</summary>
     Public Class CWizardProgessBar
-        Inherits System.Windows.Forms.UserControl
+        Inherits UserControl
 
-        ''' <summary>What moved the wizard to a step.</summary>
         Public Enum StateChangeTrigger
             MoveNextButtonPresed
             MoveBackButtonPresed
-            CancelButtonPresed
-            StepSet
+            StateSetByProgram
         End Enum
 
-        ''' <summary>A move about to happen; CanMove = False stops it.</summary>
         Public Class WizardProgressBarEventArg
             Inherits EventArgs
 
             Private ReadOnly m_NewState As Integer
 
-            Public Sub New(ByVal a_NewState As Integer)
+            Public Sub New(ByVal a_OldState As Integer, ByVal a_NewState As Integer, ByVal a_Trigger As StateChangeTrigger)
                 m_NewState = a_NewState
                 CanMove = True
             End Sub
@@ -38,94 +31,75 @@ Namespace Global.JALDETO.GUI.Controls
                 End Get
             End Property
 
-            Public Property CanMove As Boolean
+            Public Property CanMove() As Boolean
         End Class
 
-        Private ReadOnly m_BackButton As New Button
-        Private ReadOnly m_NextButton As New Button
-        Private ReadOnly m_CancelButton As New Button
-        Private ReadOnly m_StepLabel As New Label
-        Private m_NoOfSteps As Integer = 1
-        Private m_CurrentStep As Integer = 1
+        Public Event CanMoveNext(ByVal sender As Object, ByVal e As WizardProgressBarEventArg)
+        Public Event StateChanged(ByVal a_NewState As Integer, ByVal a_Trigger As StateChangeTrigger)
+        Public Event FinishPressed As EventHandler
+        Public Event CancelPressed As EventHandler
 
-        Public Event NextButtonPressed As EventHandler
-        Public Event BackButtonPressed As EventHandler
-        Public Event CancelButtonPressed As EventHandler
+        Private WithEvents m_ButtonBack As New Button With {.Text = "< Back", .Left = 0}
+        Private WithEvents m_ButtonNext As New Button With {.Text = "Next >", .Left = 80}
+        Private WithEvents m_ButtonCancel As New Button With {.Text = "Cancel", .Left = 160}
 
         Public Sub New()
             Height = 40
-            m_StepLabel.SetBounds(8, 12, 120, 20)
-            m_BackButton.Text = "< Back"
-            m_NextButton.Text = "Next >"
-            m_CancelButton.Text = "Cancel"
-            For Each l_Button As Button In New Button() {m_BackButton, m_NextButton, m_CancelButton}
-                l_Button.Size = New Size(80, 25)
-                l_Button.Anchor = AnchorStyles.Top Or AnchorStyles.Right
-            Next
-            Controls.AddRange(New Control() {m_StepLabel, m_BackButton, m_NextButton, m_CancelButton})
-            AddHandler m_NextButton.Click, Sub(s, e) RaiseEvent NextButtonPressed(Me, EventArgs.Empty)
-            AddHandler m_BackButton.Click, Sub(s, e) RaiseEvent BackButtonPressed(Me, EventArgs.Empty)
-            AddHandler m_CancelButton.Click, Sub(s, e) RaiseEvent CancelButtonPressed(Me, EventArgs.Empty)
-            ShowStep()
+            Controls.AddRange(New Control() {m_ButtonBack, m_ButtonNext, m_ButtonCancel})
         End Sub
 
-        Protected Overrides Sub OnResize(ByVal e As EventArgs)
-            MyBase.OnResize(e)
-            m_CancelButton.Location = New Point(Width - 88, 8)
-            m_NextButton.Location = New Point(Width - 176, 8)
-            m_BackButton.Location = New Point(Width - 260, 8)
-        End Sub
-
-        Public Property NoOfSteps() As Integer
-            Get
-                Return m_NoOfSteps
-            End Get
-            Set(ByVal value As Integer)
-                m_NoOfSteps = value
-                ShowStep()
-            End Set
-        End Property
-
-        Public Property CurrentStep() As Integer
-            Get
-                Return m_CurrentStep
-            End Get
-            Set(ByVal value As Integer)
-                m_CurrentStep = value
-                ShowStep()
-            End Set
-        End Property
+        Public Property NoOfSteps() As Integer = 1
+        Public Property CurrentStep() As Integer = 1
 
         Public Property NextButtonEnabled() As Boolean
             Get
-                Return m_NextButton.Enabled
+                Return m_ButtonNext.Enabled
             End Get
             Set(ByVal value As Boolean)
-                m_NextButton.Enabled = value
+                m_ButtonNext.Enabled = value
             End Set
         End Property
 
         Public Property BackButtonEnabled() As Boolean
             Get
-                Return m_BackButton.Enabled
+                Return m_ButtonBack.Enabled
             End Get
             Set(ByVal value As Boolean)
-                m_BackButton.Enabled = value
+                m_ButtonBack.Enabled = value
             End Set
         End Property
 
         Public Property CancelButtonEnabled() As Boolean
             Get
-                Return m_CancelButton.Enabled
+                Return m_ButtonCancel.Enabled
             End Get
             Set(ByVal value As Boolean)
-                m_CancelButton.Enabled = value
+                m_ButtonCancel.Enabled = value
             End Set
         End Property
 
-        Private Sub ShowStep()
-            m_StepLabel.Text = m_CurrentStep & " / " & m_NoOfSteps
-            m_NextButton.Text = If(m_CurrentStep >= m_NoOfSteps, "Finish", "Next >")
+        Private Sub m_ButtonNext_Click(ByVal sender As Object, ByVal e As EventArgs) Handles m_ButtonNext.Click
+            If CurrentStep >= NoOfSteps Then
+                RaiseEvent FinishPressed(Me, EventArgs.Empty)
+                Return
+            End If
+            Dim l_Arg As New WizardProgressBarEventArg(CurrentStep, CurrentStep + 1, StateChangeTrigger.MoveNextButtonPresed)
+            RaiseEvent CanMoveNext(Me, l_Arg)
+            If l_Arg.CanMove Then
+                CurrentStep += 1
+                RaiseEvent StateChanged(CurrentStep, StateChangeTrigger.MoveNextButtonPresed)
+            End If
+        End Sub
+
+        Private Sub m_ButtonBack_Click(ByVal sender As Object, ByVal e As EventArgs) Handles m_ButtonBack.Click
+            If CurrentStep > 1 Then
+                CurrentStep -= 1
+                RaiseEvent StateChanged(CurrentStep, StateChangeTrigger.MoveBackButtonPresed)
+            End If
+        End Sub
+
+        Private Sub m_ButtonCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles m_ButtonCancel.Click
+            RaiseEvent CancelPressed(Me, EventArgs.Empty)
         End Sub
 
     End Class
