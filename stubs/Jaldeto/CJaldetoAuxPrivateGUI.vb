@@ -21,7 +21,8 @@ Namespace Global.JALDETO.GUI
         Implements IExternGUIControl
 
         Private m_FunctionArguments As CFunctionArgumentList
-        Private m_AppEnvironment As IAppEnvironment
+        ''' <summary>The host environment (also read by subclasses as a field).</summary>
+        Protected m_AppEnvironment As IAppEnvironment
         Private ReadOnly m_Translator As CJaldetoPrivateGUITranslator
 
         ''' <summary>Raised after the host has pushed new values (UpdateDataToExternalControl).</summary>
