@@ -142,7 +142,7 @@ Partial Public Class CTrendCurve
 
     End Sub
 
-    Public Sub AddValues(ByVal a_TimeStamp As Date, ByVal a_Values As Double())
+    Public Sub AddValues(ByVal a_TimeStamp As Date, ByVal ParamArray a_Values As Double())
 
         ' Add a new set of values. 
 

@@ -2,7 +2,6 @@
 ' Left out of the build until CBlockTransfer.vb and CBlockTransferWrite.vb are in the library build
 ' (they need CTransactionManager, in MIDETRA_PrFunc_ha45B900.vb): then delete the #If and #End If.
 ' They passed against the real classes in a separate build.
-#If BLOCK_TRANSFER_IN_BUILD Then
 Imports System.Threading
 Imports DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900
 
@@ -136,4 +135,3 @@ Public Class BlockTransferClassTests
     End Sub
 
 End Class
-#End If
