@@ -27,6 +27,9 @@ Public Class Host
     Public Sub New(Optional ByVal a_Online As Boolean = True, Optional ByVal a_DataPath As String = Nothing)
         Data = HostData.Load(If(a_DataPath, Path.Combine(AppFolder, "HostData.txt")))
         Environment = New HostEnvironment(Data)
+        ' The parameter controls on the screens show and edit the host's parameters by ID.
+        IKS.DTM.GUI.ParameterControl.ParameterControl.ParameterSource =
+            Function(a_ID As String) If(Data.Parameters.ContainsKey(a_ID), Parameter(a_ID), Nothing)
         If a_Online Then
             Dim l_Values As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
             For Each l_Par As HostData.Parameter In Data.Parameters.Values
