@@ -1,0 +1,162 @@
+' ImportExport (CImportExport) from the host stand-in, and the recording file format it reads and
+' writes (COW7400RecordingFile with its header and blocks). The wizard runs without private dialogs:
+' its file is the fixed Obsatix.cfg in the user's Personal folder, which ./run-tests points at a
+' temp folder (HOME). Every other file lies in a temp folder of the test.
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900
+
+Public Class ImportExportTests
+
+#Region "Helpers"
+
+    ''' <summary>The fixed file of the wizard without private dialogs; only in a temp folder.</summary>
+    Private Shared Function FixedFile() As String
+        Dim l_Folder As String = Path.GetFullPath(Environment.GetFolderPath(Environment.SpecialFolder.Personal))
+        Assert.True(l_Folder.StartsWith(Path.GetFullPath(Path.GetTempPath())), "HOME must be a temp folder (./run-tests sets it): " & l_Folder)
+        Return Path.Combine(l_Folder, "Obsatix.cfg")
+    End Function
+
+    Private Shared Function NewTempFolder() As String
+        Dim l_Folder As String = Path.Combine(Path.GetTempPath(), "ie-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(l_Folder)
+        Return l_Folder
+    End Function
+
+    ''' <summary>A host without private dialogs whose device answers on this thread.</summary>
+    Private Shared Function NewWizardHost(ByVal a_Online As Boolean) As Host
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Dim l_Host As Host = NewHost(a_Online)
+        l_Host.Environment.DialogsEnabled = False
+        If a_Online Then
+            l_Host.Device.ResponseDelay = 1
+        End If
+        Return l_Host
+    End Function
+
+    ''' <summary>A control of the wizard by its (Friend WithEvents) name.</summary>
+    Private Shared Function Part(Of T)(ByVal a_Control As CImportExport, ByVal a_Name As String) As T
+        Return CType(GetType(CImportExport).GetProperty(a_Name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(a_Control, Nothing), T)
+    End Function
+
+    ''' <summary>Presses Next (Finish on the last step) on the wizard bar.</summary>
+    Private Shared Sub PressNext(ByVal a_Control As CImportExport)
+        Dim l_Button As Button = a_Control.ProgressBar.Controls.OfType(Of Button)().Single(Function(b) b.Text.StartsWith("Next") OrElse b.Text = "Finish")
+        Assert.True(l_Button.Enabled, "Next is disabled")
+        l_Button.PerformClick()
+    End Sub
+
+    Private Shared Function Behaviour(ByVal a_Host As Host) As DeviceBlockTransfer
+        Return a_Host.Device.Behaviours.OfType(Of DeviceBlockTransfer)().Single()
+    End Function
+
+    ''' <summary>Runs an export through the wizard into the fixed file.</summary>
+    Private Shared Sub Export(ByVal a_Host As Host, ByVal a_FileComment As String, ByVal a_Comment As String)
+        Dim l_Control As CImportExport = CType(a_Host.Start("ImportExport"), CImportExport)
+        Using l_Form As Form = a_Host.CreateForm(l_Control, "ImportExport")
+            l_Form.Show()
+            Part(Of RadioButton)(l_Control, "rgb_Export").Checked = True
+            PressNext(l_Control)
+            If a_Host.Device IsNot Nothing Then
+                ' Online the table and the empty spectrum are read from the device first.
+                Assert.True(WaitFor(Function() Part(Of Label)(l_Control, "lbl_MethodFinishedExport").Visible, 10000), "the device read did not end")
+                PressNext(l_Control)
+            End If
+            Assert.Equal(3, l_Control.CurrentStep)
+            Part(Of TextBox)(l_Control, "tbx_FileCommentExport").Text = a_FileComment
+            Part(Of TextBox)(l_Control, "tbx_EnterCommentExport").Text = a_Comment
+            PressNext(l_Control)
+            Assert.Equal(1, l_Control.CurrentStep)
+            l_Form.Close()
+        End Using
+    End Sub
+
+    ''' <summary>Starts an import of the fixed file through the wizard and moves to its block choice (step 2).</summary>
+    Private Shared Function StartImport(ByVal a_Host As Host, ByRef a_Form As Form) As CImportExport
+        Dim l_Control As CImportExport = CType(a_Host.Start("ImportExport"), CImportExport)
+        a_Form = a_Host.CreateForm(l_Control, "ImportExport")
+        a_Form.Show()
+        Part(Of RadioButton)(l_Control, "rgb_Import").Checked = True
+        PressNext(l_Control)
+        Return l_Control
+    End Function
+
+    ''' <summary>A recording file with one block of each kind the wizard writes.</summary>
+    Private Shared Function NewRecordingFile(ByVal a_Tag As String, ByVal a_Time As DateTime) As COW7400RecordingFile
+        Dim l_File As New COW7400RecordingFile(CType(Nothing, IAppEnvironment))
+        l_File.HeaderBlock.Identification = "RAD 80G DAT2.00"
+        l_File.HeaderBlock.Comment = "header comment"
+        l_File.HeaderBlock.Description = "bench device"
+        l_File.HeaderBlock.SerialNumber = "SN-1"
+        l_File.HeaderBlock.DeviceType = 3
+        Dim l_Config As New CRecordingFileConfigData()
+        l_Config.TimeStamp = a_Time
+        l_Config.TAG = a_Tag
+        l_Config.TankHeight = 17.5F
+        l_Config.LengthUnitClassUnitCode = 17708
+        l_File.AddConfigBlock(l_Config)
+        Dim l_Table As New CRecordingFileLinTable(5, 2, New Single() {1.0F, 9.5F}, New Single() {2.0F, 70.0F})
+        l_Table.TimeStamp = a_Time
+        l_File.AddConvTable(l_Table)
+        Dim l_Record As New List(Of Byte)({0, 0, 0, 1, 4, 0, 0, 1, 0, 0, 0, 0, 0, 0, 0, 0, &H41, &HA0, 0, 0, 0, 1, 0, 0})
+        l_Record.AddRange({0, 0, &H30, &H39, 0, 200})
+        l_File.AddEmptySpecDataBlock(New CRecordingFileEmptySpectrumData(l_Record.ToArray(), True))
+        l_File.AddCommentBlock(New CRecordingFileCommentData("block comment"))
+        Return l_File
+    End Function
+
+    Private Shared Sub Append(ByVal a_Path As String, ByVal a_Bytes As Byte())
+        Using l_Stream As New FileStream(a_Path, FileMode.Append)
+            l_Stream.Write(a_Bytes, 0, a_Bytes.Length)
+        End Using
+    End Sub
+
+#End Region
+
+#Region "The job"
+
+    <Fact>
+    Public Sub ImportExport_Online_ExportsConfigurationTableAndSpectrum_AndTheImportWritesThemBack()
+        File.Delete(FixedFile())
+        Dim l_Host As Host = NewWizardHost(True)
+        l_Host.Parameter("1710").Value = "LT_4711"
+        l_Host.Parameter("1711").Value = "14.5"
+        l_Host.Device.Item("IE_ConvPair2_ConversionValue") = "95"
+        l_Host.Device.Item(DeviceBlockTransfer.ITEM_DISTANCE) = "4"
+        Behaviour(l_Host).RecordEmptySpectrum(0, 20)
+        Export(l_Host, "round trip", "written online")
+
+        Dim l_File As New COW7400RecordingFile(FixedFile(), l_Host.Environment)
+        Assert.Equal("round trip", l_File.HeaderBlock.Comment.Trim())
+        Assert.Equal(14.5F, l_File.GetConfigBlock(0).TankHeight)
+        Assert.Equal(New Single() {0.5F, 10.0F}, l_File.GetConversionBlock(0).MeasuredDistance)
+        Assert.Equal(New Single() {0.0F, 95.0F}, l_File.GetConversionBlock(0).LinearizedDistance)
+        Assert.True(l_File.GetEmptySpectrumBlock(0).IsValidBlock())
+
+        ' A second device with another spectrum and an empty table takes them back from the file.
+        Dim l_Target As Host = NewWizardHost(True)
+        l_Target.Device.Item(DeviceBlockTransfer.ITEM_DISTANCE) = "8"
+        Behaviour(l_Target).RecordEmptySpectrum(0, 20)
+        Dim l_Form As Form = Nothing
+        Dim l_Control As CImportExport = StartImport(l_Target, l_Form)
+        Using l_Form
+            Assert.True(Part(Of CheckBox)(l_Control, "cbx_ConfigurationDataImport").Checked)
+            Assert.True(Part(Of CheckBox)(l_Control, "cbx_Conversion_Table").Checked)
+            Assert.True(Part(Of CheckBox)(l_Control, "cbx_Empty_Spectrum").Checked)
+            PressNext(l_Control)
+            Assert.True(WaitFor(Function() Part(Of Label)(l_Control, "lbl_MethodFinishedImport").Visible, 10000), "the device write did not end")
+            l_Form.Close()
+        End Using
+        Assert.Equal("LT_4711", l_Target.Parameter("1710").Value.Trim())
+        Assert.Equal(14.5, l_Target.Parameter("1711").DoubleValue)
+        Dim l_Log As String = String.Join(",", l_Target.Device.WriteLog)
+        Assert.Contains("IE_ConvTableType=5,", l_Log)
+        Assert.Contains("IE_ConvEntryIndex=1,IE_ConvEntrySensorUnit=17709,IE_ConvEntrySensorValue=10,IE_ConvEntryConversionUnit=17451,IE_ConvEntryConversionValue=95", l_Log)
+        Dim l_Lines As UInteger() = Behaviour(l_Target).EmptySpectrum()
+        Assert.Equal(200, Array.IndexOf(l_Lines, l_Lines.Max()))
+    End Sub
+
+#End Region
+
+End Class
