@@ -157,6 +157,165 @@ Public Class ImportExportTests
         Assert.Equal(200, Array.IndexOf(l_Lines, l_Lines.Max()))
     End Sub
 
+    <Fact>
+    Public Sub ImportExport_Offline_ExportsTheConfiguration_AndTheImportCopiesItConvertingTheUnits()
+        File.Delete(FixedFile())
+        Dim l_Host As Host = NewWizardHost(False)
+        l_Host.Parameter("1862").Value = "17708"
+        l_Host.Parameter("1711").Value = "40"
+        l_Host.Parameter("1658").Value = "2"
+        Export(l_Host, "offline export", "no device")
+
+        Dim l_Target As Host = NewWizardHost(False)
+        Dim l_Form As Form = Nothing
+        Dim l_Control As CImportExport = StartImport(l_Target, l_Form)
+        Using l_Form
+            ' Table and spectrum are online only.
+            Assert.True(Part(Of CheckBox)(l_Control, "cbx_ConfigurationDataImport").Checked)
+            Assert.False(Part(Of CheckBox)(l_Control, "cbx_Conversion_Table").Enabled)
+            Assert.False(Part(Of CheckBox)(l_Control, "cbx_Empty_Spectrum").Enabled)
+            PressNext(l_Control)
+            Assert.Equal("offline export", Part(Of TextBox)(l_Control, "tbx_FileCommentImport").Text.Trim())
+            Assert.Equal("no device", Part(Of TextBox)(l_Control, "tbx_CommentBlockImport").Text)
+            PressNext(l_Control)
+            Assert.Equal(1, l_Control.CurrentStep)
+            l_Form.Close()
+        End Using
+        Assert.Equal(17708, l_Target.Parameter("1862").IntValue)
+        Assert.Equal(40.0, l_Target.Parameter("1711").DoubleValue)
+        Assert.Equal(2.0, l_Target.Parameter("1658").DoubleValue)
+        ' The length group goes from m to ft, the velocity unit follows the length unit (ft/min).
+        Assert.Equal(7 / 0.3048, l_Target.Parameter("8070").DoubleValue, 4)
+        Assert.Equal(17268, l_Target.Parameter("8061").IntValue)
+        Assert.Null(l_Target.Device)
+    End Sub
+
+    <Fact>
+    Public Sub ImportExport_AFileThatIsNoRecordingFileIsRefusedWithItsMessage_AndTheWizardGoesBackToStep1()
+        File.WriteAllText(FixedFile(), "This is a text file, renamed to .cfg; it holds no recording data at all." & New String("x"c, 200))
+        Dim l_Host As Host = NewWizardHost(False)
+        Dim l_Form As Form = Nothing
+        Dim l_Control As CImportExport = StartImport(l_Host, l_Form)
+        Using l_Form
+            Assert.Equal(1, l_Control.CurrentStep)
+            Assert.Equal("Error: Wrong File Identification: This is a text f", l_Host.Environment.Messages.Last())
+
+            ' A recording file with a block of an unknown kind.
+            NewRecordingFile("T", DateTime.Now).Save(FixedFile())
+            Append(FixedFile(), New Byte() {&H77, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0})
+            PressNext(l_Control)
+            Assert.Equal(1, l_Control.CurrentStep)
+            Assert.Equal("Error: Corrupt configuration file!", l_Host.Environment.Messages.Last())
+            Assert.False(Part(Of Panel)(l_Control, "pnl_Step2_Import").Visible)
+            l_Form.Close()
+        End Using
+    End Sub
+
+#End Region
+
+#Region "The recording file"
+
+    <Fact>
+    Public Sub RecordingFile_SaveAndLoad_KeepTheHeaderAndEveryBlock()
+        Dim l_Folder As String = NewTempFolder()
+        Try
+            Dim l_Time As New DateTime(2026, 3, 1, 10, 20, 30)
+            Dim l_Path As String = Path.Combine(l_Folder, "a.cfg")
+            Dim l_Written As COW7400RecordingFile = NewRecordingFile("TAG_1", l_Time)
+            Dim l_Record As Byte() = l_Written.GetEmptySpectrumBlock(0).GetByteArrayToWriteToDevice()
+            l_Written.Save(l_Path)
+
+            ' The 186-byte header (identification space filled, device type at 112, the counts from
+            ' 113: config, table, spectrum, analysis, comment, extended), then the blocks.
+            Dim l_Bytes As Byte() = File.ReadAllBytes(l_Path)
+            Assert.Equal("RAD 80G DAT2.00 ", Text.Encoding.ASCII.GetString(l_Bytes, 0, 16))
+            Assert.Equal(3, l_Bytes(112))
+            Assert.Equal(New Byte() {1, 0, 1, 0, 1, 0, 0, 0, 1, 0, 0, 0}, l_Bytes.Skip(113).Take(12).ToArray())
+            Assert.Equal(186 + l_Written.ConfigurationBlocks(0).BlockSize + l_Written.ConvTables(0).BlockSize +
+                         l_Written.EmptySpectrumDataBlocks(0).BlockSize + l_Written.CommentBlocks(0).BlockSize, l_Bytes.Length)
+
+            Dim l_Read As New COW7400RecordingFile(l_Path, CType(Nothing, IAppEnvironment))
+            Assert.Equal("header comment", l_Read.HeaderBlock.Comment.Trim())
+            Assert.Equal("bench device", l_Read.HeaderBlock.Description.Trim())
+            Assert.Equal(3, l_Read.HeaderBlock.DeviceType)
+            Assert.Equal("TAG_1", l_Read.GetConfigBlock(0).TAG.Trim())
+            Assert.Equal(17.5F, l_Read.GetConfigBlock(0).TankHeight)
+            Assert.Equal(17708, CInt(l_Read.GetConfigBlock(0).LengthUnitClassUnitCode))
+            Assert.Equal(l_Time, l_Read.GetConfigBlock(0).TimeStamp)
+            Assert.Equal(5, l_Read.GetConversionBlock(0).ConvTableType)
+            Assert.Equal(New Single() {9.5F, 70.0F}, {l_Read.GetConversionBlock(0).MeasuredDistance(1), l_Read.GetConversionBlock(0).LinearizedDistance(1)})
+            ' The spectrum comes back in the form the device takes (port 134).
+            Assert.Equal(l_Record, l_Read.GetEmptySpectrumBlock(0).GetByteArrayToWriteToDevice())
+            Assert.Equal("block comment", l_Read.CommentBlocks(0).CommentValue)
+        Finally
+            Directory.Delete(l_Folder, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RecordingFile_Load_RefusesAWrongIdentificationAnUnknownBlockAndCountsThatDiffer()
+        Dim l_Folder As String = NewTempFolder()
+        Try
+            Dim l_Path As String = Path.Combine(l_Folder, "a.cfg")
+            Dim l_Good As Byte()
+            NewRecordingFile("T", DateTime.Now).Save(l_Path)
+            l_Good = File.ReadAllBytes(l_Path)
+
+            Dim l_Bytes As Byte() = CType(l_Good.Clone(), Byte())
+            l_Bytes(4) = AscW("9"c)
+            File.WriteAllBytes(l_Path, l_Bytes)
+            Assert.Contains("Wrong File Identification", Assert.Throws(Of ArgumentException)(Function() New COW7400RecordingFile(l_Path, Nothing)).Message)
+
+            File.WriteAllBytes(l_Path, l_Good)
+            Append(l_Path, New Byte() {&H40, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0})
+            Assert.Equal("Corrupt configuration file!", Assert.Throws(Of CExceptionInvalidRecordingFile)(Function() New COW7400RecordingFile(l_Path, Nothing)).Message)
+
+            ' Two comment blocks in the header, one in the file.
+            l_Bytes = CType(l_Good.Clone(), Byte())
+            l_Bytes(121) = 2
+            File.WriteAllBytes(l_Path, l_Bytes)
+            Assert.Throws(Of CExceptionInvalidRecordingFile)(Function() New COW7400RecordingFile(l_Path, Nothing))
+        Finally
+            Directory.Delete(l_Folder, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ImportOfADatFile_FollowsItsLinksInsideItsFolderOnce_AndMergesTheBlocksByDate()
+        Dim l_Root As String = NewTempFolder()
+        Try
+            Dim l_Folder As String = Path.Combine(l_Root, "dat")
+            Directory.CreateDirectory(l_Folder)
+            Dim l_Main As String = Path.Combine(l_Folder, "main.dat")
+            NewRecordingFile("MAIN", New DateTime(2026, 3, 2)).Save(l_Main)
+            For Each l_Link As String In {"b.dat", "../outside.dat", "main.dat"}
+                Append(l_Main, New CRecordingFileLinkData(l_Link, "consecutive").GetBlockData())
+            Next
+            Dim l_Linked As COW7400RecordingFile = NewRecordingFile("B", New DateTime(2026, 3, 1))
+            l_Linked.HeaderBlock.Comment = "linked file"
+            l_Linked.Save(Path.Combine(l_Folder, "b.dat"))
+            Append(Path.Combine(l_Folder, "b.dat"), New CRecordingFileLinkData("main.dat", "consecutive").GetBlockData())
+            NewRecordingFile("OUTSIDE", New DateTime(2026, 2, 1)).Save(Path.Combine(l_Root, "outside.dat"))
+
+            ' The wizard's loader as the open dialog's .dat filter leaves it.
+            Dim l_Control As CImportExport = CType(NewHost(False).Start("ImportExport"), CImportExport)
+            Dim l_Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
+            Dim l_TypeField As FieldInfo = GetType(CImportExport).GetField("m_ImportFileType", l_Flags)
+            l_TypeField.SetValue(l_Control, [Enum].ToObject(l_TypeField.FieldType, 2))
+            GetType(CImportExport).GetField("m_FileName", l_Flags).SetValue(l_Control, l_Main)
+            Assert.True(CBool(GetType(CImportExport).GetMethod("LoadConfigData", l_Flags).Invoke(l_Control, Nothing)))
+            Dim l_Merged As COW7400RecordingFile = CType(GetType(CImportExport).GetField("m_ConfigDataProp", l_Flags).GetValue(l_Control), COW7400RecordingFile)
+            l_Control.Dispose()
+
+            Assert.Equal({"B", "MAIN"}, l_Merged.ConfigurationBlocks.Select(Function(b) b.TAG.Trim()).ToArray())
+            Assert.Equal(2, l_Merged.ConvTables.Length)
+            Assert.Equal(2, l_Merged.EmptySpectrumDataBlocks.Length)
+            Assert.Equal("linked file", l_Merged.HeaderBlock.Comment.Trim())
+        Finally
+            Directory.Delete(l_Root, True)
+        End Try
+    End Sub
+
 #End Region
 
 End Class
