@@ -72,6 +72,9 @@ Partial Friend Class CSimulationBaseGUIConversionTable
         lbl_Headline.BackColor = CStyleGuideColors.COLOR_BACK_ORIENTATION
 
         pnl_ControlArea.BackColor = ManufacturerInfo.IdentificationAreaBackColor
+
+        ' The communication base raises no update after a successful read, so the headline is set here.
+        lbl_Headline.Text = FunctionArguments(PARAM_HEADLINE_TEXT).Value
     End Sub
 
 #End Region

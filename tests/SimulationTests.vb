@@ -57,8 +57,10 @@ Public Class SimulationTests
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
-            Form.Close()
-            Form.Dispose()
+            If Not Form.IsDisposed Then
+                Form.Close()
+                Form.Dispose()
+            End If
         End Sub
 
     End Class
@@ -84,12 +86,199 @@ Public Class SimulationTests
             Assert.Equal("100", l_Screen.Find(Of TextBox)("tbx_UpperTransducerLimit").Text)
             Assert.Equal("%", l_Screen.Find(Of Label)("lbl_Unit1").Text)
             l_Screen.Enter("42,5")
+            l_Screen.Host.Environment.Answers.Enqueue(DialogResult.No)
+            l_Screen.ClickStartStop()
             Assert.Empty(Written(l_Screen.Host, "SimCommand"))
             l_Screen.ClickStartStop()
             Assert.True(WaitFor(Function() IsSimulated(l_Screen.Host, 4)))
             Assert.Equal("42.5", l_Screen.Host.Device.Item("SimVariableValue_4"))
             Assert.True(WaitFor(Function() l_Screen.Find(Of Label)("lbl_SimStatus").Text = "Simulation active"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub VolumeFlowSimulation_StopEndsTheRunningSimulation()
+        Using l_Screen As New Screen("VolumeFlowSimulation", Sub(h) h.Device.Item("SimVariableStatus_6") = "128")
+            l_Screen.WaitReady()
+            Assert.Equal("Simulation active", l_Screen.Find(Of Label)("lbl_SimStatus").Text)
+            Assert.Equal("200", l_Screen.Find(Of TextBox)("tbx_UpperTransducerLimit").Text)
+            Assert.Equal("m³/h", l_Screen.Find(Of Label)("lbl_Unit1").Text)
+            ' The slider sends its value when it is let go: position 25 of 0..200.
+            Dim l_Slider As TrackBar = l_Screen.Find(Of TrackBar)("tbr_SimulationValue")
+            l_Slider.Value = 25
+            CallProtected(l_Slider, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+            Assert.True(WaitFor(Function() l_Screen.Host.Device.Item("SimVariableValue_6") = "50" AndAlso l_Screen.Control.Enabled))
+            l_Screen.ClickStartStop()
+            Assert.True(WaitFor(Function() Not IsSimulated(l_Screen.Host, 6)))
+            Assert.Equal({"1", "0"}, Written(l_Screen.Host, "SimCommand"))
+            Assert.True(WaitFor(Function() l_Screen.Find(Of Label)("lbl_SimStatus").Text = "Simulation inactive"))
+            Assert.False(l_Screen.Host.Device.IsConnected)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SensorValueSimulation_TypedValueMovesTheInvertedSliderAndStarts()
+        Using l_Screen As New Screen("SensorValueSimulation")
+            l_Screen.WaitReady()
+            l_Screen.Enter("3")
+            Assert.Equal(75, l_Screen.Find(Of TrackBar)("tbr_SimulationValue").Value)
+            l_Screen.ClickStartStop()
+            Assert.True(WaitFor(Function() IsSimulated(l_Screen.Host, 5)))
+            Assert.Equal("3", l_Screen.Host.Device.Item("SimVariableValue_5"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DistanceSimulation_SetWhileRunningSendsTheNewValue()
+        Using l_Screen As New Screen("DistanceSimulation")
+            l_Screen.WaitReady()
+            l_Screen.ClickStartStop()
+            Assert.True(WaitFor(Function() IsSimulated(l_Screen.Host, 1) AndAlso l_Screen.Control.Enabled))
+            l_Screen.SetValue("3")
+            Assert.True(WaitFor(Function() l_Screen.Host.Device.Item("SimVariableValue_1") = "3"))
+            Assert.Equal(2, Written(l_Screen.Host, "SimCommand").Count(Function(c) c = "1"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LevelSimulation_TextThatDoesNotParseRevertsAndSendsNothing()
+        Using l_Screen As New Screen("LevelSimulation")
+            l_Screen.WaitReady()
+            l_Screen.Enter("2,5")
+            l_Screen.ClickStartStop()
+            Assert.True(WaitFor(Function() IsSimulated(l_Screen.Host, 0) AndAlso l_Screen.Control.Enabled))
+            l_Screen.Enter("2,5,1")
+            Assert.Equal("2,5", l_Screen.ValueText)
+            WaitFor(Function() False, 200)
+            Assert.Equal({"2.5"}, Written(l_Screen.Host, "SimValue"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub VolumeMassLengthSimulation_LimitsComeFromTheTablesLastPair()
+        Using l_Screen As New Screen("VolumeMassLengthSimulation")
+            l_Screen.WaitReady()
+            Assert.Equal("Volume simulation", l_Screen.Find(Of Label)("lbl_Headline").Text)
+            Assert.Equal("0", l_Screen.Find(Of TextBox)("tbx_LowerTransducerLimit").Text)
+            Assert.Equal("50", l_Screen.Find(Of TextBox)("tbx_UpperTransducerLimit").Text)
+            Assert.Equal("m³", l_Screen.Find(Of Label)("lbl_Unit1").Text)
+            l_Screen.Enter("25")
+            l_Screen.ClickStartStop()
+            Assert.True(WaitFor(Function() IsSimulated(l_Screen.Host, 2)))
+            Assert.Equal("25", l_Screen.Host.Device.Item("SimVariableValue_2"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UllageVolumeMassLengthSimulation_TypedValueMovesTheInvertedSliderAndStarts()
+        Using l_Screen As New Screen("UllageVolumeMassLengthSimulation")
+            l_Screen.WaitReady()
+            l_Screen.Enter("10")
+            Assert.Equal(80, l_Screen.Find(Of TrackBar)("tbr_SimulationValue").Value)
+            l_Screen.ClickStartStop()
+            Assert.True(WaitFor(Function() IsSimulated(l_Screen.Host, 3)))
+            Assert.Equal("10", l_Screen.Host.Device.Item("SimVariableValue_3"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SimulationOverview_StopEndsEveryActiveSimulation()
+        Using l_Screen As New Screen("SimulationOverview", Sub(h)
+                                                                h.Device.Item("SimVariableStatus_0") = "128"
+                                                                h.Device.Item("SimVariableStatus_4") = "128"
+                                                            End Sub)
+            Dim l_Stop As Button = l_Screen.Find(Of Button)("ButtonStop")
+            Dim l_States As Label() = l_Screen.Control.Controls.OfType(Of Label)().Where(Function(l) l.BorderStyle = BorderStyle.FixedSingle).ToArray()
+            Assert.True(WaitFor(Function() l_Stop.Enabled))
+            Assert.Equal({"Simulation active", "Simulation inactive", "Simulation inactive", "Simulation inactive", "Simulation active", "Simulation inactive", "Simulation inactive"}, l_States.Select(Function(l) l.Text))
+            l_Stop.PerformClick()
+            Assert.False(l_Stop.Enabled)
+            Assert.True(WaitFor(Function() l_Stop.Enabled))
+            Assert.True(l_States.All(Function(l) l.Text = "Simulation inactive"))
+            Assert.False(IsSimulated(l_Screen.Host, 0) OrElse IsSimulated(l_Screen.Host, 4))
+            Assert.Equal({"4", "0"}, l_Screen.Host.Device.WriteLog.Where(Function(l) l.StartsWith("SimDeviceVariable=")).Select(Function(l) l.Substring(18)).Distinct())
+            Assert.False(l_Screen.Host.Device.IsConnected)
+        End Using
+    End Sub
+
+    ''' <summary>Distance and Level add the virtual offset to both limits; a value outside reverts.</summary>
+    <Fact>
+    Public Sub SimulatedValueLimits_DistanceAndLevelAddTheVirtualOffset()
+        For Each l_Job As String In {"DistanceSimulation", "LevelSimulation"}
+            Using l_Screen As New Screen(l_Job, Sub(h) h.Device.Item("ReferenceOffset") = "0.5")
+                l_Screen.WaitReady()
+                Assert.Equal("0.5", l_Screen.Find(Of TextBox)("tbx_LowerTransducerLimit").Text)
+                Assert.Equal("12.5", l_Screen.Find(Of TextBox)("tbx_UpperTransducerLimit").Text)
+                l_Screen.Enter("12.5")
+                Assert.Equal("12.5", l_Screen.ValueText)
+                ' The tank picture shows the value without the offset, and the offset beside it.
+                Assert.Equal("12.000 m", l_Screen.Find(Of Label)("LabelResult").Text)
+                l_Screen.Enter("12.6")
+                Assert.Equal("12.5", l_Screen.ValueText)
+                l_Screen.Enter("0.4")
+                Assert.Equal("12.5", l_Screen.ValueText)
+                l_Screen.Enter("0.5")
+                Assert.Equal("0.5", l_Screen.ValueText)
+            End Using
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Without the offset the device's limits hold as read, the offset on the device notwithstanding;
+    ''' a value outside them is not sent while the simulation runs.
+    ''' </summary>
+    <Fact>
+    Public Sub SimulatedValueLimits_WithoutOffsetTheDeviceLimitsHold()
+        Using l_Screen As New Screen("ReflectionSimulation", Sub(h) h.Device.Item("ReferenceOffset") = "0.5")
+            l_Screen.WaitReady()
+            Assert.Equal("0", l_Screen.Find(Of TextBox)("tbx_LowerTransducerLimit").Text)
+            l_Screen.Enter("100")
+            l_Screen.ClickStartStop()
+            Assert.True(WaitFor(Function() IsSimulated(l_Screen.Host, 4) AndAlso l_Screen.Control.Enabled))
+            l_Screen.SetValue("150")
+            Assert.Equal("100", l_Screen.ValueText)
+            l_Screen.SetValue("-0.1")
+            Assert.Equal("100", l_Screen.ValueText)
+            WaitFor(Function() False, 200)
+            Assert.Equal({"100"}, Written(l_Screen.Host, "SimValue"))
+        End Using
+        Using l_Screen As New Screen("SensorValueSimulation", Sub(h) h.Device.Item("ReferenceOffset") = "0.5")
+            l_Screen.WaitReady()
+            Assert.Equal("0", l_Screen.Find(Of TextBox)("tbx_LowerTransducerLimit").Text)
+            Assert.Equal("12", l_Screen.Find(Of TextBox)("tbx_UpperTransducerLimit").Text)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The converted value's limits need a valid table of the screen's conversion type with two
+    ''' pairs at least; else the screen stays disabled without a message.
+    ''' </summary>
+    <Fact>
+    Public Sub SimulatedValueLimits_ConversionTableOfAnotherTypeLeavesTheScreenDisabled()
+        For Each l_Device As String In {"SimSelectConversion=6", "SimConversionValid=0", "SimConversionPairs=1"}
+            Using l_Screen As New Screen("VolumeMassLengthSimulation", Sub(h) h.Device.Item(l_Device.Split("="c)(0)) = l_Device.Split("="c)(1))
+                WaitFor(Function() False, 300)
+                Assert.False(l_Screen.Control.Enabled)
+                Assert.Empty(l_Screen.Host.Environment.Messages)
+            End Using
+        Next
+    End Sub
+
+    ''' <summary>Closing a running simulation asks first: No keeps the screen, Yes stops the simulation.</summary>
+    <Fact>
+    Public Sub ClosingARunningSimulationAsksAndYesStopsIt()
+        Using l_Screen As New Screen("SensorValueSimulation", Sub(h) h.Device.Item("SimVariableStatus_5") = "128")
+            l_Screen.WaitReady()
             l_Screen.Host.Environment.Answers.Enqueue(DialogResult.No)
+            l_Screen.Form.Close()
+            Assert.True(l_Screen.Form.Visible)
+            Assert.True(IsSimulated(l_Screen.Host, 5))
+            l_Screen.Host.Environment.Answers.Enqueue(DialogResult.Yes)
+            l_Screen.Form.Close()
+            Assert.False(l_Screen.Form.Visible)
+            Assert.True(WaitFor(Function() Not IsSimulated(l_Screen.Host, 5)))
+            Assert.Equal(0, l_Screen.Host.Arguments(0).IntValue)
+            Assert.Equal(2, l_Screen.Host.Environment.Messages.Count)
         End Using
     End Sub
 
