@@ -282,4 +282,42 @@ Public Class SimulationTests
         End Using
     End Sub
 
+    ''' <summary>The device answers an item with an error response.</summary>
+    Private Class FailingItem
+        Implements IDeviceBehaviour
+
+        Public Item As String
+
+        Public Sub AfterWrite(ByVal a_Device As DeviceStandIn, ByVal a_Items() As String, ByVal a_Values() As String) Implements IDeviceBehaviour.AfterWrite
+        End Sub
+
+        Public Function BeforeRead(ByVal a_Device As DeviceStandIn, ByVal a_Item As String) As Byte Implements IDeviceBehaviour.BeforeRead
+            Return If(a_Item = Item, CByte(7), CByte(0))
+        End Function
+
+    End Class
+
+    ''' <summary>
+    ''' A failed read at the start leaves the screen disabled with the start-failed message; a failed
+    ''' simulation write shows the communication message and leaves the screen usable, not active.
+    ''' </summary>
+    <Fact>
+    Public Sub DeviceErrorsAreReportedAndLeaveTheSimulationInactive()
+        Dim l_Failing As New FailingItem With {.Item = "SimProperties"}
+        Using l_Screen As New Screen("LevelSimulation", Sub(h) h.Device.Behaviours.Add(l_Failing))
+            Assert.True(WaitFor(Function() l_Screen.Host.Environment.Messages.Count = 1))
+            Assert.StartsWith("Simulation: start failed: ", l_Screen.Host.Environment.Messages(0))
+            Assert.False(l_Screen.Control.Enabled)
+        End Using
+        l_Failing.Item = "SimCommand"
+        Using l_Screen As New Screen("LevelSimulation", Sub(h) h.Device.Behaviours.Add(l_Failing))
+            l_Screen.WaitReady()
+            l_Screen.ClickStartStop()
+            Assert.True(WaitFor(Function() l_Screen.Host.Environment.Messages.Count = 2))
+            Assert.StartsWith("Simulation: communication error: ", l_Screen.Host.Environment.Messages(1))
+            Assert.True(WaitFor(Function() l_Screen.Control.Enabled))
+            Assert.Equal("Simulation inactive", l_Screen.Find(Of Label)("lbl_SimStatus").Text)
+        End Using
+    End Sub
+
 End Class
