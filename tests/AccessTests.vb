@@ -70,6 +70,8 @@ Public Class AccessTests
         Dim l_Host As Host = NewHost()
         Dim l_Form As Form = Show(l_Host, "UserLevelLoginFunction")
         Dim l_Button As Button = Find(Of Button)(l_Form, "ButtonSetNewUserLevel")
+        ' Slower answers, so that the full upload is seen running.
+        l_Host.Device.ResponseDelay = 150
         Login(l_Host, l_Form, 2, "1A2B")
         ' Yes (the default) starts the full upload: the button waits for its end.
         Assert.False(l_Button.Enabled)
