@@ -43,6 +43,7 @@ Public Class Host
             Device = New DeviceStandIn(l_Values)
             Device.Behaviours.Add(New DeviceBlockTransfer(Device))
             Device.Behaviours.Add(New DeviceSimulation())
+            Device.Behaviours.Add(New DeviceAccess())
             Environment.Device = Device
         End If
     End Sub
