@@ -42,6 +42,7 @@ Public Class Host
             Next
             Device = New DeviceStandIn(l_Values)
             Device.Behaviours.Add(New DeviceBlockTransfer(Device))
+            Device.Behaviours.Add(New DeviceFunctions(Device))
             Environment.Device = Device
         End If
     End Sub
@@ -118,12 +119,39 @@ Public Class Host
         l_Form.Controls.Add(l_Control)
         AddHandler l_Form.Shown, Sub(s, e) a_Control.SetLanguage(Environment.Language)
         AddHandler l_Form.FormClosing, Sub(s, e)
+                                           PrepareToBeClosed(TryCast(a_Control, JALDETO.GUI.CWizardParameterView))
                                            If Not a_Control.Close() Then
                                                e.Cancel = True
                                            End If
                                        End Sub
         Return l_Form
     End Function
+
+    ''' <summary>
+    ''' A wizard page is told that it is about to be closed and may finish its work first: the host
+    ''' waits (the UI running) until the page reports ReadyToBeClosed, at most PrepareTimeout ms.
+    ''' </summary>
+    Private Sub PrepareToBeClosed(ByVal a_Page As JALDETO.GUI.CWizardParameterView)
+        If a_Page Is Nothing Then
+            Return
+        End If
+        Dim l_Ready As Boolean = False
+        Dim l_Handler As EventHandler = Sub(s, e) l_Ready = True
+        AddHandler a_Page.ReadyToBeClosed, l_Handler
+        a_Page.PrepareToBeClosed()
+        Dim l_Watch As Stopwatch = Stopwatch.StartNew()
+        While Not l_Ready AndAlso l_Watch.ElapsedMilliseconds < PrepareTimeout
+            Application.DoEvents()
+            Threading.Thread.Sleep(5)
+        End While
+        RemoveHandler a_Page.ReadyToBeClosed, l_Handler
+        If Not l_Ready Then
+            Console.WriteLine("The page did not report ready to be closed.")
+        End If
+    End Sub
+
+    ''' <summary>How long the host waits for a wizard page to report ready to be closed, in ms.</summary>
+    Public Property PrepareTimeout As Integer = 10000
 
     ''' <summary>One line per argument: index, parameter and value.</summary>
     Public Function DescribeArguments() As String
