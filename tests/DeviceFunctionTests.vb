@@ -307,6 +307,25 @@ Public Class DeviceFunctionTests
     End Sub
 
     <Fact>
+    Public Sub TwoPointCalibration_ClosingWhileTheFunctionRunsAsksFirst()
+        Dim l_Host As Host = NewHost()
+        Dim l_Form As Form = Show(l_Host, "TwoPointCalibrateCurrentOutForService")
+        Dim l_Page As CWizardCtrl = CType(Page(l_Form), CWizardCtrl)
+        Dim l_Next As Button = Member(Of Button)(l_Page.ProgressBar, "m_ButtonNext")
+        l_Next.PerformClick()
+        l_Next.PerformClick()
+        Assert.True(WaitFor(Function() Member(Of Button)(l_Page, "Button1ForPanel3").Enabled))
+        l_Host.Environment.Answers.Enqueue(DialogResult.No)
+        l_Form.Close()
+        Assert.True(l_Form.Visible)
+        Assert.Equal({": The method is still running." & vbCrLf & "Do you really want to close it?"}, l_Host.Environment.Messages)
+        l_Host.Environment.Answers.Enqueue(DialogResult.Yes)
+        l_Form.Close()
+        Assert.False(l_Form.Visible)
+        l_Form.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub TwoPointCalibration_AFailedFirstReadSaysThereIsNoConnection()
         Dim l_Host As Host = NewHost()
         Functions(l_Host).ResponseCode = 16
