@@ -301,7 +301,7 @@ Public Class CWizardParameterViewWithCommunication
       End While
       m_StepsWaitedForFunctionTermination += 1   ' wait exactly max x steps
       If (m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
-        ResetStateMashine()
+        ResetStateMashine() : Exit Sub
       End If
       CreateCommunication_CheckIfFunctionTerminatingRunning()
       Exit Sub
@@ -400,7 +400,7 @@ Public Class CWizardParameterViewWithCommunication
       End While
       m_StepsWaitedForFunctionTermination += 1   ' wait exactly max x steps
       If (m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
-        ResetStateMashine()
+        ResetStateMashine() : Exit Sub
       End If
       AbortCommunication_CheckIfFunctionIsRunning()
       Exit Sub
@@ -488,7 +488,7 @@ Public Class CWizardParameterViewWithCommunication
       End While
       m_StepsWaitedForFunctionTermination += 1   ' wait exactly max x steps
       If (m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
-        ResetStateMashine()
+        ResetStateMashine() : Exit Sub
       End If
       AbortCommunication_CheckFunctionResetState()
       Exit Sub

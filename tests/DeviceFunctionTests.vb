@@ -212,6 +212,22 @@ Public Class DeviceFunctionTests
     End Sub
 
     <Fact>
+    Public Sub FunctionProtocol_AFunctionThatStaysBusyIsGivenUpAfterTheSixthWait()
+        Dim l_Host As Host = NewHost()
+        l_Host.Parameter("6011").IntValue = 0
+        Functions(l_Host).Hangs = True
+        Functions(l_Host).BusyTime = 50
+        Dim l_Form As Form = Show(l_Host, "ResetFunction")
+        Dim l_BusyReads As Integer = 0
+        AddHandler CType(Page(l_Form), CJaldetoAuxPrivateGUIComm).CommTransactionsFinished, Sub() If l_Host.Parameter("6004").IntValue = 3 Then l_BusyReads += 1
+        l_Host.Environment.Answers.Enqueue(DialogResult.Yes)
+        Assert.True(RunReset(l_Form, "Button1PerformReset"))
+        Assert.Equal(6, l_BusyReads)
+        Assert.Equal(0, Member(Of ProgressBar)(Page(l_Form), "m_Progressbar").Value)
+        CloseForm(l_Form)
+    End Sub
+
+    <Fact>
     Public Sub FunctionProtocol_ARunningFunctionIsAbortedOnlyWhenTheUserAgrees()
         Dim l_Host As Host = NewHost()
         l_Host.Parameter("6011").IntValue = 0
@@ -360,6 +376,21 @@ Public Class DeviceFunctionTests
         Assert.True(l_Ready)
         Assert.Equal({"4/1/9/1", "reset"}, Functions(l_Host).History)
         Assert.True(Functions(l_Host).IsIdle(l_Host.Device))
+        l_Form.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub WizardParameterViewWithCommunication_StopsPollingAFunctionThatStaysBusyAfterTheSixthWait()
+        Dim l_Host As Host = NewHost()
+        Functions(l_Host).Hangs = True
+        Functions(l_Host).BusyTime = 50
+        l_Host.PrepareTimeout = 800
+        Dim l_Form As Form = Show(l_Host, "WizardParameterViewWithCommunication")
+        Dim l_Answers As Integer = 0
+        AddHandler CType(Page(l_Form), CJaldetoAuxPrivateGUIComm).CommTransactionsFinished, Sub() l_Answers += 1
+        l_Form.Close()
+        ' The state read, the start write, then six busy reads with a wait after each.
+        Assert.Equal(8, l_Answers)
         l_Form.Dispose()
     End Sub
 

@@ -4,7 +4,8 @@
 ' - Idle is scope 251, channel 250, code 251, step 251 with state 0.
 ' - A write of scope/channel/code/step that is not the idle pattern starts that function (step): it
 '   reads busy (state 3 with the remaining time) for BusyTime milliseconds, then done (state 0, time
-'   0; or state 255 "failed" when Fails is set), keeping its scope/channel/code/step.
+'   0; or state 255 "failed" when Fails is set), keeping its scope/channel/code/step; with Hangs
+'   set it reads busy until it is reset.
 ' - A write of the idle pattern (the reset) ends any function at once and returns the device to idle.
 ' - Values the user writes while a function runs are stored as usual and kept in ValuesWritten.
 ' Values set directly on the device (DeviceStandIn.Item) are answered as they are until the next
@@ -41,6 +42,8 @@ Public Class DeviceFunctions
     Public Property BusyTime As Integer = 300
     ''' <summary>A started function ends failed (state 255) instead of done.</summary>
     Public Property Fails As Boolean
+    ''' <summary>A started function never ends: it reads busy with BusyTime left until it is reset.</summary>
+    Public Property Hangs As Boolean
     ''' <summary>When not 0, every read of a function item is answered with this response code.</summary>
     Public Property ResponseCode As Byte
     ''' <summary>Each function (step) started, "scope/channel/code/step", and "reset" for each reset, in order.</summary>
@@ -94,6 +97,9 @@ Public Class DeviceFunctions
             Return ResponseCode
         End If
         SyncLock m_Lock
+            If m_BusyUntil.HasValue AndAlso Hangs Then
+                m_BusyUntil = Date.UtcNow.AddMilliseconds(BusyTime)
+            End If
             If m_BusyUntil.HasValue Then
                 Dim l_Remaining As Double = (m_BusyUntil.Value - Date.UtcNow).TotalMilliseconds
                 If l_Remaining > 0 Then
