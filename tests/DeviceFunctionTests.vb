@@ -136,14 +136,18 @@ Public Class DeviceFunctionTests
         Assert.Equal("0", l_States.Last())
         Assert.Equal(0, l_Errors)
 
-        ' A read whose six items all answer an error ends in one error event and nothing else.
+        ' A read whose six items all answer an error ends in one error event; the run ends there,
+        ' nothing is written.
         l_States.Clear()
+        Dim l_Written As Integer = l_Host.Device.WriteLog.Count
         Functions(l_Host).ResponseCode = 16
         l_Host.Environment.Answers.Enqueue(DialogResult.Yes)
         Assert.True(RunReset(l_Form, "Button1PerformReset"))
         WaitFor(Function() False, 100)
         Assert.Empty(l_States)
         Assert.Equal(1, l_Errors)
+        Assert.Equal(l_Written, l_Host.Device.WriteLog.Count)
+        Assert.Equal(0, Member(Of ProgressBar)(Page(l_Form), "m_Progressbar").Value)
         CloseForm(l_Form)
     End Sub
 
@@ -244,18 +248,6 @@ Public Class DeviceFunctionTests
         l_Host.Environment.Answers.Enqueue(DialogResult.Yes)
         Assert.True(RunReset(l_Form, "Button1PerformReset"))
         Assert.Equal({"reset", "0/250/3/1", "reset"}, Functions(l_Host).History)
-        CloseForm(l_Form)
-    End Sub
-
-    <Fact>
-    Public Sub FunctionProtocol_AnErrorResponseEndsTheRunWithoutAnyWrite()
-        Dim l_Host As Host = NewHost()
-        Functions(l_Host).ResponseCode = 16
-        Dim l_Form As Form = Show(l_Host, "ResetFunction")
-        l_Host.Environment.Answers.Enqueue(DialogResult.Yes)
-        Assert.True(RunReset(l_Form, "Button1PerformReset"))
-        Assert.Empty(l_Host.Device.WriteLog)
-        Assert.Equal(0, Member(Of ProgressBar)(Page(l_Form), "m_Progressbar").Value)
         CloseForm(l_Form)
     End Sub
 
