@@ -8,8 +8,10 @@ Public Class FunctionArgument
     Private m_Value As String
     Private ReadOnly m_Data As HostData
 
+    ''' <summary>A literal argument: a value with no communication item (empty, not Nothing: the code looks its item up as a key).</summary>
     Public Sub New(ByVal a_Value As String)
         m_Value = a_Value
+        CommunicationItem = ""
     End Sub
 
     Public Sub New(ByVal a_Parameter As HostData.Parameter, ByVal a_Data As HostData)

@@ -6,13 +6,17 @@ Public Module Program
     Private Const USAGE As String =
         "HostStandIn <EntryPoint>[#variant] [--offline] [--action Idle|Offline|TActionRestart] [--no-private-dialogs]" & vbLf &
         "            [--script [Yes,No,...]] [--set ID=value] [--device item=value] [--data file]" & vbLf &
-        "            [--close-after seconds] [--screenshot file.png]"
+        "            [--close-after seconds] [--screenshot file.png]" & vbLf &
+        "HostStandIn --trend [seconds] [--interval ms] [--time-signal] [--file rec.dat] [--screenshots folder] [--close-after seconds]"
 
     <STAThread()>
     Public Function Main(ByVal a_CmdArgs As String()) As Integer
         If a_CmdArgs.Length = 0 Then
             Console.WriteLine(USAGE)
             Return 2
+        End If
+        If a_CmdArgs(0) = "--trend" Then
+            Return TrendHost.Run(a_CmdArgs)
         End If
         Dim l_Job As String = a_CmdArgs(0)
         Dim l_Online As Boolean = Not a_CmdArgs.Contains("--offline")

@@ -1,0 +1,174 @@
+' Device stand-in, process values: stands in for the transmitter's measured values as the trend
+' recorder reads them (the device can't be had here). The distance moves slowly up and down around
+' its start value; everything else follows from it when it is read:
+'   Level = TankHeight - Distance, SensorValue = Distance, LevelLin = Level, DistanceLin = Distance,
+'   Volume = the conversion table (level -> volume) at the level, UllageVolume = the table at the
+'   tank height - Volume, Mass / UllageMass = the volumes (L) times Density (kg/m³),
+'   VolumeFlow = the change of the volume per second, PercentRange = Level / TankHeight,
+'   LoopCurrent = 4 + 16 mA * PercentRange, the temperatures drift slowly, Reflection follows the level.
+' The values move only while Measuring is on (the trend recorder turns it on); otherwise the items
+' keep the values stored in them, as the other jobs set them. The NE107 summary (HART command 48 bytes 0-3, items Cmd48_Byte0..3) has bit i set while the
+' detailed status word i (NE107_DetailedStatus<i>) is not 0. The spectra follow the distance in
+' DeviceBlockTransfer.
+Imports System.Globalization
+
+''' <summary>The device's process values, changing over time, and the NE107 summary bits.</summary>
+Public Class DeviceProcessValues
+    Implements IDeviceBehaviour
+
+#Region "Constants"
+
+    Public Const ITEM_DISTANCE As String = "Distance"
+    Public Const ITEM_LEVEL As String = "Level"
+    Public Const ITEM_SENSOR_VALUE As String = "SensorValue"
+    Public Const ITEM_TANK_HEIGHT As String = "TankHeight"
+    Public Const ITEM_LEVEL_LIN As String = "LevelLin"
+    Public Const ITEM_DISTANCE_LIN As String = "DistanceLin"
+    Public Const ITEM_VOLUME As String = "Volume"
+    Public Const ITEM_MASS As String = "Mass"
+    Public Const ITEM_ULLAGE_VOLUME As String = "UllageVolume"
+    Public Const ITEM_ULLAGE_MASS As String = "UllageMass"
+    Public Const ITEM_VOLUME_FLOW As String = "VolumeFlow"
+    Public Const ITEM_DENSITY As String = "Density"
+    Public Const ITEM_REFLECTION As String = "Reflection"
+    Public Const ITEM_LOOP_CURRENT As String = "LoopCurrent"
+    Public Const ITEM_PERCENT_RANGE As String = "PercentRange"
+    Public Const ITEM_SENSOR_TEMPERATURE As String = "SensorTemperature"
+    Public Const ITEM_CONVERTER_TEMPERATURE As String = "ConverterTemperature"
+    ''' <summary>The conversion table: number of points, then per point i (from 0) its level and its volume.</summary>
+    Public Const ITEM_TABLE_COUNT As String = "LinTable_Count"
+    Public Const ITEM_TABLE_MEASURED As String = "LinTable_Measured"
+    Public Const ITEM_TABLE_LINEARIZED As String = "LinTable_Linearized"
+    Public Const ITEM_CMD48_BYTE As String = "Cmd48_Byte"
+    Public Const ITEM_DETAILED_STATUS As String = "NE107_DetailedStatus"
+
+    ''' <summary>The items computed here; reading one of them takes a new sample of all.</summary>
+    Private Shared ReadOnly PROCESS_ITEMS As String() = {ITEM_DISTANCE, ITEM_LEVEL, ITEM_SENSOR_VALUE, ITEM_LEVEL_LIN, ITEM_DISTANCE_LIN,
+        ITEM_VOLUME, ITEM_MASS, ITEM_ULLAGE_VOLUME, ITEM_ULLAGE_MASS, ITEM_VOLUME_FLOW, ITEM_REFLECTION, ITEM_LOOP_CURRENT,
+        ITEM_PERCENT_RANGE, ITEM_SENSOR_TEMPERATURE, ITEM_CONVERTER_TEMPERATURE}
+
+    ''' <summary>Reads closer together than this (ms) belong to one sample (one command).</summary>
+    Private Const SAMPLE_SPAN_MS As Double = 100
+
+#End Region
+
+    Private ReadOnly m_Device As DeviceStandIn
+    Private ReadOnly m_Clock As Stopwatch = Stopwatch.StartNew()
+    Private m_MeanDistance As Double = Double.NaN
+    Private m_MeanTemperature As Double = Double.NaN
+    Private m_LastSample As Double = Double.NegativeInfinity
+    Private m_LastVolume As Double = Double.NaN
+
+    Public Sub New(ByVal a_Device As DeviceStandIn)
+        m_Device = a_Device
+    End Sub
+
+    ''' <summary>True while the device measures: reading a process value takes a new sample of all.</summary>
+    Public Property Measuring As Boolean
+    ''' <summary>How far (m) the distance moves up and down around its start value; 0 holds it still.</summary>
+    Public Property Amplitude As Double = 0.5
+    ''' <summary>The time (s) of one up and down.</summary>
+    Public Property Period As Double = 60
+
+    ''' <summary>Takes a new sample of every process value at the device's time a_Seconds.</summary>
+    Public Sub Sample(ByVal a_Seconds As Double)
+        If Double.IsNaN(m_MeanDistance) Then
+            m_MeanDistance = Value(ITEM_DISTANCE, 5)
+            m_MeanTemperature = Value(ITEM_SENSOR_TEMPERATURE, 25)
+        End If
+        Dim l_Phase As Double = 2 * Math.PI * a_Seconds / Period
+        Dim l_Height As Double = Value(ITEM_TANK_HEIGHT, 12)
+        Dim l_Distance As Double = m_MeanDistance + Amplitude * Math.Sin(l_Phase)
+        Dim l_Level As Double = l_Height - l_Distance
+        Dim l_Density As Double = Value(ITEM_DENSITY, 1000)
+        Dim l_Volume As Double = Linearize(l_Level)
+        Dim l_UllageVolume As Double = Linearize(l_Height) - l_Volume
+        Dim l_Percent As Double = If(l_Height > 0, Math.Max(0, Math.Min(100, 100 * l_Level / l_Height)), 0)
+        Dim l_Temperature As Double = m_MeanTemperature + 0.5 * Math.Sin(l_Phase / 4)
+        Dim l_Flow As Double = 0
+        If Not Double.IsNaN(m_LastVolume) AndAlso a_Seconds > m_LastSample Then
+            l_Flow = (l_Volume - m_LastVolume) / (a_Seconds - m_LastSample)
+        End If
+        m_LastVolume = l_Volume
+        m_LastSample = a_Seconds
+        SetValue(ITEM_DISTANCE, l_Distance)
+        SetValue(ITEM_SENSOR_VALUE, l_Distance)
+        SetValue(ITEM_DISTANCE_LIN, l_Distance)
+        SetValue(ITEM_LEVEL, l_Level)
+        SetValue(ITEM_LEVEL_LIN, l_Level)
+        SetValue(ITEM_VOLUME, l_Volume)
+        SetValue(ITEM_ULLAGE_VOLUME, l_UllageVolume)
+        SetValue(ITEM_MASS, l_Volume / 1000 * l_Density)
+        SetValue(ITEM_ULLAGE_MASS, l_UllageVolume / 1000 * l_Density)
+        SetValue(ITEM_VOLUME_FLOW, l_Flow)
+        SetValue(ITEM_PERCENT_RANGE, l_Percent)
+        SetValue(ITEM_LOOP_CURRENT, 4 + 16 * l_Percent / 100)
+        SetValue(ITEM_REFLECTION, 40 + l_Percent / 5)
+        SetValue(ITEM_SENSOR_TEMPERATURE, l_Temperature)
+        SetValue(ITEM_CONVERTER_TEMPERATURE, l_Temperature + 5)
+    End Sub
+
+    ''' <summary>The conversion table's value at a level: linear between its points, held beyond its ends; the level itself without a table.</summary>
+    Public Function Linearize(ByVal a_Level As Double) As Double
+        Dim l_Count As Integer = CInt(Value(ITEM_TABLE_COUNT, 0))
+        If l_Count < 1 Then
+            Return a_Level
+        End If
+        Dim l_X0 As Double = Value(ITEM_TABLE_MEASURED & 0, 0)
+        Dim l_Y0 As Double = Value(ITEM_TABLE_LINEARIZED & 0, 0)
+        If a_Level <= l_X0 Then
+            Return l_Y0
+        End If
+        For i As Integer = 1 To l_Count - 1
+            Dim l_X1 As Double = Value(ITEM_TABLE_MEASURED & i, 0)
+            Dim l_Y1 As Double = Value(ITEM_TABLE_LINEARIZED & i, 0)
+            If a_Level <= l_X1 Then
+                Return If(l_X1 > l_X0, l_Y0 + (l_Y1 - l_Y0) * (a_Level - l_X0) / (l_X1 - l_X0), l_Y1)
+            End If
+            l_X0 = l_X1
+            l_Y0 = l_Y1
+        Next
+        Return l_Y0
+    End Function
+
+#Region "IDeviceBehaviour"
+
+    Public Sub AfterWrite(ByVal a_Device As DeviceStandIn, ByVal a_Items() As String, ByVal a_Values() As String) Implements IDeviceBehaviour.AfterWrite
+    End Sub
+
+    Public Function BeforeRead(ByVal a_Device As DeviceStandIn, ByVal a_Item As String) As Byte Implements IDeviceBehaviour.BeforeRead
+        If Measuring AndAlso PROCESS_ITEMS.Contains(a_Item, StringComparer.OrdinalIgnoreCase) Then
+            Dim l_Now As Double = m_Clock.Elapsed.TotalSeconds
+            If (l_Now - m_LastSample) * 1000 > SAMPLE_SPAN_MS Then
+                Sample(l_Now)
+            End If
+        ElseIf a_Item.StartsWith(ITEM_CMD48_BYTE, StringComparison.OrdinalIgnoreCase) Then
+            Dim l_Byte As Integer
+            If Integer.TryParse(a_Item.Substring(ITEM_CMD48_BYTE.Length), l_Byte) AndAlso l_Byte < 4 Then
+                Dim l_Bits As Integer = 0
+                For l_Bit As Integer = 0 To 7
+                    If Value(ITEM_DETAILED_STATUS & (l_Byte * 8 + l_Bit), 0) <> 0 Then
+                        l_Bits = l_Bits Or (1 << l_Bit)
+                    End If
+                Next
+                m_Device.Item(a_Item) = l_Bits.ToString(CultureInfo.InvariantCulture)
+            End If
+        End If
+        Return 0
+    End Function
+
+#End Region
+
+    Private Function Value(ByVal a_Item As String, ByVal a_Default As Double) As Double
+        Dim l_Value As Double
+        If Double.TryParse(m_Device.Item(a_Item), NumberStyles.Float, CultureInfo.InvariantCulture, l_Value) Then
+            Return l_Value
+        End If
+        Return a_Default
+    End Function
+
+    Private Sub SetValue(ByVal a_Item As String, ByVal a_Value As Double)
+        m_Device.Item(a_Item) = a_Value.ToString("R", CultureInfo.InvariantCulture)
+    End Sub
+
+End Class
