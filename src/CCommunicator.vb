@@ -618,6 +618,7 @@ Public Class CCommunicator
                 If (Me.m_TransactionManagerSILMode.AreReadItemsAllUpdated()) Then
                     ' Only 0 lets the cycle go on. Any other value cancels the cycle and reports
                     ' "SIL_LOCK".
+                    GetSILModeParameter().Value = Me.m_TransactionManagerSILMode.GetReadValue(GetSILModeParameter().CommunicationItem)
                     Dim SILValue As Integer = GetSILModeParameter().IntValue
                     If SILValue = SIL_MODE_OFF Then
                         ReadSpecialParameter()

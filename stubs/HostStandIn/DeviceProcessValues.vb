@@ -1,15 +1,19 @@
 ' Device stand-in, process values: stands in for the transmitter's measured values as the trend
 ' recorder reads them (the device can't be had here). The distance moves slowly up and down around
 ' its start value; everything else follows from it when it is read:
-'   Level = TankHeight - Distance, SensorValue = Distance, LevelLin = Level, DistanceLin = Distance,
-'   Volume = the conversion table (level -> volume) at the level, UllageVolume = the table at the
-'   tank height - Volume, Mass / UllageMass = the volumes (L) times Density (kg/m³),
-'   VolumeFlow = the change of the volume per second, PercentRange = Level / TankHeight,
-'   LoopCurrent = 4 + 16 mA * PercentRange, the temperatures drift slowly, Reflection follows the level.
+'   Level = TankHeight - Distance, SensorValue = Distance, PercentRange = Level / TankHeight,
+'   LoopCurrent = 4 + 16 mA * PercentRange, Reflection follows the level, the temperatures drift slowly.
+' The conversion table (LinTable_Count points LinTable_Measured<i> -> LinTable_Linearized<i>) maps the
+' level to the variable of the configured conversion (ConversionType): 4 LevelLin (and
+' DistanceLin = the table at the tank height - LevelLin), 5 Volume (and UllageVolume likewise),
+' 6 Mass (and UllageMass), 10 VolumeFlow. Without its conversion LevelLin and DistanceLin are the
+' level and the distance, the other variables 0.
 ' The values move only while Measuring is on (the trend recorder turns it on); otherwise the items
-' keep the values stored in them, as the other jobs set them. The NE107 summary (HART command 48 bytes 0-3, items Cmd48_Byte0..3) has bit i set while the
-' detailed status word i (NE107_DetailedStatus<i>) is not 0. The spectra follow the distance in
-' DeviceBlockTransfer.
+' keep the values stored in them, as the other jobs set them.
+' NE107: HART command 48 bytes 0-3 (Cmd48_Byte0..3) have bit i set while the detailed status word i
+' (NE107_DetailedStatus<i>) is not 0. A word is sent first byte first (most significant), so event
+' n of a group is bit n Mod 8 of its byte n \ 8 (event 1: 33554432 = &H02000000).
+' The spectra follow the distance in DeviceBlockTransfer.
 Imports System.Globalization
 
 ''' <summary>The device's process values, changing over time, and the NE107 summary bits.</summary>
@@ -29,7 +33,7 @@ Public Class DeviceProcessValues
     Public Const ITEM_ULLAGE_VOLUME As String = "UllageVolume"
     Public Const ITEM_ULLAGE_MASS As String = "UllageMass"
     Public Const ITEM_VOLUME_FLOW As String = "VolumeFlow"
-    Public Const ITEM_DENSITY As String = "Density"
+    Public Const ITEM_CONVERSION_TYPE As String = "ConversionType"
     Public Const ITEM_REFLECTION As String = "Reflection"
     Public Const ITEM_LOOP_CURRENT As String = "LoopCurrent"
     Public Const ITEM_PERCENT_RANGE As String = "PercentRange"
@@ -57,7 +61,6 @@ Public Class DeviceProcessValues
     Private m_MeanDistance As Double = Double.NaN
     Private m_MeanTemperature As Double = Double.NaN
     Private m_LastSample As Double = Double.NegativeInfinity
-    Private m_LastVolume As Double = Double.NaN
 
     Public Sub New(ByVal a_Device As DeviceStandIn)
         m_Device = a_Device
@@ -80,27 +83,21 @@ Public Class DeviceProcessValues
         Dim l_Height As Double = Value(ITEM_TANK_HEIGHT, 12)
         Dim l_Distance As Double = m_MeanDistance + Amplitude * Math.Sin(l_Phase)
         Dim l_Level As Double = l_Height - l_Distance
-        Dim l_Density As Double = Value(ITEM_DENSITY, 1000)
-        Dim l_Volume As Double = Linearize(l_Level)
-        Dim l_UllageVolume As Double = Linearize(l_Height) - l_Volume
+        Dim l_Type As Integer = CInt(Value(ITEM_CONVERSION_TYPE, 0))
+        Dim l_Converted As Double = Linearize(l_Level)
+        Dim l_Ullage As Double = Linearize(l_Height) - l_Converted
         Dim l_Percent As Double = If(l_Height > 0, Math.Max(0, Math.Min(100, 100 * l_Level / l_Height)), 0)
         Dim l_Temperature As Double = m_MeanTemperature + 0.5 * Math.Sin(l_Phase / 4)
-        Dim l_Flow As Double = 0
-        If Not Double.IsNaN(m_LastVolume) AndAlso a_Seconds > m_LastSample Then
-            l_Flow = (l_Volume - m_LastVolume) / (a_Seconds - m_LastSample)
-        End If
-        m_LastVolume = l_Volume
-        m_LastSample = a_Seconds
         SetValue(ITEM_DISTANCE, l_Distance)
         SetValue(ITEM_SENSOR_VALUE, l_Distance)
-        SetValue(ITEM_DISTANCE_LIN, l_Distance)
         SetValue(ITEM_LEVEL, l_Level)
-        SetValue(ITEM_LEVEL_LIN, l_Level)
-        SetValue(ITEM_VOLUME, l_Volume)
-        SetValue(ITEM_ULLAGE_VOLUME, l_UllageVolume)
-        SetValue(ITEM_MASS, l_Volume / 1000 * l_Density)
-        SetValue(ITEM_ULLAGE_MASS, l_UllageVolume / 1000 * l_Density)
-        SetValue(ITEM_VOLUME_FLOW, l_Flow)
+        SetValue(ITEM_LEVEL_LIN, If(l_Type = 4, l_Converted, l_Level))
+        SetValue(ITEM_DISTANCE_LIN, If(l_Type = 4, l_Ullage, l_Distance))
+        SetValue(ITEM_VOLUME, If(l_Type = 5, l_Converted, 0))
+        SetValue(ITEM_ULLAGE_VOLUME, If(l_Type = 5, l_Ullage, 0))
+        SetValue(ITEM_MASS, If(l_Type = 6, l_Converted, 0))
+        SetValue(ITEM_ULLAGE_MASS, If(l_Type = 6, l_Ullage, 0))
+        SetValue(ITEM_VOLUME_FLOW, If(l_Type = 10, l_Converted, 0))
         SetValue(ITEM_PERCENT_RANGE, l_Percent)
         SetValue(ITEM_LOOP_CURRENT, 4 + 16 * l_Percent / 100)
         SetValue(ITEM_REFLECTION, 40 + l_Percent / 5)
@@ -141,6 +138,7 @@ Public Class DeviceProcessValues
             Dim l_Now As Double = m_Clock.Elapsed.TotalSeconds
             If (l_Now - m_LastSample) * 1000 > SAMPLE_SPAN_MS Then
                 Sample(l_Now)
+                m_LastSample = l_Now
             End If
         ElseIf a_Item.StartsWith(ITEM_CMD48_BYTE, StringComparison.OrdinalIgnoreCase) Then
             Dim l_Byte As Integer
