@@ -7,7 +7,7 @@ Public Module Program
         "HostStandIn <EntryPoint>[#variant] [--offline] [--action Idle|Offline|TActionRestart] [--no-private-dialogs]" & vbLf &
         "            [--script [Yes,No,...]] [--set ID=value] [--device item=value] [--data file]" & vbLf &
         "            [--close-after seconds] [--screenshot file.png]" & vbLf &
-        "HostStandIn --trend [seconds] [--interval ms] [--time-signal] [--file rec.dat] [--screenshots folder] [--close-after seconds]"
+        TrendHost.USAGE
 
     <STAThread()>
     Public Function Main(ByVal a_CmdArgs As String()) As Integer

@@ -331,8 +331,10 @@ Public Class TrendHost
 
 #Region "Program"
 
+    Public Const USAGE As String = "HostStandIn --trend [seconds] [--interval ms] [--time-signal] [--device item=value] [--file rec.dat] [--screenshots folder] [--close-after seconds]"
+
     ''' <summary>
-    ''' HostStandIn --trend [seconds] [--interval ms] [--time-signal] [--file rec.dat] [--screenshots folder] [--close-after seconds]:
+    ''' HostStandIn --trend [seconds] [options] (USAGE): with the device's values changed first (--device),
     ''' records for the seconds (default 5), saves the recording and loads it again, shows each
     ''' display in turn (a screenshot of each into the folder) and stays open until closed.
     ''' </summary>
@@ -343,6 +345,7 @@ Public Class TrendHost
         Dim l_File As String = Path.Combine(Path.GetTempPath(), "TrendHost", "Senator2480.dat")
         Dim l_Shots As String = Nothing
         Dim l_CloseAfter As Double = -1
+        Dim l_DeviceSets As New List(Of String)
         Dim i As Integer = 1
         If i < a_CmdArgs.Length AndAlso Not a_CmdArgs(i).StartsWith("--") Then
             l_Seconds = FunctionArgument.ToDouble(a_CmdArgs(i))
@@ -356,8 +359,9 @@ Public Class TrendHost
                 Case "--file" : l_File = Path.GetFullPath(l_Next) : i += 1
                 Case "--screenshots" : l_Shots = l_Next : i += 1
                 Case "--close-after" : l_CloseAfter = FunctionArgument.ToDouble(l_Next) : i += 1
+                Case "--device" : l_DeviceSets.Add(l_Next) : i += 1
                 Case Else
-                    Console.WriteLine("HostStandIn --trend [seconds] [--interval ms] [--time-signal] [--file rec.dat] [--screenshots folder] [--close-after seconds]")
+                    Console.WriteLine(USAGE)
                     Return 2
             End Select
             i += 1
@@ -366,6 +370,10 @@ Public Class TrendHost
         Application.EnableVisualStyles()
         Dim l_Host As New Host()
         l_Host.Environment.Scripted = True
+        For Each l_Set As String In l_DeviceSets
+            Dim l_Pos As Integer = l_Set.IndexOf("="c)
+            l_Host.Device.Item(l_Set.Substring(0, l_Pos)) = l_Set.Substring(l_Pos + 1)
+        Next
         Using l_Trend As New TrendHost(l_Host)
             l_Trend.Interval = l_Interval
             If l_TimeSignal Then
@@ -379,6 +387,9 @@ Public Class TrendHost
             l_Steps.Enqueue(Sub()
                                 l_Trend.StopRecording()
                                 Console.WriteLine("Recorded " & l_Trend.DataSets.Count & " data sets.")
+                                If l_Trend.DataSets.Count = 0 Then
+                                    Return
+                                End If
                                 Directory.CreateDirectory(Path.GetDirectoryName(l_File))
                                 l_Trend.Save(l_File)
                                 Console.WriteLine("Saved to " & l_File)
