@@ -96,6 +96,11 @@ Public Class TrendHost
             TrendControls(l_Class) = l_Control
         Next
         LoadSave = CType(CreateByName(CLASS_LOAD_SAVE), ILoadSave)
+        ' ILoadSave has no SetLanguage; the load/save class offers one for its progress texts.
+        Dim l_SetLanguage As MethodInfo = LoadSave.GetType().GetMethod("SetLanguage", {GetType(JALDETO.GUI.CJaldetoPrivateGUITranslator)})
+        If l_SetLanguage IsNot Nothing Then
+            l_SetLanguage.Invoke(LoadSave, {Translator})
+        End If
         BuildWindow()
     End Sub
 
