@@ -45,6 +45,7 @@ Public Class Host
             Device.Behaviours.Add(New DeviceSimulation())
             Device.Behaviours.Add(New DeviceAccess())
             Device.Behaviours.Add(New DeviceFunctions(Device))
+            Device.Behaviours.Add(New DeviceProcessValues(Device))
             Environment.Device = Device
         End If
     End Sub
