@@ -121,10 +121,14 @@ Public Class ConversionTableTests
         EditCell(l_Grid, 3, 1, "2")
         EditCell(l_Grid, 3, 2, "250")
         Assert.Empty(l_Host.Environment.Messages)
+        l_Host.Device.WriteLog.Clear()
         WriteTable(l_Form)
         Assert.Equal({"0/0", "1/100", "2/250"}, Table(l_Host).PairTexts())
         Assert.Equal(5, Table(l_Host).TableType)
-        Assert.Contains("ConversionTablePair3_ConversionUnit=43", l_Host.Device.WriteLog)
+        ' The type code first, then one block of four per pair.
+        Assert.Equal({"ConversionTableType=5", "ConversionTablePair1_LengthUnit=45", "ConversionTablePair3_Conversion=250"},
+                     {l_Host.Device.WriteLog(0), l_Host.Device.WriteLog(1), l_Host.Device.WriteLog(12)})
+        Assert.Equal(13, l_Host.Device.WriteLog.Count)
         Assert.Equal(1, l_Host.Parameter("4002").IntValue)
 
         EditCell(l_Grid, 3, 1, "3")
@@ -291,6 +295,27 @@ Public Class ConversionTableTests
         Assert.Equal(": The table holds 50 pairs; no more can be added.", l_Host.Environment.Messages.Single())
         Assert.Equal(50, Table(l_Host).Pairs().Length)
         CloseForm(l_Form)
+    End Sub
+
+#End Region
+
+#Region "CalculateFlowConversionTable"
+
+    ''' <summary>
+    ''' A short approach flume with a 90° notch, in cm and L/s: the angle is taken in degrees, the
+    ''' lengths and the flow go through the unit tables. Q = Ce * 8/15 * tan(45°) * sqrt(2g) *
+    ''' (h + kh)^2.5 with Ce = 0.5782 and kh = 0.82 mm for 90° (about 1.38 * h^2.5 m³/s).
+    ''' </summary>
+    <Fact>
+    Public Sub CalculateFlowConversionTable_ShortApproachFlumeConvertsItsUnits()
+        Dim l_Host As Host = NewHost()
+        Dim l_Table As CConversionParameter() = CType(l_Host.Start("CFlowFormulaCalculation.CalculateFlowConversionTable#ShortApproach"), CConversionParameter())
+        Assert.Equal(3, l_Table.Length)
+        Assert.Equal({0.0, 0.0}, {l_Table(0).Length, l_Table(0).Conversion})
+        Assert.Equal(25.0, l_Table(1).Length, 9)
+        Assert.Equal(43.0356, l_Table(1).Conversion, 3)
+        Assert.Equal(60.0, l_Table(2).Length, 9)
+        Assert.Equal(242.452, l_Table(2).Conversion, 2)
     End Sub
 
 #End Region
