@@ -64,12 +64,11 @@ Public Class ConversionTableTests
 
     ''' <summary>Reads the device's table into ConversionEditTable's grid.</summary>
     Private Shared Sub ReadTable(ByVal a_Form As Form)
-        Find(Of Button)(a_Form, "ButtonWrite").Enabled = False
         Click(a_Form, "ButtonRead")
         Assert.True(WaitFor(Function() Find(Of Button)(a_Form, "ButtonRead").Enabled))
     End Sub
 
-    ''' <summary>Runs a step that ends with the buttons enabled again.</summary>
+    ''' <summary>Writes the grid's table to the device and waits until the valid flag is read back.</summary>
     Private Shared Sub WriteTable(ByVal a_Form As Form)
         Click(a_Form, "ButtonWrite")
         Assert.True(WaitFor(Function() Find(Of Button)(a_Form, "ButtonRead").Enabled))
@@ -122,6 +121,7 @@ Public Class ConversionTableTests
         EditCell(l_Grid, 3, 2, "250")
         Assert.Empty(l_Host.Environment.Messages)
         l_Host.Device.WriteLog.Clear()
+        l_Host.Parameter("4002").Value = "0"
         WriteTable(l_Form)
         Assert.Equal({"0/0", "1/100", "2/250"}, Table(l_Host).PairTexts())
         Assert.Equal(5, Table(l_Host).TableType)
@@ -249,6 +249,7 @@ Public Class ConversionTableTests
         Assert.Equal(Math.PI * 4, CDbl(l_Grid(20, 2)), 9)
         Assert.Null(l_Grid(21, 1))
         NextPage(l_Wizard)
+        l_Host.Parameter("4002").Value = "0"
         NextPage(l_Wizard)
         Dim l_Done As Label = Find(Of Label)(l_Form, "LabelPage6_1_Info")
         Assert.True(WaitFor(Function() l_Done.Visible))
