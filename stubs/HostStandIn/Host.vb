@@ -46,6 +46,7 @@ Public Class Host
             Device.Behaviours.Add(New DeviceAccess())
             Device.Behaviours.Add(New DeviceFunctions(Device))
             Device.Behaviours.Add(New DeviceProcessValues(Device))
+            Device.Behaviours.Add(New DeviceConversionTable(Device))
             Environment.Device = Device
         End If
     End Sub
