@@ -138,6 +138,7 @@ Public Class ImportExportTests
         Dim l_Target As Host = NewWizardHost(True)
         l_Target.Device.Item(DeviceBlockTransfer.ITEM_DISTANCE) = "8"
         Behaviour(l_Target).RecordEmptySpectrum(0, 20)
+        l_Target.Device.Item("IE_CurrentOutputMode") = "2"
         Dim l_Form As Form = Nothing
         Dim l_Control As CImportExport = StartImport(l_Target, l_Form)
         Using l_Form
@@ -153,6 +154,10 @@ Public Class ImportExportTests
         Dim l_Log As String = String.Join(",", l_Target.Device.WriteLog)
         Assert.Contains("IE_ConvTableType=5,", l_Log)
         Assert.Contains("IE_ConvEntryIndex=1,IE_ConvEntrySensorUnit=17709,IE_ConvEntrySensorValue=10,IE_ConvEntryConversionUnit=17451,IE_ConvEntryConversionValue=95", l_Log)
+        ' What lies between CURRENT_OUTPUT_START and _END is set to its default for the table write and restored after it.
+        Dim l_Writes As List(Of String) = l_Target.Device.WriteLog
+        Assert.InRange(l_Writes.IndexOf("IE_CurrentOutputMode=0"), 0, l_Writes.IndexOf("IE_ConvTableType=5"))
+        Assert.InRange(l_Writes.LastIndexOf("IE_CurrentOutputMode=2"), l_Writes.FindLastIndex(Function(w) w.StartsWith("IE_ConvEntry")), l_Writes.Count)
         Dim l_Lines As UInteger() = Behaviour(l_Target).EmptySpectrum()
         Assert.Equal(200, Array.IndexOf(l_Lines, l_Lines.Max()))
     End Sub
