@@ -134,7 +134,7 @@ Public Class ImportExportTests
         Assert.Equal(New Single() {0.0F, 95.0F}, l_File.GetConversionBlock(0).LinearizedDistance)
         Assert.True(l_File.GetEmptySpectrumBlock(0).IsValidBlock())
 
-        ' A second device with another spectrum and an empty table takes them back from the file.
+        ' A second device with another spectrum takes the configuration, table and spectrum back from the file.
         Dim l_Target As Host = NewWizardHost(True)
         l_Target.Device.Item(DeviceBlockTransfer.ITEM_DISTANCE) = "8"
         Behaviour(l_Target).RecordEmptySpectrum(0, 20)
