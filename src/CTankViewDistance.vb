@@ -97,6 +97,7 @@ Public Class CTankViewDistance
     End Sub
 
     Public Overrides Function Close() As Boolean
+        m_CommErrorRetryTimer.Stop()
         If Not ICommunication Is Nothing And ComCreated Then
             ' Pending asynchronous transactions are aborted before the connection is closed.
             ICommunication.abortAllAsync()

@@ -100,6 +100,7 @@ Public Class CTankViewLevel
     End Sub
 
     Public Overrides Function Close() As Boolean
+        m_CommErrorRetryTimer.Stop()
         If Not ICommunication Is Nothing And ComCreated Then
             ICommunication.abortAllAsync()
             ICommunication.closeConnection()

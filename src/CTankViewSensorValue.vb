@@ -172,6 +172,7 @@ Partial Public Class CTankViewSensorValue
 
   Public Overrides Function Close() As Boolean
 
+    m_CommErrorRetryTimer.Stop()
     If ICommunication IsNot Nothing And ComCreated = True Then
       ' Pending asynchronous transactions are aborted before the connection is closed.
       ICommunication.abortAllAsync()
