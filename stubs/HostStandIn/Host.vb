@@ -42,6 +42,7 @@ Public Class Host
             Next
             Device = New DeviceStandIn(l_Values)
             Device.Behaviours.Add(New DeviceBlockTransfer(Device))
+            Device.Behaviours.Add(New DeviceRecording(Device))
             Environment.Device = Device
         End If
     End Sub

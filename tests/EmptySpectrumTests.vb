@@ -1,0 +1,89 @@
+' The empty spectrum recording (RecordEmptySpectrum, RecordEmptySpectrumV2) through its entry points,
+' against the device stand-in's recording function and block transfer.
+Imports System.Reflection
+Imports DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900
+
+Public Class EmptySpectrumTests
+
+    Private Const ID_ENABLED As String = "7018"
+    Private Const ID_INTERLOCK As String = "7021"
+    Private Const SCALING As Double = 0.05
+
+    ''' <summary>A scripted host whose device records for a short while; the messages are answered in this order.</summary>
+    Private Shared Function NewRecordingHost(ByVal ParamArray a_Answers As DialogResult()) As Host
+        Dim l_Host As Host = NewHost()
+        l_Host.Device.Behaviours.OfType(Of DeviceRecording)().Single().RecordingTime = 0.2
+        For Each l_Answer As DialogResult In a_Answers
+            l_Host.Environment.Answers.Enqueue(l_Answer)
+        Next
+        Return l_Host
+    End Function
+
+    ''' <summary>A control's Friend WithEvents field (a property of its class or a base class).</summary>
+    Private Shared Function Field(Of T)(ByVal a_Control As Object, ByVal a_Name As String) As T
+        Dim l_Type As Type = a_Control.GetType()
+        Do
+            Dim l_Property As PropertyInfo = l_Type.GetProperty(a_Name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
+            If l_Property IsNot Nothing Then
+                Return CType(l_Property.GetValue(a_Control, Nothing), T)
+            End If
+            l_Type = l_Type.BaseType
+        Loop
+    End Function
+
+    ''' <summary>The chart's amplitudes and the X scroll maximum (the chart's maximum height).</summary>
+    Private Shared Function Chart(ByVal a_Screen As Control) As C1.Win.C1Chart.C1Chart
+        Dim l_Panel As Panel = Field(Of Panel)(a_Screen, "PanelEmptySpectrum")
+        Return Field(Of C1.Win.C1Chart.C1Chart)(l_Panel.Controls(0), "Chart1")
+    End Function
+
+    Private Shared Function Amplitudes(ByVal a_Chart As C1.Win.C1Chart.C1Chart) As Double()
+        Dim l_Series As C1.Win.C1Chart.ChartDataSeries = a_Chart.ChartGroups(0).ChartData.SeriesList(0)
+        Return Enumerable.Range(0, l_Series.Y.Length).Select(Function(i) CDbl(l_Series.Y(i))).ToArray()
+    End Function
+
+    ''' <summary>The function writes in order: "code/step" of each write of the function items.</summary>
+    Private Shared Function FunctionSteps(ByVal a_Device As DeviceStandIn) As String()
+        Dim l_Steps As New List(Of String)
+        Dim l_Code As String = ""
+        For Each l_Line As String In a_Device.WriteLog
+            If l_Line.StartsWith(DeviceRecording.ITEM_CODE & "=") Then
+                l_Code = l_Line.Substring(DeviceRecording.ITEM_CODE.Length + 1)
+            ElseIf l_Line.StartsWith(DeviceRecording.ITEM_STEP & "=") Then
+                l_Steps.Add(l_Code & "/" & l_Line.Substring(DeviceRecording.ITEM_STEP.Length + 1))
+            End If
+        Next
+        Return l_Steps.ToArray()
+    End Function
+
+    <Fact>
+    Public Sub RecordEmptySpectrum_RecordsPreviewsOnPort127AndAccepts()
+        Dim h As Host = NewRecordingHost(DialogResult.Yes, DialogResult.Yes)
+        Dim l_Screen As Control = CType(h.Start("RecordEmptySpectrum"), Control)
+        Using f As Form = h.CreateForm(CType(l_Screen, DTMLib.Interfaces.IExternGUIControl), "RecordEmptySpectrum")
+            f.Show()
+            Field(Of Button)(l_Screen, "Button_StartRecording").PerformClick()
+            Dim l_Done As Label = Field(Of Label)(l_Screen, "LabelComDone")
+            Assert.True(WaitFor(Function() l_Done.Visible, 10000), String.Join(" | ", h.Environment.Messages))
+
+            Assert.Equal({"7/1", "7/2", "7/3", "251/251"}, FunctionSteps(h.Device))
+            Dim l_Log As List(Of String) = h.Device.WriteLog
+            Assert.True(l_Log.IndexOf("ESR_RecordingType=3") > l_Log.IndexOf("ESR_FunctionStep=1"))
+            Assert.True(l_Log.IndexOf("ESR_RecordingType=3") < l_Log.IndexOf("ESR_FunctionStep=2"))
+            Assert.Contains("ESR_PartialDistance=6", l_Log)
+            Assert.True(l_Log.LastIndexOf("ESR_EmptySpectrumEnabled=1") < l_Log.IndexOf("ESR_FunctionStep=3"))
+            Assert.Equal("1", h.Device.Item("ESR_EmptySpectrumEnabled"))
+            Assert.False(Field(Of Label)(l_Screen, "LabelComDoneRejected").Visible)
+
+            ' The preview: the device's 1024 counts (type 3: partial, average; the echo at 5 m) as √count · scaling.
+            Dim l_Counts As UInteger() = h.Device.Behaviours.OfType(Of DeviceBlockTransfer)().Single().EmptySpectrum()
+            Dim l_Drawn As Double() = Amplitudes(Chart(l_Screen))
+            Assert.Equal(1024, l_Drawn.Length)
+            Assert.Equal(250, Array.IndexOf(l_Drawn, l_Drawn.Max()))
+            Assert.Equal(Math.Sqrt(l_Counts(250)) * SCALING, l_Drawn(250), 6)
+            Assert.Equal(0.0, l_Drawn(350))
+            f.Close()
+        End Using
+    End Sub
+
+End Class
