@@ -5,7 +5,6 @@ Imports DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900
 
 Public Class EmptySpectrumTests
 
-    Private Const ID_ENABLED As String = "7018"
     Private Const ID_INTERLOCK As String = "7021"
     Private Const SCALING As Double = 0.05
 
@@ -22,16 +21,17 @@ Public Class EmptySpectrumTests
     ''' <summary>A control's Friend WithEvents field (a property of its class or a base class).</summary>
     Private Shared Function Field(Of T)(ByVal a_Control As Object, ByVal a_Name As String) As T
         Dim l_Type As Type = a_Control.GetType()
-        Do
+        While l_Type IsNot Nothing
             Dim l_Property As PropertyInfo = l_Type.GetProperty(a_Name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
             If l_Property IsNot Nothing Then
                 Return CType(l_Property.GetValue(a_Control, Nothing), T)
             End If
             l_Type = l_Type.BaseType
-        Loop
+        End While
+        Throw New MissingMemberException(a_Control.GetType().Name, a_Name)
     End Function
 
-    ''' <summary>The chart's amplitudes and the X scroll maximum (the chart's maximum height).</summary>
+    ''' <summary>The screen's empty spectrum chart (its X scroll maximum is the chart's maximum height).</summary>
     Private Shared Function Chart(ByVal a_Screen As Control) As C1.Win.C1Chart.C1Chart
         Dim l_Panel As Panel = Field(Of Panel)(a_Screen, "PanelEmptySpectrum")
         Return Field(Of C1.Win.C1Chart.C1Chart)(l_Panel.Controls(0), "Chart1")
@@ -82,6 +82,105 @@ Public Class EmptySpectrumTests
             Assert.Equal(250, Array.IndexOf(l_Drawn, l_Drawn.Max()))
             Assert.Equal(Math.Sqrt(l_Counts(250)) * SCALING, l_Drawn(250), 6)
             Assert.Equal(0.0, l_Drawn(350))
+            f.Close()
+        End Using
+    End Sub
+
+    ''' <summary>Shows V2 with reference offset 0.2 and tank height 12 and waits for its initial read.</summary>
+    Private Shared Function ShowV2(ByVal h As Host, ByRef a_Form As Form) As Control
+        h.Device.Item("ReferenceOffset") = "0.2"
+        h.Device.Item("TankHeight") = "12"
+        Dim l_Screen As Control = CType(h.Start("RecordEmptySpectrumV2"), Control)
+        a_Form = h.CreateForm(CType(l_Screen, DTMLib.Interfaces.IExternGUIControl), "RecordEmptySpectrumV2")
+        a_Form.Show()
+        Dim l_Start As Button = Field(Of Button)(l_Screen, "Button_StartRecording")
+        Assert.True(WaitFor(Function() l_Start.Enabled))
+        Return l_Screen
+    End Function
+
+    <Fact>
+    Public Sub RecordEmptySpectrumV2_Type2_PreviewsOnPort132AndRejects()
+        Dim h As Host = NewRecordingHost(DialogResult.Yes, DialogResult.No)
+        ' The echo at 3 m lies within the partial distance.
+        h.Device.Item("Distance") = "3"
+        Dim f As Form = Nothing
+        Dim l_Screen As Control = ShowV2(h, f)
+        Using f
+            Field(Of ComboBox)(l_Screen, "ComboBoxEmptySpectrumType").SelectedIndex = 2
+            Field(Of TextBox)(l_Screen, "TextBoxDoublePartialDistance").Text = "4.0"
+            Field(Of Button)(l_Screen, "Button_StartRecording").PerformClick()
+            Assert.True(WaitFor(Function() h.Parameter(ID_INTERLOCK).Value = "1"))
+            Dim l_Rejected As Label = Field(Of Label)(l_Screen, "LabelComDoneRejected")
+            Assert.True(WaitFor(Function() l_Rejected.Visible, 10000), String.Join(" | ", h.Environment.Messages))
+
+            Dim l_Log As List(Of String) = h.Device.WriteLog
+            Assert.Equal({"7/1", "7/2", "251/251"}, FunctionSteps(h.Device))
+            Assert.Equal({"ESR_RecordingUnit=17709", "ESR_PartialDistance=4", "ESR_RecordingType=2"}, l_Log.Where(Function(a_Line) a_Line.StartsWith("ESR_Recording") OrElse a_Line.StartsWith("ESR_Partial")))
+            Assert.DoesNotContain("ESR_EmptySpectrumEnabled=1", l_Log)
+            Assert.False(Field(Of Label)(l_Screen, "LabelComDone").Visible)
+            Assert.Equal("0", h.Parameter(ID_INTERLOCK).Value)
+
+            ' The preview: the packets unpacked into 1024 lines, the echo at 3 m (line 150), nothing beyond 4 m.
+            Dim l_Chart As C1.Win.C1Chart.C1Chart = Chart(l_Screen)
+            Assert.Equal(4.4, l_Chart.ChartArea.AxisX.ScrollBar.Max, 6)
+            Dim l_Drawn As Double() = Amplitudes(l_Chart)
+            Assert.Equal(1024, l_Drawn.Length)
+            Assert.Equal(150, Array.IndexOf(l_Drawn, l_Drawn.Max()))
+            Dim l_Counts As UInteger() = h.Device.Behaviours.OfType(Of DeviceBlockTransfer)().Single().EmptySpectrum()
+            Assert.Equal(Math.Sqrt(l_Counts(150)) * SCALING, l_Drawn(150), 6)
+            Assert.Equal(0.0, l_Drawn(10))
+            Assert.True(l_Drawn.Skip(201).All(Function(a_Value) a_Value = 0))
+            f.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BlockTransferErrorResponse_EndsThePreview_V2ReleasesTheInterlock()
+        ' A device without the block transfer answers its items with response code 2 (invalid selection).
+        Dim h As Host = NewRecordingHost(DialogResult.Yes)
+        h.Device.Behaviours.RemoveAll(Function(a_Behaviour) TypeOf a_Behaviour Is DeviceBlockTransfer)
+        Dim l_Screen As Control = CType(h.Start("RecordEmptySpectrum"), Control)
+        Using f As Form = h.CreateForm(CType(l_Screen, DTMLib.Interfaces.IExternGUIControl), "RecordEmptySpectrum")
+            f.Show()
+            Field(Of Button)(l_Screen, "Button_StartRecording").PerformClick()
+            Assert.True(WaitFor(Function() h.Environment.Messages.Contains(": Error: BT_ErrorOpenPort"), 10000), String.Join(" | ", h.Environment.Messages))
+            Assert.DoesNotContain("ESR_FunctionStep=3", h.Device.WriteLog)
+            f.Close()
+        End Using
+
+        h = NewRecordingHost(DialogResult.Yes)
+        h.Device.Behaviours.RemoveAll(Function(a_Behaviour) TypeOf a_Behaviour Is DeviceBlockTransfer)
+        Dim f2 As Form = Nothing
+        l_Screen = ShowV2(h, f2)
+        Using f2
+            Dim l_Start As Button = Field(Of Button)(l_Screen, "Button_StartRecording")
+            l_Start.PerformClick()
+            Assert.True(WaitFor(Function() h.Environment.Messages.Count = 3 AndAlso l_Start.Enabled, 10000), String.Join(" | ", h.Environment.Messages))
+            Assert.Equal(": The device did not answer in time.", h.Environment.Messages(1))
+            Assert.Equal(": Error: BT_ErrorOpenPort", h.Environment.Messages(2))
+            Assert.Equal("0", h.Parameter(ID_INTERLOCK).Value)
+            Assert.DoesNotContain("ESR_FunctionStep=3", h.Device.WriteLog)
+            f2.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RecordEmptySpectrumV2_PartialDistanceOutsideTheTank_IsRefusedAndNothingIsSent()
+        Dim h As Host = NewRecordingHost()
+        Dim f As Form = Nothing
+        Dim l_Screen As Control = ShowV2(h, f)
+        Using f
+            Field(Of ComboBox)(l_Screen, "ComboBoxEmptySpectrumType").SelectedIndex = 2
+            Dim l_Distance As TextBox = Field(Of TextBox)(l_Screen, "TextBoxDoublePartialDistance")
+            Dim l_Start As Button = Field(Of Button)(l_Screen, "Button_StartRecording")
+            l_Distance.Text = "-1"
+            l_Start.PerformClick()
+            l_Distance.Text = "12.5"
+            l_Start.PerformClick()
+            WaitFor(Function() False, 300)
+            Assert.Equal({": The partial distance must be at least 0.2 m", ": The partial distance must be at most 12.2 m"}, h.Environment.Messages)
+            Assert.Empty(h.Device.WriteLog)
+            Assert.Equal("0", h.Parameter(ID_INTERLOCK).Value)
             f.Close()
         End Using
     End Sub
