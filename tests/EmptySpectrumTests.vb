@@ -77,7 +77,9 @@ Public Class EmptySpectrumTests
 
             ' The preview: the device's 1024 counts (type 3: partial, average; the echo at 5 m) as √count · scaling.
             Dim l_Counts As UInteger() = h.Device.Behaviours.OfType(Of DeviceBlockTransfer)().Single().EmptySpectrum()
-            Dim l_Drawn As Double() = Amplitudes(Chart(l_Screen))
+            Dim l_Chart As C1.Win.C1Chart.C1Chart = Chart(l_Screen)
+            Assert.Equal(6.0, l_Chart.ChartArea.AxisX.ScrollBar.Max, 6)
+            Dim l_Drawn As Double() = Amplitudes(l_Chart)
             Assert.Equal(1024, l_Drawn.Length)
             Assert.Equal(250, Array.IndexOf(l_Drawn, l_Drawn.Max()))
             Assert.Equal(Math.Sqrt(l_Counts(250)) * SCALING, l_Drawn(250), 6)
@@ -161,6 +163,34 @@ Public Class EmptySpectrumTests
             Assert.Equal("0", h.Parameter(ID_INTERLOCK).Value)
             Assert.DoesNotContain("ESR_FunctionStep=3", h.Device.WriteLog)
             f2.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RecordEmptySpectrumV2_InterlockHeldByAnother_StartsNothing()
+        Dim h1 As Host = NewRecordingHost(DialogResult.No, DialogResult.No)
+        h1.Device.Behaviours.OfType(Of DeviceRecording)().Single().RecordingTime = 0.5
+        Dim h2 As Host = NewRecordingHost()
+        Dim f1 As Form = Nothing
+        Dim f2 As Form = Nothing
+        Dim l_Screen1 As Control = ShowV2(h1, f1)
+        Dim l_Screen2 As Control = ShowV2(h2, f2)
+        Using f1
+            Using f2
+                Field(Of Button)(l_Screen1, "Button_StartRecording").PerformClick()
+                Assert.True(WaitFor(Function() h1.Parameter(ID_INTERLOCK).Value = "1"))
+                Field(Of Button)(l_Screen2, "Button_StartRecording").PerformClick()
+                Dim l_Overall As ProgressBar = Field(Of ProgressBar)(l_Screen2, "ProgressBarOverallProgress")
+                Assert.True(WaitFor(Function() Not l_Overall.Visible))
+                Assert.Empty(h2.Device.WriteLog)
+                Assert.Equal("0", h2.Parameter(ID_INTERLOCK).Value)
+
+                Dim l_Rejected As Label = Field(Of Label)(l_Screen1, "LabelComDoneRejected")
+                Assert.True(WaitFor(Function() l_Rejected.Visible, 10000), String.Join(" | ", h1.Environment.Messages))
+                Assert.Equal("0", h1.Parameter(ID_INTERLOCK).Value)
+                f2.Close()
+                f1.Close()
+            End Using
         End Using
     End Sub
 
