@@ -47,6 +47,7 @@ Public Class Host
             Device.Behaviours.Add(New DeviceFunctions(Device))
             Device.Behaviours.Add(New DeviceProcessValues(Device))
             Device.Behaviours.Add(New DeviceConversionTable(Device))
+            Device.Behaviours.Add(New DeviceRecording(Device))
             Environment.Device = Device
         End If
     End Sub
