@@ -119,7 +119,7 @@ Public Class Host
         Dim l_Control As Control = CType(a_Control, Control)
         Dim l_Form As New Form()
         l_Form.Text = a_Title
-        l_Form.ClientSize = New Size(Math.Max(l_Control.Width, 400), Math.Max(l_Control.Height, 300))
+        l_Form.ClientSize = New Size(Math.Max(l_Control.Width, 800), Math.Max(l_Control.Height, 600))
         l_Control.Dock = DockStyle.Fill
         l_Form.Controls.Add(l_Control)
         AddHandler l_Form.Shown, Sub(s, e) a_Control.SetLanguage(Environment.Language)

@@ -86,7 +86,9 @@ Public Module Program
                                              l_Timer.Stop()
                                              If l_Screenshot IsNot Nothing Then
                                                  Using l_Bitmap As New Bitmap(l_Form.ClientSize.Width, l_Form.ClientSize.Height)
-                                                     l_Form.DrawToBitmap(l_Bitmap, New Rectangle(Point.Empty, l_Form.ClientSize))
+                                                     Using l_Graphics As Graphics = Graphics.FromImage(l_Bitmap)
+                                                         l_Graphics.CopyFromScreen(l_Form.PointToScreen(Point.Empty), Point.Empty, l_Form.ClientSize)
+                                                     End Using
                                                      l_Bitmap.Save(l_Screenshot, Imaging.ImageFormat.Png)
                                                  End Using
                                              End If
