@@ -51,6 +51,10 @@ Public Class ImportExportTests
         Return a_Host.Device.Behaviours.OfType(Of DeviceBlockTransfer)().Single()
     End Function
 
+    Private Shared Function Table(ByVal a_Host As Host) As DeviceConversionTable
+        Return a_Host.Device.Behaviours.OfType(Of DeviceConversionTable)().Single()
+    End Function
+
     ''' <summary>Runs an export through the wizard into the fixed file.</summary>
     Private Shared Sub Export(ByVal a_Host As Host, ByVal a_FileComment As String, ByVal a_Comment As String)
         Dim l_Control As CImportExport = CType(a_Host.Start("ImportExport"), CImportExport)
@@ -122,7 +126,7 @@ Public Class ImportExportTests
         Dim l_Host As Host = NewWizardHost(True)
         l_Host.Parameter("1710").Value = "LT_4711"
         l_Host.Parameter("1711").Value = "14.5"
-        l_Host.Device.Item("IE_ConvPair2_ConversionValue") = "95"
+        Table(l_Host).SetTable(5, 17709, 17451, 0.5, 0, 10, 95)
         l_Host.Device.Item(DeviceBlockTransfer.ITEM_DISTANCE) = "4"
         Behaviour(l_Host).RecordEmptySpectrum(0, 20)
         Export(l_Host, "round trip", "written online")
@@ -152,12 +156,14 @@ Public Class ImportExportTests
         Assert.Equal("LT_4711", l_Target.Parameter("1710").Value.Trim())
         Assert.Equal(14.5, l_Target.Parameter("1711").DoubleValue)
         Dim l_Log As String = String.Join(",", l_Target.Device.WriteLog)
-        Assert.Contains("IE_ConvTableType=5,", l_Log)
-        Assert.Contains("IE_ConvEntryIndex=1,IE_ConvEntrySensorUnit=17709,IE_ConvEntrySensorValue=10,IE_ConvEntryConversionUnit=17451,IE_ConvEntryConversionValue=95", l_Log)
+        Assert.Contains("ConversionTableType=5,", l_Log)
+        Assert.Contains("ConversionTableEntry_Index=1,ConversionTableEntry_LengthUnit=17709,ConversionTableEntry_Length=10,ConversionTableEntry_ConversionUnit=17451,ConversionTableEntry_Conversion=95", l_Log)
+        ' The type write cleared the target's own table (0/0, 5/500); the entries made it the file's.
+        Assert.Equal({"0.5/0", "10/95"}, Table(l_Target).PairTexts())
         ' What lies between CURRENT_OUTPUT_START and _END is set to its default for the table write and restored after it.
         Dim l_Writes As List(Of String) = l_Target.Device.WriteLog
-        Assert.InRange(l_Writes.IndexOf("IE_CurrentOutputMode=0"), 0, l_Writes.IndexOf("IE_ConvTableType=5"))
-        Assert.InRange(l_Writes.LastIndexOf("IE_CurrentOutputMode=2"), l_Writes.FindLastIndex(Function(w) w.StartsWith("IE_ConvEntry")), l_Writes.Count)
+        Assert.InRange(l_Writes.IndexOf("IE_CurrentOutputMode=0"), 0, l_Writes.IndexOf("ConversionTableType=5"))
+        Assert.InRange(l_Writes.LastIndexOf("IE_CurrentOutputMode=2"), l_Writes.FindLastIndex(Function(w) w.StartsWith("ConversionTableEntry")), l_Writes.Count)
         Dim l_Lines As UInteger() = Behaviour(l_Target).EmptySpectrum()
         Assert.Equal(200, Array.IndexOf(l_Lines, l_Lines.Max()))
     End Sub

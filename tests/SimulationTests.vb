@@ -160,7 +160,7 @@ Public Class SimulationTests
             l_Screen.WaitReady()
             Assert.Equal("Volume simulation", l_Screen.Find(Of Label)("lbl_Headline").Text)
             Assert.Equal("0", l_Screen.Find(Of TextBox)("tbx_LowerTransducerLimit").Text)
-            Assert.Equal("50", l_Screen.Find(Of TextBox)("tbx_UpperTransducerLimit").Text)
+            Assert.Equal("500", l_Screen.Find(Of TextBox)("tbx_UpperTransducerLimit").Text)
             Assert.Equal("m³", l_Screen.Find(Of Label)("lbl_Unit1").Text)
             l_Screen.Enter("25")
             l_Screen.ClickStartStop()
@@ -173,11 +173,11 @@ Public Class SimulationTests
     Public Sub UllageVolumeMassLengthSimulation_TypedValueMovesTheInvertedSliderAndStarts()
         Using l_Screen As New Screen("UllageVolumeMassLengthSimulation")
             l_Screen.WaitReady()
-            l_Screen.Enter("10")
+            l_Screen.Enter("100")
             Assert.Equal(80, l_Screen.Find(Of TrackBar)("tbr_SimulationValue").Value)
             l_Screen.ClickStartStop()
             Assert.True(WaitFor(Function() IsSimulated(l_Screen.Host, 3)))
-            Assert.Equal("10", l_Screen.Host.Device.Item("SimVariableValue_3"))
+            Assert.Equal("100", l_Screen.Host.Device.Item("SimVariableValue_3"))
         End Using
     End Sub
 
@@ -255,8 +255,12 @@ Public Class SimulationTests
     ''' </summary>
     <Fact>
     Public Sub SimulatedValueLimits_ConversionTableOfAnotherTypeLeavesTheScreenDisabled()
-        For Each l_Device As String In {"SimSelectConversion=6", "SimConversionValid=0", "SimConversionPairs=1"}
-            Using l_Screen As New Screen("VolumeMassLengthSimulation", Sub(h) h.Device.Item(l_Device.Split("="c)(0)) = l_Device.Split("="c)(1))
+        ' The device's table: a mass table, a volume table that is not valid, a volume table of one pair.
+        Dim l_Tables As Action(Of DeviceConversionTable)() = {Sub(t) t.SetTable(6, 45, 61, 0, 0, 5, 500),
+                                                              Sub(t) t.SetTable(5, 45, 43, 0, 0, 5, 0),
+                                                              Sub(t) t.SetTable(5, 45, 43, 0, 0)}
+        For Each l_Table As Action(Of DeviceConversionTable) In l_Tables
+            Using l_Screen As New Screen("VolumeMassLengthSimulation", Sub(h) l_Table(h.Device.Behaviours.OfType(Of DeviceConversionTable)().Single()))
                 WaitFor(Function() False, 300)
                 Assert.False(l_Screen.Control.Enabled)
                 Assert.Empty(l_Screen.Host.Environment.Messages)

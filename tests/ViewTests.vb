@@ -58,6 +58,10 @@ Public Class ViewTests
         Return l_View
     End Function
 
+    Private Shared Function Table(ByVal a_Host As Host) As DeviceConversionTable
+        Return a_Host.Device.Behaviours.OfType(Of DeviceConversionTable)().Single()
+    End Function
+
     Private Shared Function Watch(ByVal a_Host As Host) As ReadWatch
         Dim l_Watch As New ReadWatch()
         a_Host.Device.Behaviours.Add(l_Watch)
@@ -150,8 +154,9 @@ Public Class ViewTests
     <Fact>
     Public Sub TankViewVolumeMassLinLevel_DrawsTheValueAsShareOfTheTablesLastPair()
         Dim l_Host As Host = NewHost()
+        ' The device's table (pairs 0, 20, 50); the host data's volume is 12.5.
+        Table(l_Host).SetTable(5, 45, 43, 0, 0, 2, 20, 5, 50)
         Dim l_Form As Form = Nothing
-        ' The host data's table: pairs 0, 20, 50 in use (a fourth, 120, is not).
         Dim l_View = Show(l_Host, "TankViewVolumeMassLinLevel", l_Form)
         Assert.True(ShowsShare(l_View, True, 25))
         Assert.Equal("12.50 m³", TankText(l_View, "LabelLevelOrDistance"))
@@ -162,7 +167,8 @@ Public Class ViewTests
     <Fact>
     Public Sub TankViewUllageVolumeMassLinDistance_DrawsTheValueAsShareOfThePairCountsLastPair()
         Dim l_Host As Host = NewHost()
-        l_Host.Device.Item("ConversionPairsInUse") = "2"
+        ' Two pairs in use of the 50 the view is given: the second one (20) is the maximum.
+        Table(l_Host).SetTable(5, 45, 43, 0, 0, 2, 20)
         l_Host.Device.Item("UllageVolume") = "5"
         Dim l_Form As Form = Nothing
         Dim l_View = Show(l_Host, "TankViewUllageVolumeMassLinDistance", l_Form)
@@ -191,7 +197,8 @@ Public Class ViewTests
     Public Sub TableViews_WithoutAValidTableTheMaximumIs0AndTheShare0(ByVal a_Job As String, ByVal a_Level As Boolean)
         Dim l_Host As Host = NewHost()
         Dim l_Watch As ReadWatch = Watch(l_Host)
-        l_Host.Device.Item("ConversionValid") = "0"
+        ' Two pairs whose conversion values don't rise: the device calls the table not valid.
+        Table(l_Host).SetTable(5, 45, 43, 0, 0, 5, 0)
         Dim l_Form As Form = Nothing
         Dim l_View = Show(l_Host, a_Job, l_Form)
         ' Step 1 and step 2 read, then the view waits for its retry: the last pair is never read.

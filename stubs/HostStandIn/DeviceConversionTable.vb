@@ -8,6 +8,9 @@
 '                              pair k (1..50); writing pair k stores it, the pairs stay in order
 '   ConversionTableValid       1 when the table holds two or more pairs whose lengths and
 '                              conversion values both rise, else 0
+'   ConversionTableEntry_Index / _LengthUnit / _Length / _ConversionUnit / _Conversion
+'                              one pair written in one command with its index (0 for the first
+'                              pair): stores it as pair index + 1, as writing that pair does
 '   ConversionWet_*            the wet calibration: a command carrying the adjusted unit and value
 '                              adds a pair of the device's current Level (in ConversionLengthUnit)
 '                              and that value as the next pair, and answers the pair's index (0 for
@@ -29,6 +32,8 @@ Public Class DeviceConversionTable
     Public Const PART_LENGTH As String = "_Length"
     Public Const PART_CONVERSION_UNIT As String = "_ConversionUnit"
     Public Const PART_CONVERSION As String = "_Conversion"
+    Public Const ITEM_ENTRY As String = "ConversionTableEntry"
+    Public Const PART_INDEX As String = "_Index"
 
     Public Const ITEM_LENGTH_UNIT As String = "ConversionLengthUnit"
     Public Const ITEM_LEVEL As String = "Level"
@@ -131,6 +136,8 @@ Public Class DeviceConversionTable
                 End SyncLock
             ElseIf l_Item.StartsWith(ITEM_PAIR, StringComparison.OrdinalIgnoreCase) Then
                 StorePairPart(l_Item, l_Value)
+            ElseIf l_Item.Equals(ITEM_ENTRY & PART_INDEX, StringComparison.OrdinalIgnoreCase) Then
+                StoreEntry(a_Device, l_Value)
             ElseIf l_Item.Equals(ITEM_WET_ADJUSTED_VALUE, StringComparison.OrdinalIgnoreCase) Then
                 AddWetPoint(a_Device)
             End If
@@ -204,6 +211,14 @@ Public Class DeviceConversionTable
                 Case PART_CONVERSION.ToLowerInvariant() : l_Pair.Conversion = ToDouble(a_Value)
             End Select
         End SyncLock
+    End Sub
+
+    ''' <summary>The pair of an entry write: the entry's four values (written in the same command) become pair index + 1.</summary>
+    Private Sub StoreEntry(ByVal a_Device As DeviceStandIn, ByVal a_Index As String)
+        Dim l_Name As String = ITEM_PAIR & (CInt(ToDouble(a_Index)) + 1).ToString(CultureInfo.InvariantCulture)
+        For Each l_Part As String In {PART_LENGTH_UNIT, PART_LENGTH, PART_CONVERSION_UNIT, PART_CONVERSION}
+            StorePairPart(l_Name & l_Part, If(a_Device.Item(ITEM_ENTRY & l_Part), "0"))
+        Next
     End Sub
 
     ''' <summary>The wet calibration: the current level and the value written become the next pair.</summary>
