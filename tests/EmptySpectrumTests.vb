@@ -88,6 +88,26 @@ Public Class EmptySpectrumTests
         End Using
     End Sub
 
+    ''' <summary>The screen's fields (the fixed IDs 1933 and 1929) edit the values the recording writes.</summary>
+    <Fact>
+    Public Sub RecordEmptySpectrum_TheScreensFieldsEditTheValuesTheRecordingWrites()
+        Dim h As Host = NewRecordingHost(DialogResult.Yes, DialogResult.Yes)
+        Dim l_Screen As Control = CType(h.Start("RecordEmptySpectrum"), Control)
+        Using f As Form = h.CreateForm(CType(l_Screen, DTMLib.Interfaces.IExternGUIControl), "RecordEmptySpectrum")
+            f.Show()
+            For Each l_Edit As String() In {New String() {"ParameterControl1", "4"}, New String() {"ParameterControlEmptySpectrumType", "2"}}
+                Dim l_Box As TextBox = Field(Of Control)(l_Screen, l_Edit(0)).Controls.OfType(Of TextBox)().Single()
+                l_Box.Text = l_Edit(1)
+                GetType(Control).GetMethod("OnValidated", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(l_Box, New Object() {EventArgs.Empty})
+            Next
+            Field(Of Button)(l_Screen, "Button_StartRecording").PerformClick()
+            Assert.True(WaitFor(Function() Field(Of Label)(l_Screen, "LabelComDone").Visible, 10000), String.Join(" | ", h.Environment.Messages))
+            Assert.Contains("ESR_PartialDistance=4", h.Device.WriteLog)
+            Assert.Contains("ESR_RecordingType=2", h.Device.WriteLog)
+            f.Close()
+        End Using
+    End Sub
+
     ''' <summary>Shows V2 with reference offset 0.2 and tank height 12 and waits for its initial read.</summary>
     Private Shared Function ShowV2(ByVal h As Host, ByRef a_Form As Form) As Control
         h.Device.Item("ReferenceOffset") = "0.2"
