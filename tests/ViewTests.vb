@@ -1,7 +1,6 @@
 ' The live tank views, the measurement page, the installation and quick setup pages, the current
 ' output chart and the device type selection, each started through its entry point as the host
 ' calls it and shown in the host's form.
-Imports System.Drawing
 Imports System.Reflection
 Imports DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900
 Imports JALDETO.GUI
