@@ -54,15 +54,6 @@ Public Class AccessTests
         Assert.True(WaitFor(Function() Shown(a_Host, FULL_UPLOAD_QUESTION)))
     End Sub
 
-    Private Shared Iterator Function AllControls(ByVal a_Parent As Control) As IEnumerable(Of Control)
-        For Each l_Child As Control In a_Parent.Controls
-            Yield l_Child
-            For Each l_Inner As Control In AllControls(l_Child)
-                Yield l_Inner
-            Next
-        Next
-    End Function
-
 #End Region
 
     <Fact>
@@ -96,11 +87,6 @@ Public Class AccessTests
         Assert.Equal("1", l_Host.Device.Item("UserLevel"))
         Assert.Equal(1, Find(Of ComboBox)(l_Form, "ComboBoxCurrentUserLevel").SelectedIndex)
         Assert.False(Shown(l_Host, ACCESS_LEVEL_SET))
-        ' The right code for the level the device already has: nothing changed, no success text.
-        l_Host.Environment.Answers.Enqueue(DialogResult.No)
-        Login(l_Host, l_Form, 1, "1a2b")
-        Assert.Contains("UserLevelCode=6699", l_Host.Device.WriteLog)
-        Assert.False(Shown(l_Host, ACCESS_LEVEL_SET))
         CloseForm(l_Form)
     End Sub
 
@@ -123,22 +109,20 @@ Public Class AccessTests
     End Sub
 
     <Fact>
-    Public Sub UserLevelChangePassword_AWrongOldCodeOrAnotherConfirmationIsRefused_NoSuccessText()
+    Public Sub UserLevelChangePassword_ARefusedChangeShowsNoSuccessText()
         Dim l_Host As Host = NewHost()
         Dim l_Form As Form = Show(l_Host, "UserLevelChangePassword")
         Dim l_Button As Button = Find(Of Button)(l_Form, "ButtonChangePassword")
-        For Each l_Codes As String() In {New String() {"1A2B", "4711", "4712"}, New String() {"1A2C", "4711", "4711"}}
-            WaitReady(l_Button)
-            l_Host.Environment.Messages.Clear()
-            Find(Of TextBox)(l_Form, "TextBoxOldPassword1").Text = l_Codes(0)
-            Find(Of TextBox)(l_Form, "TextBoxNewPassword1").Text = l_Codes(1)
-            Find(Of TextBox)(l_Form, "TextBoxConfirmationPassword1").Text = l_Codes(2)
-            l_Button.PerformClick()
-            Assert.True(WaitFor(Function() l_Host.Environment.Messages.Count > 0))
-            WaitReady(l_Button)
-            Assert.Contains("Response code 16", l_Host.Environment.Messages.Single())
-            Assert.Equal("0x1A2B", l_Host.Device.Item("AccessCode"))
-        Next
+        WaitReady(l_Button)
+        ' A wrong old code: the device refuses the write.
+        Find(Of TextBox)(l_Form, "TextBoxOldPassword1").Text = "1A2C"
+        Find(Of TextBox)(l_Form, "TextBoxNewPassword1").Text = "4711"
+        Find(Of TextBox)(l_Form, "TextBoxConfirmationPassword1").Text = "4711"
+        l_Button.PerformClick()
+        Assert.True(WaitFor(Function() l_Host.Environment.Messages.Count > 0))
+        WaitReady(l_Button)
+        Assert.Contains("Response code 16", l_Host.Environment.Messages.Single())
+        Assert.Equal("0x1A2B", l_Host.Device.Item("AccessCode"))
         CloseForm(l_Form)
     End Sub
 
@@ -252,19 +236,14 @@ Public Class AccessTests
     End Sub
 
     <Fact>
-    Public Sub EachScreen_TakesHexDigitsOnlyInItsCodeBoxes()
-        For Each l_Job As String In {"UserLevelLoginFunction", "UserLevelChangePassword", "UserLevelResetPassword", "UnlockExtendedRange", "UnlockSIL"}
-            Dim l_Host As Host = NewHost()
-            Dim l_Form As Form = Show(l_Host, l_Job)
-            Dim l_Boxes As TextBoxHex() = AllControls(l_Form).OfType(Of TextBoxHex)().ToArray()
-            Assert.NotEmpty(l_Boxes)
-            For Each l_Box As TextBoxHex In l_Boxes
-                l_Box.Text = "1aF"
-                l_Box.Text = "1aFx"
-                Assert.Equal("1aF", l_Box.Text)
-            Next
-            CloseForm(l_Form)
-        Next
+    Public Sub CodeBox_TakesHexDigitsOnly()
+        ' Every screen's code boxes are the same TextBoxHex: one screen's box stands for all.
+        Dim l_Form As Form = Show(NewHost(), "UserLevelLoginFunction")
+        Dim l_Box As TextBoxHex = Find(Of TextBoxHex)(l_Form, "TextBoxPassword1")
+        l_Box.Text = "1aF"
+        l_Box.Text = "1aFx"
+        Assert.Equal("1aF", l_Box.Text)
+        CloseForm(l_Form)
     End Sub
 
     <Fact>

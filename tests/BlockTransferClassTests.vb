@@ -1,7 +1,6 @@
-' The project's CBlockTransfer and CBlockTransferWrite against the device stand-in's block transfer.
-' Left out of the build until CBlockTransfer.vb and CBlockTransferWrite.vb are in the library build
-' (they need CTransactionManager, in MIDETRA_PrFunc_ha45B900.vb): then delete the #If and #End If.
-' They passed against the real classes in a separate build.
+' The error branches of the project's CBlockTransfer against the device stand-in's block transfer.
+' Its plain reads and CBlockTransferWrite's write run in the jobs' tests (EmptySpectrumTests,
+' ImportExportTests), the open port's error answer in BlockTransferErrorResponse_EndsThePreview.
 Imports System.Threading
 Imports DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900
 
@@ -32,72 +31,6 @@ Public Class BlockTransferClassTests
         a_Error = l_Error
         Return l_Data
     End Function
-
-    <Fact>
-    Public Sub ReadSequence_Port127_ReturnsTheEmptySpectrumCounts()
-        Dim l_Host As Host = NewOnlineHost()
-        l_Host.Device.Item(DeviceBlockTransfer.ITEM_DISTANCE) = "4"
-        Behaviour(l_Host).RecordEmptySpectrum(0, 20)
-        Dim l_Error As String = Nothing
-        Dim l_Data As Byte() = ReadPort(l_Host, 127, 64, l_Error)
-        Assert.Null(l_Error)
-        Assert.Equal(Behaviour(l_Host).PortData(127), l_Data)
-        ' As CRecordEmptySpectrum unpacks them: 1024 big-endian UInt32 counts, the echo at 4 m (line 200).
-        Dim l_Counts As Long() = SimpleHelpFunctions.FullByteArrayToUsignedIntegerAsLongArray(l_Data, 0, True)
-        Assert.Equal(1024, l_Counts.Length)
-        Assert.Equal(200, Array.IndexOf(l_Counts, l_Counts.Max()))
-        Assert.False(Behaviour(l_Host).IsPortOpen(127))
-    End Sub
-
-    <Fact>
-    Public Sub ReadSequence_Port132_UnpacksInto1024Lines()
-        Dim l_Host As Host = NewOnlineHost()
-        l_Host.Device.Item(DeviceBlockTransfer.ITEM_DISTANCE) = "3"
-        Behaviour(l_Host).RecordEmptySpectrum(2, 4.0)
-        Dim l_Error As String = Nothing
-        Dim l_Data As Byte() = ReadPort(l_Host, 132, 64, l_Error)
-        Assert.Null(l_Error)
-        Assert.Equal(0, l_Data.Length Mod 6)
-        ' As CRecordEmptySpectrumV2 unpacks them.
-        Dim l_Lines(1023) As UInt32
-        SimpleHelpFunctions.DecompressSpectrumLines(l_Lines, l_Data)
-        Dim l_Device As UInteger() = Behaviour(l_Host).EmptySpectrum()
-        For i As Integer = 0 To 1023
-            Assert.Equal(If(l_Device(i) > DeviceBlockTransfer.NOISE_THRESHOLD, l_Device(i), 0UI), l_Lines(i))
-        Next
-        Assert.Equal(150, Array.IndexOf(l_Lines, l_Lines.Max()))
-    End Sub
-
-    <Fact>
-    Public Sub WriteSequence_Port134_IsReadBackOnPort133()
-        Dim l_Host As Host = NewOnlineHost()
-        Dim l_Record As Byte() = Behaviour(l_Host).PortData(133)
-        ' Another recording type and an echo at line 300.
-        l_Record(3) = 3
-        Dim l_Packet As Byte() = {0, 1, 0, 0, 1, 44}
-        Dim l_Written As Byte() = l_Record.Concat(l_Packet).ToArray()
-        Dim l_Write As New CBlockTransferWrite(l_Host.Device)
-        Dim l_Sent As Boolean
-        AddHandler l_Write.SequenceSendSuccessful, Sub() l_Sent = True
-        Assert.True(l_Write.WriteSequence(134, l_Written, Globals.ALL_POSSIBLE_PORTS))
-        Assert.True(WaitFor(Function() l_Sent, 20000))
-
-        Dim l_Error As String = Nothing
-        Dim l_Read As Byte() = ReadPort(l_Host, 133, 32, l_Error)
-        Assert.Null(l_Error)
-        Dim l_Spectrum As New CEmptySpectrumData(l_Read)
-        Assert.Equal(3L, l_Spectrum.EmptySpectrumRecordingType)
-        Assert.Equal(65536L, l_Spectrum.EmptySpectrumLong(300))
-        Assert.Equal(l_Written.Length, l_Read.Length)
-    End Sub
-
-    <Fact>
-    Public Sub ReadSequence_UnknownPort_RaisesTheOpenPortError()
-        Dim l_Host As Host = NewOnlineHost()
-        Dim l_Error As String = Nothing
-        Assert.Null(ReadPort(l_Host, 200, 64, l_Error))
-        Assert.Equal("BT_ErrorOpenPort", l_Error)
-    End Sub
 
     <Fact>
     Public Sub ReadSequence_AccessRestricted_RetriesThenRaisesTheOpenPortError()

@@ -86,20 +86,16 @@ Public Class ConversionTableTests
         Application.DoEvents()
     End Sub
 
-    ''' <summary>The fixed file the jobs use without private dialogs, saved away while a test uses it.</summary>
-    Private Shared Function FixedFile(ByVal a_Extension As String) As String
-        Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "Senator2480" & a_Extension)
-    End Function
-
+    ''' <summary>Runs a test with the fixed file the jobs use without private dialogs; only in a temp folder.</summary>
     Private Shared Sub WithFixedFile(ByVal a_Extension As String, ByVal a_Test As Action(Of String))
-        Dim l_File As String = FixedFile(a_Extension)
-        Dim l_Saved As String = l_File & ".issue8"
-        If File.Exists(l_File) Then File.Move(l_File, l_Saved)
+        Dim l_Folder As String = Path.GetFullPath(Environment.GetFolderPath(Environment.SpecialFolder.Personal))
+        Assert.True(l_Folder.StartsWith(Path.GetFullPath(Path.GetTempPath())), "HOME must be a temp folder (./run-tests sets it): " & l_Folder)
+        Dim l_File As String = Path.Combine(l_Folder, "Senator2480" & a_Extension)
+        File.Delete(l_File)
         Try
             a_Test(l_File)
         Finally
-            If File.Exists(l_File) Then File.Delete(l_File)
-            If File.Exists(l_Saved) Then File.Move(l_Saved, l_File)
+            File.Delete(l_File)
         End Try
     End Sub
 

@@ -264,25 +264,14 @@ Public Class ImportExportTests
     End Sub
 
     <Fact>
-    Public Sub RecordingFile_Load_RefusesAWrongIdentificationAnUnknownBlockAndCountsThatDiffer()
+    Public Sub RecordingFile_Load_RefusesCountsThatDifferFromTheHeader()
+        ' A wrong identification and an unknown block are refused in the ImportExport job's test.
         Dim l_Folder As String = NewTempFolder()
         Try
             Dim l_Path As String = Path.Combine(l_Folder, "a.cfg")
-            Dim l_Good As Byte()
             NewRecordingFile("T", DateTime.Now).Save(l_Path)
-            l_Good = File.ReadAllBytes(l_Path)
-
-            Dim l_Bytes As Byte() = CType(l_Good.Clone(), Byte())
-            l_Bytes(4) = AscW("9"c)
-            File.WriteAllBytes(l_Path, l_Bytes)
-            Assert.Contains("Wrong File Identification", Assert.Throws(Of ArgumentException)(Function() New COW7400RecordingFile(l_Path, Nothing)).Message)
-
-            File.WriteAllBytes(l_Path, l_Good)
-            Append(l_Path, New Byte() {&H40, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0})
-            Assert.Equal("Corrupt configuration file!", Assert.Throws(Of CExceptionInvalidRecordingFile)(Function() New COW7400RecordingFile(l_Path, Nothing)).Message)
-
             ' Two comment blocks in the header, one in the file.
-            l_Bytes = CType(l_Good.Clone(), Byte())
+            Dim l_Bytes As Byte() = File.ReadAllBytes(l_Path)
             l_Bytes(121) = 2
             File.WriteAllBytes(l_Path, l_Bytes)
             Assert.Throws(Of CExceptionInvalidRecordingFile)(Function() New COW7400RecordingFile(l_Path, Nothing))

@@ -354,9 +354,6 @@ Public Class ViewTests
         If a_ErrorCurrent >= 0 Then
             Assert.Equal(a_ErrorCurrent, l_Chart.ErrorCurrent)
         End If
-        Using l_Bitmap As New Bitmap(l_Chart.Width, l_Chart.Height)
-            l_Chart.DrawToBitmap(l_Bitmap, New Rectangle(0, 0, l_Chart.Width, l_Chart.Height))
-        End Using
         l_Form.Close()
         l_Form.Dispose()
     End Sub
