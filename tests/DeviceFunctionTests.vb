@@ -1,5 +1,6 @@
 ' The device functions, the two-point calibrations and the wizard pages (issue 10), each through its
-' entry point as the host stand-in calls it, against the device stand-in's function protocol.
+' entry point as the host stand-in calls it, against the device stand-in's function protocol; and
+' the rules of the translator and the communication base these jobs rest on, through the screens.
 Imports System.Reflection
 Imports JALDETO.GUI
 
@@ -93,6 +94,65 @@ Public Class DeviceFunctionTests
 
 #End Region
 
+#Region "Rules of the translator and the communication base"
+
+    <Fact>
+    Public Sub Translator_AKeyWithoutEntryComesBackAsTheKey()
+        Dim l_Host As Host = NewHost()
+        l_Host.Data.Jobs("OneCommandReset")(1) = "Func_KeyWithoutEntry"
+        Dim l_Form As Form = Show(l_Host, "OneCommandReset")
+        Assert.Equal("Func_KeyWithoutEntry", Member(Of Label)(Page(l_Form), "Label1RestFunctionName").Text)
+        Assert.Equal("Device reset", Member(Of Label)(Page(l_Form), "LabelHeadline").Text)
+        CloseForm(l_Form)
+    End Sub
+
+    <Fact>
+    Public Sub CommunicationBase_EachCallEndsInOneEventAndItsValuesGoIntoTheSameArguments()
+        ' One write: one finished event.
+        Dim l_Host As Host = NewHost()
+        Dim l_Form As Form = Show(l_Host, "OneCommandReset")
+        Dim l_Finished As Integer = 0
+        AddHandler CType(Page(l_Form), CJaldetoAuxPrivateGUIComm).CommTransactionsFinished, Sub() l_Finished += 1
+        l_Host.Environment.Answers.Enqueue(DialogResult.Yes)
+        Assert.True(RunReset(l_Form, "Button1PerformReset"))
+        WaitFor(Function() False, 100)
+        Assert.Equal(1, l_Finished)
+        CloseForm(l_Form)
+
+        ' The reset function's reads put the device's state into the host's own argument objects.
+        l_Host = NewHost()
+        l_Host.Parameter("6011").IntValue = 0
+        l_Host.Parameter("6010").IntValue = 7
+        l_Form = Show(l_Host, "ResetFunction")
+        Dim l_Page As CJaldetoAuxPrivateGUIComm = CType(Page(l_Form), CJaldetoAuxPrivateGUIComm)
+        Dim l_States As New List(Of String)
+        Dim l_Errors As Integer = 0
+        AddHandler l_Page.CommTransactionsFinished, Sub() l_States.Add(l_Host.Parameter("6004").Value)
+        AddHandler l_Page.CommTransactionsFinishedWithError, Sub(a) l_Errors += 1
+        l_Host.Environment.Answers.Enqueue(DialogResult.Yes)
+        Assert.True(RunReset(l_Form, "Button1PerformReset"))
+        Assert.Same(l_Host.Parameter("6004"), l_Host.Arguments(5))
+        Assert.Contains("3", l_States)
+        Assert.Equal("0", l_States.Last())
+        Assert.Equal(0, l_Errors)
+
+        ' A read whose six items all answer an error ends in one error event; the run ends there,
+        ' nothing is written.
+        l_States.Clear()
+        Dim l_Written As Integer = l_Host.Device.WriteLog.Count
+        Functions(l_Host).ResponseCode = 16
+        l_Host.Environment.Answers.Enqueue(DialogResult.Yes)
+        Assert.True(RunReset(l_Form, "Button1PerformReset"))
+        WaitFor(Function() False, 100)
+        Assert.Empty(l_States)
+        Assert.Equal(1, l_Errors)
+        Assert.Equal(l_Written, l_Host.Device.WriteLog.Count)
+        Assert.Equal(0, Member(Of ProgressBar)(Page(l_Form), "m_Progressbar").Value)
+        CloseForm(l_Form)
+    End Sub
+
+#End Region
+
 #Region "ResetFunction, ResetDisplayNVRAM"
 
     <Fact>
@@ -139,21 +199,6 @@ Public Class DeviceFunctionTests
 #End Region
 
 #Region "The function protocol's branches"
-
-    <Fact>
-    Public Sub FunctionProtocol_AFailedReadEndsTheRunWithoutWriting()
-        ' The function items answer an error: the run ends at its first read, nothing is written.
-        Dim l_Host As Host = NewHost()
-        l_Host.Parameter("6011").IntValue = 0
-        Dim l_Form As Form = Show(l_Host, "ResetFunction")
-        Functions(l_Host).ResponseCode = 16
-        l_Host.Environment.Answers.Enqueue(DialogResult.Yes)
-        Assert.True(RunReset(l_Form, "Button1PerformReset"))
-        Assert.Contains(": Do you really want to perform the reset?", l_Host.Environment.Messages)
-        Assert.Empty(l_Host.Device.WriteLog)
-        Assert.Equal(0, Member(Of ProgressBar)(Page(l_Form), "m_Progressbar").Value)
-        CloseForm(l_Form)
-    End Sub
 
     <Fact>
     Public Sub FunctionProtocol_WaitsWhileTheDeviceReadsBusyBeforeTheReset()
