@@ -18,6 +18,15 @@ Public Class TrendTests
         Return l_Trend
     End Function
 
+    ''' <summary>
+    ''' Makes the device's one conversion table (the table screens' DeviceConversionTable) a table of
+    ''' the type covering the tank: level 0, 3, 6, 9, 12 m -> 0, 2000, 6000, 10000, 12000 (length unit
+    ''' m, the value in a_Unit, a plain HART code as the table screens write it).
+    ''' </summary>
+    Private Shared Sub SetTable(ByVal a_Host As Host, ByVal a_Type As Integer, ByVal a_Unit As Integer)
+        a_Host.Device.Behaviours.OfType(Of DeviceConversionTable)().Single().SetTable(a_Type, 45, a_Unit, 0, 0, 3, 2000, 6, 6000, 9, 10000, 12, 12000)
+    End Sub
+
     ''' <summary>Records until a_Count data sets are there.</summary>
     Private Shared Sub Record(ByVal a_Trend As TrendHost, ByVal a_Count As Integer)
         a_Trend.StartRecording()
@@ -76,15 +85,17 @@ Public Class TrendTests
     ''' <summary>Job "record process values": every data set holds the device's values of that moment.</summary>
     <Fact>
     Public Sub Record_ReadsDataSetsWhoseValuesFollowTheMovingDistance_ConfigurationAgainOnlyWhenItsCounterChanged()
-        Using l_Trend As TrendHost = NewTrend()
+        Using l_Trend As TrendHost = NewTrend(Sub(h) SetTable(h, 5, 43))
             Record(l_Trend, 3)
             Dim l_Sets As CTrendData() = Sets(l_Trend)
             For Each l_Set As CTrendData In l_Sets
                 Dim l_Values As CMeasurementData = l_Set.MeasurementValues
                 Assert.InRange(l_Values.DistanceValue, 4.5, 5.5)
                 Assert.Equal(12 - l_Values.DistanceValue, l_Values.LevelValue, 9)
-                ' Conversion to volume through the table (level 6 m -> 6000 L, 9 m -> 10000 L, 12 m -> 12000 L).
+                ' Conversion to volume through the table (level 6 m -> 6000 m³, 9 m -> 10000 m³, 12 m -> 12000 m³),
+                ' in the table's unit (HART 43, m³) as class and code (68 * 256 + 43).
                 Assert.Equal(6000 + (l_Values.LevelValue - 6) * 4000 / 3, l_Values.VolumeValue, 6)
+                Assert.Equal(17451, l_Values.VolumeUnitCode)
                 Assert.Equal(12000 - l_Values.VolumeValue, l_Values.UllageVolumeValue, 6)
                 Assert.Equal(5, l_Set.FullConfiguration.ConversionType)
                 Assert.Equal(4 + 16 * l_Values.LevelValue / 12, l_Values.Current, 6)
@@ -123,12 +134,12 @@ Public Class TrendTests
     ''' 10 volume flow), else the notice and no curve.
     ''' </summary>
     <Theory>
-    <InlineData(4, "CLevelLinValue,CDistanceLinValue")>
-    <InlineData(5, "CVolumeValue,CUllageVolumeValue")>
-    <InlineData(6, "CMassValue,CUllageMassValue")>
-    <InlineData(10, "CVolumeFlowValue")>
-    Public Sub SensorTrends_EachShowsItsOwnProcessValue_TheConvertedOnesOnlyForTheirConversion(ByVal a_ConversionType As Integer, ByVal a_Converted As String)
-        Using l_Trend As TrendHost = NewTrend(Sub(h) h.Device.Item("ConversionType") = a_ConversionType.ToString())
+    <InlineData(4, 45, "CLevelLinValue,CDistanceLinValue")>
+    <InlineData(5, 43, "CVolumeValue,CUllageVolumeValue")>
+    <InlineData(6, 61, "CMassValue,CUllageMassValue")>
+    <InlineData(10, 28, "CVolumeFlowValue")>
+    Public Sub SensorTrends_EachShowsItsOwnProcessValue_TheConvertedOnesOnlyForTheirConversion(ByVal a_ConversionType As Integer, ByVal a_Unit As Integer, ByVal a_Converted As String)
+        Using l_Trend As TrendHost = NewTrend(Sub(h) SetTable(h, a_ConversionType, a_Unit))
             Record(l_Trend, 2)
             Dim l_Values As CMeasurementData() = Sets(l_Trend).Select(Function(s) s.MeasurementValues).ToArray()
             Dim l_Expected As New Dictionary(Of String, Func(Of CMeasurementData, Double)) From {
@@ -138,7 +149,9 @@ Public Class TrendTests
                 {"CMassValue", Function(v) v.MassValue}, {"CUllageMassValue", Function(v) v.UllageMassValue},
                 {"CVolumeFlowValue", Function(v) v.VolumeFlow}}
             Dim l_Shown As String() = {"CDistanceValue", "CLevel", "CReflectionValue"}.Concat(a_Converted.Split(","c)).ToArray()
-            ' The device converts the level through its table (6 m -> 6000, 9 m -> 10000).
+            ' The device converts the level through its table (6 m -> 6000, 9 m -> 10000), whose type
+            ' the trend reads as the conversion.
+            Assert.Equal(a_ConversionType, Sets(l_Trend)(1).FullConfiguration.ConversionType)
             Assert.Equal(6000 + (l_Values(1).LevelValue - 6) * 4000 / 3, l_Expected(l_Shown(3))(l_Values(1)), 6)
             For Each l_Pair As KeyValuePair(Of String, Func(Of CMeasurementData, Double)) In l_Expected
                 If l_Shown.Contains(l_Pair.Key) Then

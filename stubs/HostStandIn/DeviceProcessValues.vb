@@ -3,11 +3,14 @@
 ' its start value; everything else follows from it when it is read:
 '   Level = TankHeight - Distance, SensorValue = Distance, PercentRange = Level / TankHeight,
 '   LoopCurrent = 4 + 16 mA * PercentRange, Reflection follows the level, the temperatures drift slowly.
-' The conversion table (LinTable_Count points LinTable_Measured<i> -> LinTable_Linearized<i>) maps the
-' level to the variable of the configured conversion (ConversionType): 4 LevelLin (and
-' DistanceLin = the table at the tank height - LevelLin), 5 Volume (and UllageVolume likewise),
-' 6 Mass (and UllageMass), 10 VolumeFlow. Without its conversion LevelLin and DistanceLin are the
-' level and the distance, the other variables 0.
+' The device's one conversion table (DeviceConversionTable, the table the table screens write) maps
+' the level (its pairs' lengths, taken in m as all lengths here) to the variable of the table's type:
+' 4 LevelLin (and DistanceLin = the table at the tank height - LevelLin), 5 Volume (and UllageVolume
+' likewise), 6 Mass (and UllageMass), 10 VolumeFlow; that variable's unit code item (VolumeUnitCode,
+' MassUnitCode, VolumeFlowUnitCode) is the table's conversion unit as class * 256 + HART code, the
+' form the trend recorder reads (a pair keeps the plain HART code, e.g. 43, or class and code, e.g.
+' 17451, as written). Without its conversion LevelLin and DistanceLin are the level and the
+' distance, the other variables 0.
 ' The values move only while Measuring is on (the trend recorder turns it on); otherwise the items
 ' keep the values stored in them, as the other jobs set them.
 ' NE107: HART command 48 bytes 0-3 (Cmd48_Byte0..3) have bit i set while the detailed status word i
@@ -33,16 +36,18 @@ Public Class DeviceProcessValues
     Public Const ITEM_ULLAGE_VOLUME As String = "UllageVolume"
     Public Const ITEM_ULLAGE_MASS As String = "UllageMass"
     Public Const ITEM_VOLUME_FLOW As String = "VolumeFlow"
-    Public Const ITEM_CONVERSION_TYPE As String = "ConversionType"
     Public Const ITEM_REFLECTION As String = "Reflection"
     Public Const ITEM_LOOP_CURRENT As String = "LoopCurrent"
     Public Const ITEM_PERCENT_RANGE As String = "PercentRange"
     Public Const ITEM_SENSOR_TEMPERATURE As String = "SensorTemperature"
     Public Const ITEM_CONVERTER_TEMPERATURE As String = "ConverterTemperature"
-    ''' <summary>The conversion table: number of points, then per point i (from 0) its level and its volume.</summary>
-    Public Const ITEM_TABLE_COUNT As String = "LinTable_Count"
-    Public Const ITEM_TABLE_MEASURED As String = "LinTable_Measured"
-    Public Const ITEM_TABLE_LINEARIZED As String = "LinTable_Linearized"
+    Public Const ITEM_VOLUME_UNIT_CODE As String = "VolumeUnitCode"
+    Public Const ITEM_MASS_UNIT_CODE As String = "MassUnitCode"
+    Public Const ITEM_VOLUME_FLOW_UNIT_CODE As String = "VolumeFlowUnitCode"
+    ''' <summary>The unit classes of the class and code form (class * 256 + HART code).</summary>
+    Public Const CLASS_VOLUME As Integer = 68
+    Public Const CLASS_MASS As Integer = 71
+    Public Const CLASS_VOLUME_FLOW As Integer = 66
     Public Const ITEM_CMD48_BYTE As String = "Cmd48_Byte"
     Public Const ITEM_DETAILED_STATUS As String = "NE107_DetailedStatus"
 
@@ -83,9 +88,11 @@ Public Class DeviceProcessValues
         Dim l_Height As Double = Value(ITEM_TANK_HEIGHT, 12)
         Dim l_Distance As Double = m_MeanDistance + Amplitude * Math.Sin(l_Phase)
         Dim l_Level As Double = l_Height - l_Distance
-        Dim l_Type As Integer = CInt(Value(ITEM_CONVERSION_TYPE, 0))
-        Dim l_Converted As Double = Linearize(l_Level)
-        Dim l_Ullage As Double = Linearize(l_Height) - l_Converted
+        Dim l_Table As DeviceConversionTable = m_Device.Behaviours.OfType(Of DeviceConversionTable)().FirstOrDefault()
+        Dim l_Pairs As DeviceConversionTable.Pair() = If(l_Table IsNot Nothing, l_Table.Pairs(), New DeviceConversionTable.Pair() {})
+        Dim l_Type As Integer = If(l_Table IsNot Nothing, l_Table.TableType, 0)
+        Dim l_Converted As Double = Linearize(l_Pairs, l_Level)
+        Dim l_Ullage As Double = Linearize(l_Pairs, l_Height) - l_Converted
         Dim l_Percent As Double = If(l_Height > 0, Math.Max(0, Math.Min(100, 100 * l_Level / l_Height)), 0)
         Dim l_Temperature As Double = m_MeanTemperature + 0.5 * Math.Sin(l_Phase / 4)
         SetValue(ITEM_DISTANCE, l_Distance)
@@ -98,6 +105,13 @@ Public Class DeviceProcessValues
         SetValue(ITEM_MASS, If(l_Type = 6, l_Converted, 0))
         SetValue(ITEM_ULLAGE_MASS, If(l_Type = 6, l_Ullage, 0))
         SetValue(ITEM_VOLUME_FLOW, If(l_Type = 10, l_Converted, 0))
+        If l_Pairs.Length > 0 Then
+            Select Case l_Type
+                Case 5 : SetUnitCode(ITEM_VOLUME_UNIT_CODE, CLASS_VOLUME, l_Pairs(0).ConversionUnit)
+                Case 6 : SetUnitCode(ITEM_MASS_UNIT_CODE, CLASS_MASS, l_Pairs(0).ConversionUnit)
+                Case 10 : SetUnitCode(ITEM_VOLUME_FLOW_UNIT_CODE, CLASS_VOLUME_FLOW, l_Pairs(0).ConversionUnit)
+            End Select
+        End If
         SetValue(ITEM_PERCENT_RANGE, l_Percent)
         SetValue(ITEM_LOOP_CURRENT, 4 + 16 * l_Percent / 100)
         SetValue(ITEM_REFLECTION, 40 + l_Percent / 5)
@@ -105,20 +119,19 @@ Public Class DeviceProcessValues
         SetValue(ITEM_CONVERTER_TEMPERATURE, l_Temperature + 5)
     End Sub
 
-    ''' <summary>The conversion table's value at a level: linear between its points, held beyond its ends; the level itself without a table.</summary>
-    Public Function Linearize(ByVal a_Level As Double) As Double
-        Dim l_Count As Integer = CInt(Value(ITEM_TABLE_COUNT, 0))
-        If l_Count < 1 Then
+    ''' <summary>The conversion table's value at a level: linear between its pairs, held beyond its ends; the level itself without a table.</summary>
+    Public Shared Function Linearize(ByVal a_Pairs As DeviceConversionTable.Pair(), ByVal a_Level As Double) As Double
+        If a_Pairs.Length < 1 Then
             Return a_Level
         End If
-        Dim l_X0 As Double = Value(ITEM_TABLE_MEASURED & 0, 0)
-        Dim l_Y0 As Double = Value(ITEM_TABLE_LINEARIZED & 0, 0)
+        Dim l_X0 As Double = a_Pairs(0).Length
+        Dim l_Y0 As Double = a_Pairs(0).Conversion
         If a_Level <= l_X0 Then
             Return l_Y0
         End If
-        For i As Integer = 1 To l_Count - 1
-            Dim l_X1 As Double = Value(ITEM_TABLE_MEASURED & i, 0)
-            Dim l_Y1 As Double = Value(ITEM_TABLE_LINEARIZED & i, 0)
+        For i As Integer = 1 To a_Pairs.Length - 1
+            Dim l_X1 As Double = a_Pairs(i).Length
+            Dim l_Y1 As Double = a_Pairs(i).Conversion
             If a_Level <= l_X1 Then
                 Return If(l_X1 > l_X0, l_Y0 + (l_Y1 - l_Y0) * (a_Level - l_X0) / (l_X1 - l_X0), l_Y1)
             End If
@@ -167,6 +180,14 @@ Public Class DeviceProcessValues
 
     Private Sub SetValue(ByVal a_Item As String, ByVal a_Value As Double)
         m_Device.Item(a_Item) = a_Value.ToString("R", CultureInfo.InvariantCulture)
+    End Sub
+
+    ''' <summary>A unit code item as class * 256 + the HART code of a table unit (a plain code, or already with its class).</summary>
+    Private Sub SetUnitCode(ByVal a_Item As String, ByVal a_Class As Integer, ByVal a_TableUnit As String)
+        Dim l_Unit As Double
+        If Double.TryParse(a_TableUnit, NumberStyles.Float, CultureInfo.InvariantCulture, l_Unit) Then
+            m_Device.Item(a_Item) = (a_Class * 256 + (CInt(l_Unit) And &HFF)).ToString(CultureInfo.InvariantCulture)
+        End If
     End Sub
 
 End Class

@@ -336,10 +336,12 @@ Public Class TrendHost
 
 #Region "Program"
 
-    Public Const USAGE As String = "HostStandIn --trend [seconds] [--interval ms] [--time-signal] [--device item=value] [--file rec.dat] [--screenshots folder] [--close-after seconds]"
+    Public Const USAGE As String = "HostStandIn --trend [seconds] [--interval ms] [--time-signal] [--device item=value] [--table type[:level/value,...]] [--file rec.dat] [--screenshots folder] [--close-after seconds]"
 
     ''' <summary>
-    ''' HostStandIn --trend [seconds] [options] (USAGE): with the device's values changed first (--device),
+    ''' HostStandIn --trend [seconds] [options] (USAGE): with the device's values changed first (--device)
+    ''' and its conversion table made new (--table: the type and its pairs, level in m / value; without
+    ''' pairs the table's values stay, in the type's unit),
     ''' records for the seconds (default 5), saves the recording and loads it again, shows each
     ''' display in turn (a screenshot of each into the folder) and stays open until closed.
     ''' </summary>
@@ -351,6 +353,7 @@ Public Class TrendHost
         Dim l_Shots As String = Nothing
         Dim l_CloseAfter As Double = -1
         Dim l_DeviceSets As New List(Of String)
+        Dim l_Table As String = Nothing
         Dim i As Integer = 1
         If i < a_CmdArgs.Length AndAlso Not a_CmdArgs(i).StartsWith("--") Then
             l_Seconds = FunctionArgument.ToDouble(a_CmdArgs(i))
@@ -365,6 +368,7 @@ Public Class TrendHost
                 Case "--screenshots" : l_Shots = l_Next : i += 1
                 Case "--close-after" : l_CloseAfter = FunctionArgument.ToDouble(l_Next) : i += 1
                 Case "--device" : l_DeviceSets.Add(l_Next) : i += 1
+                Case "--table" : l_Table = l_Next : i += 1
                 Case Else
                     Console.WriteLine(USAGE)
                     Return 2
@@ -379,6 +383,9 @@ Public Class TrendHost
             Dim l_Pos As Integer = l_Set.IndexOf("="c)
             l_Host.Device.Item(l_Set.Substring(0, l_Pos)) = l_Set.Substring(l_Pos + 1)
         Next
+        If l_Table IsNot Nothing Then
+            SetTable(l_Host.Device, l_Table)
+        End If
         Using l_Trend As New TrendHost(l_Host)
             l_Trend.Interval = l_Interval
             If l_TimeSignal Then
@@ -432,6 +439,26 @@ Public Class TrendHost
         End Using
         Return 0
     End Function
+
+    ''' <summary>
+    ''' Makes the device's conversion table new from "type[:level/value,...]" (e.g. "6:0/0,12/12000"),
+    ''' in the units the table screens write: the length unit ConversionLengthUnit, the value's unit
+    ''' by the type (4 ConversionLengthUnit, 5 ConversionVolumeUnit, 6 ConversionMassUnit, 10
+    ''' ConversionFlowUnit); without pairs the table's values stay.
+    ''' </summary>
+    Private Shared Sub SetTable(ByVal a_Device As DeviceStandIn, ByVal a_Text As String)
+        Dim l_Table As DeviceConversionTable = a_Device.Behaviours.OfType(Of DeviceConversionTable)().Single()
+        Dim l_Parts As String() = a_Text.Split(":"c)
+        Dim l_Type As Integer = CInt(FunctionArgument.ToDouble(l_Parts(0)))
+        Dim l_Values As Double()
+        If l_Parts.Length > 1 Then
+            l_Values = l_Parts(1).Split(","c, "/"c).Select(Function(v) FunctionArgument.ToDouble(v)).ToArray()
+        Else
+            l_Values = l_Table.Pairs().SelectMany(Function(p) {p.Length, p.Conversion}).ToArray()
+        End If
+        Dim l_UnitItem As String = If(l_Type = 5, "ConversionVolumeUnit", If(l_Type = 6, "ConversionMassUnit", If(l_Type = 10, "ConversionFlowUnit", "ConversionLengthUnit")))
+        l_Table.SetTable(l_Type, CInt(FunctionArgument.ToDouble(a_Device.Item("ConversionLengthUnit"))), CInt(FunctionArgument.ToDouble(a_Device.Item(l_UnitItem))), l_Values)
+    End Sub
 
     ''' <summary>Saves a picture of the window as it is on the screen.</summary>
     Public Sub Screenshot(ByVal a_File As String)
