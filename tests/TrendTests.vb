@@ -85,17 +85,18 @@ Public Class TrendTests
     ''' <summary>Job "record process values": every data set holds the device's values of that moment.</summary>
     <Fact>
     Public Sub Record_ReadsDataSetsWhoseValuesFollowTheMovingDistance_ConfigurationAgainOnlyWhenItsCounterChanged()
-        Using l_Trend As TrendHost = NewTrend(Sub(h) SetTable(h, 5, 43))
+        Using l_Trend As TrendHost = NewTrend(Sub(h) SetTable(h, 5, 41))
             Record(l_Trend, 3)
             Dim l_Sets As CTrendData() = Sets(l_Trend)
             For Each l_Set As CTrendData In l_Sets
                 Dim l_Values As CMeasurementData = l_Set.MeasurementValues
                 Assert.InRange(l_Values.DistanceValue, 4.5, 5.5)
                 Assert.Equal(12 - l_Values.DistanceValue, l_Values.LevelValue, 9)
-                ' Conversion to volume through the table (level 6 m -> 6000 m³, 9 m -> 10000 m³, 12 m -> 12000 m³),
-                ' in the table's unit (HART 43, m³) as class and code (68 * 256 + 43).
+                ' Conversion to volume through the table (level 6 m -> 6000 L, 9 m -> 10000 L, 12 m -> 12000 L),
+                ' in the table's unit (HART 41, L) as class and code (68 * 256 + 41), also the unit setting.
                 Assert.Equal(6000 + (l_Values.LevelValue - 6) * 4000 / 3, l_Values.VolumeValue, 6)
-                Assert.Equal(17451, l_Values.VolumeUnitCode)
+                Assert.Equal(17449, l_Values.VolumeUnitCode)
+                Assert.Equal(17449, l_Set.FullConfiguration.ConversionClassAndUnitCode)
                 Assert.Equal(12000 - l_Values.VolumeValue, l_Values.UllageVolumeValue, 6)
                 Assert.Equal(5, l_Set.FullConfiguration.ConversionType)
                 Assert.Equal(4 + 16 * l_Values.LevelValue / 12, l_Values.Current, 6)

@@ -7,9 +7,9 @@
 ' the level (its pairs' lengths, taken in m as all lengths here) to the variable of the table's type:
 ' 4 LevelLin (and DistanceLin = the table at the tank height - LevelLin), 5 Volume (and UllageVolume
 ' likewise), 6 Mass (and UllageMass), 10 VolumeFlow; that variable's unit code item (VolumeUnitCode,
-' MassUnitCode, VolumeFlowUnitCode) is the table's conversion unit as class * 256 + HART code, the
-' form the trend recorder reads (a pair keeps the plain HART code, e.g. 43, or class and code, e.g.
-' 17451, as written). Without its conversion LevelLin and DistanceLin are the level and the
+' MassUnitCode, VolumeFlowUnitCode) and unit setting (VolumeUnitClassAndCode, ...) answer the table's
+' conversion unit as class * 256 + HART code, the form the trend recorder reads (a pair keeps the
+' plain HART code, e.g. 43, or class and code, e.g. 17451, as written). Without its conversion LevelLin and DistanceLin are the level and the
 ' distance, the other variables 0.
 ' The values move only while Measuring is on (the trend recorder turns it on); otherwise the items
 ' keep the values stored in them, as the other jobs set them.
@@ -44,10 +44,14 @@ Public Class DeviceProcessValues
     Public Const ITEM_VOLUME_UNIT_CODE As String = "VolumeUnitCode"
     Public Const ITEM_MASS_UNIT_CODE As String = "MassUnitCode"
     Public Const ITEM_VOLUME_FLOW_UNIT_CODE As String = "VolumeFlowUnitCode"
-    ''' <summary>The unit classes of the class and code form (class * 256 + HART code).</summary>
-    Public Const CLASS_VOLUME As Integer = 68
-    Public Const CLASS_MASS As Integer = 71
-    Public Const CLASS_VOLUME_FLOW As Integer = 66
+    Public Const ITEM_VOLUME_UNIT_SETTING As String = "VolumeUnitClassAndCode"
+    Public Const ITEM_MASS_UNIT_SETTING As String = "MassUnitClassAndCode"
+    Public Const ITEM_VOLUME_FLOW_UNIT_SETTING As String = "VolumeFlowUnitClassAndCode"
+    ''' <summary>Per table type the unit class (class * 256 + HART code) and the unit items of its variable.</summary>
+    Private Shared ReadOnly UNIT_CLASSES As New Dictionary(Of Integer, Integer) From {{5, 68}, {6, 71}, {10, 66}}
+    Private Shared ReadOnly UNIT_ITEMS As New Dictionary(Of Integer, String()) From {
+        {5, {ITEM_VOLUME_UNIT_CODE, ITEM_VOLUME_UNIT_SETTING}}, {6, {ITEM_MASS_UNIT_CODE, ITEM_MASS_UNIT_SETTING}},
+        {10, {ITEM_VOLUME_FLOW_UNIT_CODE, ITEM_VOLUME_FLOW_UNIT_SETTING}}}
     Public Const ITEM_CMD48_BYTE As String = "Cmd48_Byte"
     Public Const ITEM_DETAILED_STATUS As String = "NE107_DetailedStatus"
 
@@ -105,13 +109,6 @@ Public Class DeviceProcessValues
         SetValue(ITEM_MASS, If(l_Type = 6, l_Converted, 0))
         SetValue(ITEM_ULLAGE_MASS, If(l_Type = 6, l_Ullage, 0))
         SetValue(ITEM_VOLUME_FLOW, If(l_Type = 10, l_Converted, 0))
-        If l_Pairs.Length > 0 Then
-            Select Case l_Type
-                Case 5 : SetUnitCode(ITEM_VOLUME_UNIT_CODE, CLASS_VOLUME, l_Pairs(0).ConversionUnit)
-                Case 6 : SetUnitCode(ITEM_MASS_UNIT_CODE, CLASS_MASS, l_Pairs(0).ConversionUnit)
-                Case 10 : SetUnitCode(ITEM_VOLUME_FLOW_UNIT_CODE, CLASS_VOLUME_FLOW, l_Pairs(0).ConversionUnit)
-            End Select
-        End If
         SetValue(ITEM_PERCENT_RANGE, l_Percent)
         SetValue(ITEM_LOOP_CURRENT, 4 + 16 * l_Percent / 100)
         SetValue(ITEM_REFLECTION, 40 + l_Percent / 5)
@@ -164,6 +161,8 @@ Public Class DeviceProcessValues
                 Next
                 m_Device.Item(a_Item) = l_Bits.ToString(CultureInfo.InvariantCulture)
             End If
+        ElseIf UNIT_ITEMS.Values.Any(Function(u) u.Contains(a_Item, StringComparer.OrdinalIgnoreCase)) Then
+            SetUnitCodes()
         End If
         Return 0
     End Function
@@ -182,11 +181,21 @@ Public Class DeviceProcessValues
         m_Device.Item(a_Item) = a_Value.ToString("R", CultureInfo.InvariantCulture)
     End Sub
 
-    ''' <summary>A unit code item as class * 256 + the HART code of a table unit (a plain code, or already with its class).</summary>
-    Private Sub SetUnitCode(ByVal a_Item As String, ByVal a_Class As Integer, ByVal a_TableUnit As String)
+    ''' <summary>
+    ''' The unit code and unit setting of the table's variable: class * 256 + the HART code of the
+    ''' table's conversion unit (a plain code, or already with its class); nothing without pairs.
+    ''' </summary>
+    Private Sub SetUnitCodes()
+        Dim l_Table As DeviceConversionTable = m_Device.Behaviours.OfType(Of DeviceConversionTable)().FirstOrDefault()
+        If l_Table Is Nothing OrElse Not UNIT_ITEMS.ContainsKey(l_Table.TableType) Then
+            Return
+        End If
+        Dim l_Pairs As DeviceConversionTable.Pair() = l_Table.Pairs()
         Dim l_Unit As Double
-        If Double.TryParse(a_TableUnit, NumberStyles.Float, CultureInfo.InvariantCulture, l_Unit) Then
-            m_Device.Item(a_Item) = (a_Class * 256 + (CInt(l_Unit) And &HFF)).ToString(CultureInfo.InvariantCulture)
+        If l_Pairs.Length > 0 AndAlso Double.TryParse(l_Pairs(0).ConversionUnit, NumberStyles.Float, CultureInfo.InvariantCulture, l_Unit) Then
+            For Each l_Item As String In UNIT_ITEMS(l_Table.TableType)
+                m_Device.Item(l_Item) = (UNIT_CLASSES(l_Table.TableType) * 256 + (CInt(l_Unit) And &HFF)).ToString(CultureInfo.InvariantCulture)
+            Next
         End If
     End Sub
 
