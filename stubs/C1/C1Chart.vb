@@ -745,9 +745,8 @@ Namespace Global.C1.Win.C1Chart
         Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
             MyBase.OnMouseUp(e)
             If m_DragAxis IsNot Nothing Then
-                Dim l_Axis As Axis = m_DragAxis
                 m_DragAxis = Nothing
-                RaiseEvent AxisScroll(Me, New AxisScrollEventArgs(l_Axis))
+                RaiseEvent AxisScroll(Me, New AxisScrollEventArgs())
                 RaiseEvent ChartChanged(Me, EventArgs.Empty)
             ElseIf m_Zooming Then
                 m_Zooming = False

@@ -110,12 +110,6 @@ Namespace Global.C1.Win.C1Chart
     ''' <summary>Raised by C1Chart.AxisScroll after the user moved an axis scroll bar.</summary>
     Public Class AxisScrollEventArgs
         Inherits EventArgs
-
-        Friend ReadOnly m_Axis As Axis
-
-        Friend Sub New(ByVal a_Axis As Axis)
-            m_Axis = a_Axis
-        End Sub
     End Class
 #End Region
 
@@ -826,12 +820,6 @@ Namespace Global.C1.Win.C1Chart
                 m_ChartType = value
                 m_Owner.Invalidate()
             End Set
-        End Property
-
-        Friend ReadOnly Property Owner() As C1Chart
-            Get
-                Return m_Owner
-            End Get
         End Property
 
         ''' <summary>The Y axis this group plots on.</summary>

@@ -7,8 +7,8 @@
 '   owner that sets it decides what follows.
 ' - Next raises CanMoveNext; unless a handler sets CanMove = False, the bar moves one step on and
 '   raises StateChanged(new step, MoveNextButtonPresed). On the last step Next raises FinishPressed.
-' - Back raises CanMoveBack, then moves one step back and raises StateChanged(new step,
-'   MoveBackButtonPresed). Cancel raises CancelPressed.
+' - Back moves one step back and raises StateChanged(new step, MoveBackButtonPresed). Cancel
+'   raises CancelPressed.
 Namespace Global.JALDETO.GUI.Controls
 
     Public Class CWizardProgessBar
@@ -21,38 +21,21 @@ Namespace Global.JALDETO.GUI.Controls
             StateSetByProgram
         End Enum
 
-        ''' <summary>Handed to the CanMove... handlers; CanMove = False keeps the current step.</summary>
+        ''' <summary>Handed to the CanMoveNext handlers; CanMove = False keeps the current step.</summary>
         Public Class WizardProgressBarEventArg
             Inherits EventArgs
 
-            Private m_OldState As Integer
             Private m_NewState As Integer
-            Private m_Trigger As StateChangeTrigger
             Private m_CanMove As Boolean = True
 
-            Public Sub New(ByVal a_OldState As Integer, ByVal a_NewState As Integer, ByVal a_Trigger As StateChangeTrigger)
-                m_OldState = a_OldState
+            Public Sub New(ByVal a_NewState As Integer)
                 m_NewState = a_NewState
-                m_Trigger = a_Trigger
             End Sub
-
-            ''' <summary>The step the wizard is on.</summary>
-            Public ReadOnly Property OldState() As Integer
-                Get
-                    Return m_OldState
-                End Get
-            End Property
 
             ''' <summary>The step the wizard is about to move to.</summary>
             Public ReadOnly Property NewState() As Integer
                 Get
                     Return m_NewState
-                End Get
-            End Property
-
-            Public ReadOnly Property Trigger() As StateChangeTrigger
-                Get
-                    Return m_Trigger
                 End Get
             End Property
 
@@ -67,7 +50,6 @@ Namespace Global.JALDETO.GUI.Controls
         End Class
 
         Public Event CanMoveNext(ByVal sender As Object, ByVal e As WizardProgressBarEventArg)
-        Public Event CanMoveBack(ByVal sender As Object, ByVal e As WizardProgressBarEventArg)
         Public Event StateChanged(ByVal a_NewState As Integer, ByVal a_Trigger As StateChangeTrigger)
         Public Event FinishPressed As EventHandler
         Public Event CancelPressed As EventHandler
@@ -185,11 +167,9 @@ Namespace Global.JALDETO.GUI.Controls
 
         ''' <summary>Asks the handlers, then moves and reports the new step.</summary>
         Private Sub MoveTo(ByVal a_NewStep As Integer, ByVal a_Trigger As StateChangeTrigger)
-            Dim l_Arg As New WizardProgressBarEventArg(m_CurrentStep, a_NewStep, a_Trigger)
+            Dim l_Arg As New WizardProgressBarEventArg(a_NewStep)
             If a_Trigger = StateChangeTrigger.MoveNextButtonPresed Then
                 RaiseEvent CanMoveNext(Me, l_Arg)
-            Else
-                RaiseEvent CanMoveBack(Me, l_Arg)
             End If
             If Not l_Arg.CanMove Then
                 Return

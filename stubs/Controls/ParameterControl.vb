@@ -5,8 +5,7 @@
 ' The host hands its parameters over through the shared ParameterSource: a function from a
 ' parameter ID to the parameter (Nothing when the ID is unknown). A control looks its parameter up
 ' when its handle is created and whenever ParameterId changes afterwards. Leaving the text box after
-' an edit writes the text to the parameter's Value. RefreshValue / RefreshAll show the parameters'
-' current values again (e.g. after the host has read the device).
+' an edit writes the text to the parameter's Value.
 Namespace Global.IKS.DTM.GUI.ParameterControl
 
     Public Class ParameterControl
@@ -14,8 +13,6 @@ Namespace Global.IKS.DTM.GUI.ParameterControl
 
         ''' <summary>Set by the host: returns the parameter with the given ID, or Nothing.</summary>
         Public Shared Property ParameterSource As Func(Of String, Global.IKS.DTM.PrivateFunctions.IFunctionArgument)
-
-        Private Shared ReadOnly s_Instances As New List(Of WeakReference)
 
         Private m_ParameterId As String = ""
         Private m_Parameter As Global.IKS.DTM.PrivateFunctions.IFunctionArgument
@@ -38,9 +35,6 @@ Namespace Global.IKS.DTM.GUI.ParameterControl
             Me.Controls.Add(m_UnitLabel)
             Me.Size = New Size(400, 25)
             LayoutParts()
-            SyncLock s_Instances
-                s_Instances.Add(New WeakReference(Me))
-            End SyncLock
         End Sub
 
 #Region "Properties"
@@ -99,7 +93,7 @@ Namespace Global.IKS.DTM.GUI.ParameterControl
         End Sub
 
         ''' <summary>Shows the parameter's name, value and unit as they are now.</summary>
-        Public Sub RefreshValue()
+        Private Sub RefreshValue()
             If m_Parameter Is Nothing Then
                 m_Label.Text = m_ParameterId
                 m_ValueBox.Text = ""
@@ -111,29 +105,6 @@ Namespace Global.IKS.DTM.GUI.ParameterControl
             m_ValueBox.Text = m_Parameter.Value
             m_UnitLabel.Text = m_Parameter.Unit
             m_ValueBox.Enabled = True
-        End Sub
-
-        ''' <summary>Refreshes every ParameterControl alive (after the host changed parameter values).</summary>
-        Public Shared Sub RefreshAll()
-            Dim l_Controls As New List(Of ParameterControl)
-            SyncLock s_Instances
-                s_Instances.RemoveAll(Function(a_Ref) Not a_Ref.IsAlive)
-                For Each l_Ref As WeakReference In s_Instances
-                    Dim l_Control As ParameterControl = TryCast(l_Ref.Target, ParameterControl)
-                    If l_Control IsNot Nothing AndAlso Not l_Control.IsDisposed Then
-                        l_Controls.Add(l_Control)
-                    End If
-                Next
-            End SyncLock
-            For Each l_Control As ParameterControl In l_Controls
-                If l_Control.IsHandleCreated Then
-                    If l_Control.InvokeRequired Then
-                        l_Control.BeginInvoke(New MethodInvoker(AddressOf l_Control.RefreshValue))
-                    Else
-                        l_Control.RefreshValue()
-                    End If
-                End If
-            Next
         End Sub
 
         ''' <summary>An edited text goes to the parameter's Value when the box is left.</summary>

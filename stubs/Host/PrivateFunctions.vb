@@ -81,7 +81,6 @@ Namespace Global.IKS.DTM.PrivateFunctions
     End Interface
 
     Public Enum TSeverity
-        trcInfo
         trcWarning
         trcError
     End Enum

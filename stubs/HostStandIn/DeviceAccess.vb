@@ -23,22 +23,22 @@ Public Class DeviceAccess
 
 #Region "Constants"
 
-    Public Const ITEM_USER_LEVEL As String = "UserLevel"
-    Public Const ITEM_USER_LEVEL_NEW As String = "UserLevelNew"
-    Public Const ITEM_USER_LEVEL_CODE As String = "UserLevelCode"
+    Private Const ITEM_USER_LEVEL As String = "UserLevel"
+    Private Const ITEM_USER_LEVEL_NEW As String = "UserLevelNew"
+    Private Const ITEM_USER_LEVEL_CODE As String = "UserLevelCode"
     ''' <summary>The access code the device holds (its data only, no screen reads it).</summary>
-    Public Const ITEM_ACCESS_CODE As String = "AccessCode"
-    Public Const ITEM_ACCESS_CODE_OLD As String = "AccessCodeOld"
-    Public Const ITEM_ACCESS_CODE_NEW As String = "AccessCodeNew"
-    Public Const ITEM_ACCESS_CODE_CONFIRMATION As String = "AccessCodeConfirmation"
-    Public Const ITEM_PASSWORD_RESET_CODE As String = "PasswordResetCode"
-    Public Const ITEM_LOCK_STATUS As String = "LockStatus"
-    Public Const ITEM_LOCK_DEVICE_CODE As String = "LockDeviceCode"
-    Public Const ITEM_EXTENDED_RANGE_UNLOCK_STATUS As String = "ExtendedRangeUnlockStatus"
-    Public Const ITEM_SIL_UNLOCK_STATUS As String = "SILUnlockStatus"
+    Private Const ITEM_ACCESS_CODE As String = "AccessCode"
+    Private Const ITEM_ACCESS_CODE_OLD As String = "AccessCodeOld"
+    Private Const ITEM_ACCESS_CODE_NEW As String = "AccessCodeNew"
+    Private Const ITEM_ACCESS_CODE_CONFIRMATION As String = "AccessCodeConfirmation"
+    Private Const ITEM_PASSWORD_RESET_CODE As String = "PasswordResetCode"
+    Private Const ITEM_LOCK_STATUS As String = "LockStatus"
+    Private Const ITEM_LOCK_DEVICE_CODE As String = "LockDeviceCode"
+    Private Const ITEM_EXTENDED_RANGE_UNLOCK_STATUS As String = "ExtendedRangeUnlockStatus"
+    Private Const ITEM_SIL_UNLOCK_STATUS As String = "SILUnlockStatus"
 
     ''' <summary>The response code of a refused write.</summary>
-    Public Const RESP_ACCESS_RESTRICTED As Byte = 16
+    Private Const RESP_ACCESS_RESTRICTED As Byte = 16
 
     ''' <summary>The lock status bits each lock write sets (index = the written value 0...3).</summary>
     Private Shared ReadOnly LOCK_STATUS_OF_CODE As Integer() = {0, &H1, &H1 Or &H2, &H1 Or &H8}

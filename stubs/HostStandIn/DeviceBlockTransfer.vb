@@ -24,27 +24,27 @@ Public Class DeviceBlockTransfer
 
     ''' <summary>The device values the data follow (meters, °C); a missing item takes its default.</summary>
     Public Const ITEM_DISTANCE As String = "Distance"
-    Public Const ITEM_CONVERSION_FACTOR As String = "DeviceCalculatedConversionFactor"
-    Public Const ITEM_CONVERSION_OFFSET As String = "DeviceCalculatedConversionOffset"
-    Public Const ITEM_SENSOR_TEMPERATURE As String = "SensorTemperature"
+    Private Const ITEM_CONVERSION_FACTOR As String = "DeviceCalculatedConversionFactor"
+    Private Const ITEM_CONVERSION_OFFSET As String = "DeviceCalculatedConversionOffset"
+    Private Const ITEM_SENSOR_TEMPERATURE As String = "SensorTemperature"
 
-    Public Const PORT_EMPTY_SPECTRUM As Integer = 127
-    Public Const PORT_TIME_SIGNAL As Integer = &H83
-    Public Const PORT_EMPTY_SPECTRUM_COMPRESSED As Integer = 132
-    Public Const PORT_EMPTY_SPECTRUM_RECORD As Integer = &H85
-    Public Const PORT_EMPTY_SPECTRUM_WRITE As Integer = 134
-    Public Const PORT_ANALYSIS_DATA As Integer = &H87
+    Private Const PORT_EMPTY_SPECTRUM As Integer = 127
+    Private Const PORT_TIME_SIGNAL As Integer = &H83
+    Private Const PORT_EMPTY_SPECTRUM_COMPRESSED As Integer = 132
+    Private Const PORT_EMPTY_SPECTRUM_RECORD As Integer = &H85
+    Private Const PORT_EMPTY_SPECTRUM_WRITE As Integer = 134
+    Private Const PORT_ANALYSIS_DATA As Integer = &H87
     Private Shared ReadOnly PORTS As Integer() = {PORT_EMPTY_SPECTRUM, PORT_TIME_SIGNAL, PORT_EMPTY_SPECTRUM_COMPRESSED, PORT_EMPTY_SPECTRUM_RECORD, PORT_EMPTY_SPECTRUM_WRITE, PORT_ANALYSIS_DATA}
 
     ''' <summary>Response codes: no such port or function; port already open; port not open; device busy.</summary>
-    Public Const RESP_INVALID_SELECTION As Byte = 2
-    Public Const RESP_PORT_IN_USE As Byte = 10
-    Public Const RESP_PORT_NOT_OPEN As Byte = 9
-    Public Const RESP_ACCESS_RESTRICTED As Byte = 16
+    Private Const RESP_INVALID_SELECTION As Byte = 2
+    Private Const RESP_PORT_IN_USE As Byte = 10
+    Private Const RESP_PORT_NOT_OPEN As Byte = 9
+    Private Const RESP_ACCESS_RESTRICTED As Byte = 16
 
-    Public Const LINES As Integer = 1024
+    Private Const LINES As Integer = 1024
     ''' <summary>The longest segment the device grants; a block carries the segment length minus 9 bytes.</summary>
-    Public Const MAX_SEGMENT_LENGTH As Integer = 128
+    Private Const MAX_SEGMENT_LENGTH As Integer = 128
     Private Const SEGMENT_OVERHEAD As Integer = 9
     ''' <summary>CBlockTransferWrite counts the 7 header bytes in its number of bytes.</summary>
     Private Const WRITE_HEADER_SIZE As Integer = 7

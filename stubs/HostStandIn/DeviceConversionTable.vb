@@ -24,26 +24,26 @@ Public Class DeviceConversionTable
 
 #Region "Constants"
 
-    Public Const ITEM_TYPE As String = "ConversionTableType"
-    Public Const ITEM_COUNT As String = "ConversionTableCount"
-    Public Const ITEM_VALID As String = "ConversionTableValid"
-    Public Const ITEM_PAIR As String = "ConversionTablePair"
-    Public Const PART_LENGTH_UNIT As String = "_LengthUnit"
-    Public Const PART_LENGTH As String = "_Length"
-    Public Const PART_CONVERSION_UNIT As String = "_ConversionUnit"
-    Public Const PART_CONVERSION As String = "_Conversion"
-    Public Const ITEM_ENTRY As String = "ConversionTableEntry"
-    Public Const PART_INDEX As String = "_Index"
+    Private Const ITEM_TYPE As String = "ConversionTableType"
+    Private Const ITEM_COUNT As String = "ConversionTableCount"
+    Private Const ITEM_VALID As String = "ConversionTableValid"
+    Private Const ITEM_PAIR As String = "ConversionTablePair"
+    Private Const PART_LENGTH_UNIT As String = "_LengthUnit"
+    Private Const PART_LENGTH As String = "_Length"
+    Private Const PART_CONVERSION_UNIT As String = "_ConversionUnit"
+    Private Const PART_CONVERSION As String = "_Conversion"
+    Private Const ITEM_ENTRY As String = "ConversionTableEntry"
+    Private Const PART_INDEX As String = "_Index"
 
-    Public Const ITEM_LENGTH_UNIT As String = "ConversionLengthUnit"
-    Public Const ITEM_LEVEL As String = "Level"
-    Public Const ITEM_WET_INDEX As String = "ConversionWet_Index"
-    Public Const ITEM_WET_SENSOR_UNIT As String = "ConversionWet_SensorUnit"
-    Public Const ITEM_WET_SENSOR_VALUE As String = "ConversionWet_SensorValue"
-    Public Const ITEM_WET_ADJUSTED_UNIT As String = "ConversionWet_AdjustedUnit"
-    Public Const ITEM_WET_ADJUSTED_VALUE As String = "ConversionWet_AdjustedValue"
+    Private Const ITEM_LENGTH_UNIT As String = "ConversionLengthUnit"
+    Private Const ITEM_LEVEL As String = "Level"
+    Private Const ITEM_WET_INDEX As String = "ConversionWet_Index"
+    Private Const ITEM_WET_SENSOR_UNIT As String = "ConversionWet_SensorUnit"
+    Private Const ITEM_WET_SENSOR_VALUE As String = "ConversionWet_SensorValue"
+    Private Const ITEM_WET_ADJUSTED_UNIT As String = "ConversionWet_AdjustedUnit"
+    Private Const ITEM_WET_ADJUSTED_VALUE As String = "ConversionWet_AdjustedValue"
 
-    Public Const MAX_PAIRS As Integer = 50
+    Private Const MAX_PAIRS As Integer = 50
 
 #End Region
 
@@ -107,7 +107,7 @@ Public Class DeviceConversionTable
     End Sub
 
     ''' <summary>True when the table holds two or more pairs that rise in both values.</summary>
-    Public Function IsValid() As Boolean
+    Private Function IsValid() As Boolean
         SyncLock m_Pairs
             If m_Pairs.Count < 2 Then
                 Return False

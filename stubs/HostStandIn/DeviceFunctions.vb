@@ -23,14 +23,14 @@ Public Class DeviceFunctions
     Public Const ITEM_STATE As String = "FunctionState"
     Public Const ITEM_TIME As String = "FunctionTime"
 
-    Public Const IDLE_SCOPE As Integer = 251
-    Public Const IDLE_CHANNEL As Integer = 250
-    Public Const IDLE_CODE As Integer = 251
-    Public Const IDLE_STEP As Integer = 251
+    Private Const IDLE_SCOPE As Integer = 251
+    Private Const IDLE_CHANNEL As Integer = 250
+    Private Const IDLE_CODE As Integer = 251
+    Private Const IDLE_STEP As Integer = 251
 
-    Public Const STATE_DONE As Integer = 0
-    Public Const STATE_BUSY As Integer = 3
-    Public Const STATE_FAILED As Integer = 255
+    Private Const STATE_DONE As Integer = 0
+    Private Const STATE_BUSY As Integer = 3
+    Private Const STATE_FAILED As Integer = 255
 
     Private Shared ReadOnly FUNCTION_ITEMS As String() = {ITEM_SCOPE, ITEM_CHANNEL, ITEM_CODE, ITEM_STEP, ITEM_STATE, ITEM_TIME}
 

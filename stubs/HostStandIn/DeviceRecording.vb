@@ -16,17 +16,17 @@ Public Class DeviceRecording
 
 #Region "Constants"
 
-    Public Const ITEM_SCOPE As String = "ESR_FunctionScope"
-    Public Const ITEM_CHANNEL As String = "ESR_FunctionChannel"
+    Private Const ITEM_SCOPE As String = "ESR_FunctionScope"
+    Private Const ITEM_CHANNEL As String = "ESR_FunctionChannel"
     Public Const ITEM_CODE As String = "ESR_FunctionCode"
     Public Const ITEM_STEP As String = "ESR_FunctionStep"
-    Public Const ITEM_STATE As String = "ESR_FunctionState"
-    Public Const ITEM_TIME As String = "ESR_FunctionTime"
-    Public Const ITEM_UNIT As String = "ESR_RecordingUnit"
-    Public Const ITEM_PARTIAL_DISTANCE As String = "ESR_PartialDistance"
-    Public Const ITEM_TYPE As String = "ESR_RecordingType"
+    Private Const ITEM_STATE As String = "ESR_FunctionState"
+    Private Const ITEM_TIME As String = "ESR_FunctionTime"
+    Private Const ITEM_UNIT As String = "ESR_RecordingUnit"
+    Private Const ITEM_PARTIAL_DISTANCE As String = "ESR_PartialDistance"
+    Private Const ITEM_TYPE As String = "ESR_RecordingType"
 
-    Public Const FUNCTION_RECORD_EMPTY_SPECTRUM As Integer = 7
+    Private Const FUNCTION_RECORD_EMPTY_SPECTRUM As Integer = 7
     Private Const STEP_RECORD As Integer = 2
     Private Const NONE As Integer = 251
     Private Const NO_CHANNEL As Integer = 250

@@ -11,13 +11,13 @@
 Public Class DeviceSimulation
     Implements IDeviceBehaviour
 
-    Public Const ITEM_DEVICE_VARIABLE As String = "SimDeviceVariable"
-    Public Const ITEM_COMMAND As String = "SimCommand"
-    Public Const ITEM_VALUE As String = "SimValue"
-    Public Const ITEM_PROPERTIES As String = "SimProperties"
-    Public Const PREFIX_STATUS As String = "SimVariableStatus_"
-    Public Const PREFIX_VALUE As String = "SimVariableValue_"
-    Public Const STATUS_SIMULATED As Integer = &H80
+    Private Const ITEM_DEVICE_VARIABLE As String = "SimDeviceVariable"
+    Private Const ITEM_COMMAND As String = "SimCommand"
+    Private Const ITEM_VALUE As String = "SimValue"
+    Private Const ITEM_PROPERTIES As String = "SimProperties"
+    Private Const PREFIX_STATUS As String = "SimVariableStatus_"
+    Private Const PREFIX_VALUE As String = "SimVariableValue_"
+    Private Const STATUS_SIMULATED As Integer = &H80
 
     ''' <summary>The items answered from the selected variable's own values.</summary>
     Private Shared ReadOnly s_VariableItems As String() = {"SimUnit", "SimClassification", "SimUpperLimit", "SimLowerLimit"}

@@ -51,9 +51,6 @@ Public Class DeviceStandIn
     ''' <summary>True while a connection is open.</summary>
     Public Property IsConnected As Boolean
 
-    Public Sub New()
-    End Sub
-
     Public Sub New(ByVal a_Values As IDictionary(Of String, String))
         For Each l_Pair As KeyValuePair(Of String, String) In a_Values
             m_Values(l_Pair.Key) = l_Pair.Value
@@ -157,7 +154,7 @@ Public Class DeviceStandIn
     End Sub
 
     ''' <summary>One item's answer: its value, or an error response when the device has no such item.</summary>
-    Public Function Read(ByVal a_Item As String) As CommItemEventArgs
+    Private Function Read(ByVal a_Item As String) As CommItemEventArgs
         For Each l_Behaviour As IDeviceBehaviour In Behaviours
             Dim l_Code As Byte = l_Behaviour.BeforeRead(Me, a_Item)
             If l_Code <> 0 Then

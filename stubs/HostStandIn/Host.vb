@@ -18,7 +18,7 @@ Public Class Host
     ''' <summary>The arguments of the last call.</summary>
     Public Property Arguments As IFunctionArgument()
 
-    Public Shared ReadOnly Property AppFolder As String
+    Private Shared ReadOnly Property AppFolder As String
         Get
             Return Path.GetDirectoryName(GetType(Host).Assembly.Location)
         End Get
@@ -61,7 +61,7 @@ Public Class Host
     ''' The shared function of the library that a job names: "Name" is CFunctionCalls.Name,
     ''' "Class.Name" a shared function of another class; "#variant" picks another argument list.
     ''' </summary>
-    Public Shared Function FindEntryPoint(ByVal a_Job As String) As MethodInfo
+    Private Shared Function FindEntryPoint(ByVal a_Job As String) As MethodInfo
         Dim l_Name As String = a_Job.Split("#"c)(0)
         Dim l_Class As String = "CFunctionCalls"
         Dim l_Dot As Integer = l_Name.LastIndexOf("."c)

@@ -23,7 +23,7 @@ Public Class HostData
     End Class
 
     Public ReadOnly Parameters As New Dictionary(Of String, Parameter)(StringComparer.OrdinalIgnoreCase)
-    Public ReadOnly Tables As New Dictionary(Of String, String(,))(StringComparer.OrdinalIgnoreCase)
+    Private ReadOnly Tables As New Dictionary(Of String, String(,))(StringComparer.OrdinalIgnoreCase)
     Public ReadOnly DeviceValues As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
     Public ReadOnly Jobs As New Dictionary(Of String, List(Of String))(StringComparer.OrdinalIgnoreCase)
 

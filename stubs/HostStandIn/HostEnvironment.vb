@@ -15,7 +15,6 @@ Public Class HostEnvironment
     Public ReadOnly Answers As New Queue(Of DialogResult)
     ''' <summary>Every message shown, "caption: text".</summary>
     Public ReadOnly Messages As New List(Of String)
-    Public ReadOnly Traces As New List(Of String)
 
     Public Sub New(ByVal a_Data As HostData)
         m_Data = a_Data
@@ -83,7 +82,6 @@ Public Class HostEnvironment
     End Function
 
     Public Sub TraceMessage(ByVal a_strMessage As String, ByVal a_severity As TSeverity) Implements IAppEnvironment.TraceMessage
-        Traces.Add(a_strMessage)
         Console.WriteLine("TRACE " & a_severity.ToString() & ": " & a_strMessage)
     End Sub
 

@@ -349,7 +349,7 @@ Namespace Global.JALDETO.GUI
     End Class
 
     ''' <summary>The error of a failed transfer, as the base reports it.</summary>
-    Public Class CCommunicationErrorEventArgs
+    Friend Class CCommunicationErrorEventArgs
         Implements ICommunicationItemEventArgs
 
         Private ReadOnly m_Item As String

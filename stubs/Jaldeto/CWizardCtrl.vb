@@ -158,7 +158,7 @@ Namespace Global.JALDETO.GUI
 
         ''' <summary>Next on the last step: the pass is done, the wizard starts again at step 1.</summary>
         Private Sub OnProgressBarFinishPressed(ByVal sender As Object, ByVal e As EventArgs) Handles m_ProgressBar.FinishPressed
-            Dim l_Arg As New CWizardProgessBar.WizardProgressBarEventArg(m_CurrentStep, 1, CWizardProgessBar.StateChangeTrigger.MoveNextButtonPresed)
+            Dim l_Arg As New CWizardProgessBar.WizardProgressBarEventArg(1)
             OnCanMoveNext(l_Arg)
             If l_Arg.CanMove Then
                 MoveTo(1, CWizardProgessBar.StateChangeTrigger.MoveNextButtonPresed)

@@ -70,19 +70,12 @@ Namespace Global.JALDETO.GUI
     ''' <summary>The parameter controls a wizard page shows, with what each depends on.</summary>
     Public Class CParameterDependencies
 
-        Private ReadOnly m_Controls As New List(Of Control)
-
-        ''' <summary>Registers a control; the three dependencies are not used by these pages (Nothing).</summary>
+        ''' <summary>
+        ''' Registers a control; the three dependencies are not used by these pages (Nothing), so no
+        ''' control depends on another and nothing is kept.
+        ''' </summary>
         Public Sub Add(ByVal a_Control As Control, ByVal a_Dependency1 As Object, ByVal a_Dependency2 As Object, ByVal a_Dependency3 As Object)
-            m_Controls.Add(a_Control)
         End Sub
-
-        ''' <summary>Number of registered controls.</summary>
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return m_Controls.Count
-            End Get
-        End Property
 
     End Class
 

@@ -15,8 +15,8 @@ Namespace Global.NE107Info
     ''' <summary>The event groups and categories of a device.</summary>
     Public Class InformationSet
 
-        Public Const DATA_FILE_NAME As String = "NE107Info.xml"
-        Public Const DEFAULT_EVENT_GROUPS_TABLE As String = "NE107_EVENT_GROUPS"
+        Private Const DATA_FILE_NAME As String = "NE107Info.xml"
+        Private Const DEFAULT_EVENT_GROUPS_TABLE As String = "NE107_EVENT_GROUPS"
 
         Private m_Groups As New ArrayList()
         Private m_Categories As New Dictionary(Of Integer, String)
@@ -36,7 +36,7 @@ Namespace Global.NE107Info
             End If
             Dim l_Groups As New ArrayList()
             For Each l_GroupNode As Xml.XmlNode In l_Table.SelectNodes("EventGroup")
-                Dim l_Group As New EventGroup(CInt(Attribute(l_GroupNode, "ID", "0")), Attribute(l_GroupNode, "Name", ""), CByte(Attribute(l_GroupNode, "CategoryMask", "0")), Boolean.Parse(Attribute(l_GroupNode, "MappingFixed", "true")))
+                Dim l_Group As New EventGroup(CInt(Attribute(l_GroupNode, "ID", "0")), CByte(Attribute(l_GroupNode, "CategoryMask", "0")), Boolean.Parse(Attribute(l_GroupNode, "MappingFixed", "true")))
                 For Each l_EventNode As Xml.XmlNode In l_GroupNode.SelectNodes("Event")
                     l_Group.AddEvent(New [Event](CInt(Attribute(l_EventNode, "ID", "0")), Attribute(l_EventNode, "labelRef", "")))
                 Next
@@ -85,14 +85,12 @@ Namespace Global.NE107Info
     Public Class EventGroup
 
         Private m_ID As Integer
-        Private m_Name As String
         Private m_CategoryMask As Byte
         Private m_MappingFixed As Boolean
         Private m_Events As New ArrayList()
 
-        Public Sub New(ByVal a_ID As Integer, ByVal a_Name As String, ByVal a_CategoryMask As Byte, ByVal a_MappingFixed As Boolean)
+        Friend Sub New(ByVal a_ID As Integer, ByVal a_CategoryMask As Byte, ByVal a_MappingFixed As Boolean)
             m_ID = a_ID
-            m_Name = a_Name
             m_CategoryMask = a_CategoryMask
             m_MappingFixed = a_MappingFixed
         End Sub
@@ -101,12 +99,6 @@ Namespace Global.NE107Info
         Public ReadOnly Property ID() As Integer
             Get
                 Return m_ID
-            End Get
-        End Property
-
-        Public ReadOnly Property Name() As String
-            Get
-                Return m_Name
             End Get
         End Property
 
@@ -141,7 +133,7 @@ Namespace Global.NE107Info
         Private m_ID As Integer
         Private m_LabelRef As String
 
-        Public Sub New(ByVal a_ID As Integer, ByVal a_LabelRef As String)
+        Friend Sub New(ByVal a_ID As Integer, ByVal a_LabelRef As String)
             m_ID = a_ID
             m_LabelRef = a_LabelRef
         End Sub
