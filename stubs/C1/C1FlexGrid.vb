@@ -110,15 +110,6 @@ Namespace Global.C1.Win.C1FlexGrid
                 Return New Column(m_Owner.View.Columns(a_Index))
             End Get
         End Property
-
-        Public Property Count() As Integer
-            Get
-                Return m_Owner.View.Columns.Count
-            End Get
-            Set(ByVal value As Integer)
-                m_Owner.SetColumnCount(value)
-            End Set
-        End Property
     End Class
 
     ''' <summary>The rows; Count includes the fixed header row.</summary>
@@ -377,10 +368,7 @@ Namespace Global.C1.Win.C1FlexGrid
             l_Cell.Value = m_DataRows(a_DataRow)(a_Col)
         End Sub
 
-        Friend Sub SetColumnCount(ByVal a_Count As Integer)
-            While m_View.Columns.Count > a_Count
-                m_View.Columns.RemoveAt(m_View.Columns.Count - 1)
-            End While
+        Private Sub SetColumnCount(ByVal a_Count As Integer)
             While m_View.Columns.Count < a_Count
                 Dim l_Column As New DataGridViewTextBoxColumn()
                 l_Column.SortMode = SortModeFor(m_AllowSorting)
@@ -388,9 +376,6 @@ Namespace Global.C1.Win.C1FlexGrid
                 l_Column.DefaultCellStyle.DataSourceNullValue = Nothing
                 m_View.Columns.Add(l_Column)
             End While
-            For i As Integer = 0 To m_DataRows.Count - 1
-                ReDim Preserve m_DataRows(i)(a_Count - 1)
-            Next
             ApplyExtendLastCol()
         End Sub
 
