@@ -28,7 +28,7 @@ Namespace Global.JALDETO.GUI.Controls
             Private m_NewState As Integer
             Private m_CanMove As Boolean = True
 
-            Public Sub New(ByVal a_NewState As Integer)
+            Friend Sub New(ByVal a_NewState As Integer)
                 m_NewState = a_NewState
             End Sub
 

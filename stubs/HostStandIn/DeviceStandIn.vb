@@ -129,7 +129,7 @@ Public Class DeviceStandIn
                End Sub)
     End Sub
 
-    ''' <summary>Reads every value; reports the progress in steps, then 100 with no error.</summary>
+    ''' <summary>The complete read: reports the progress in steps, then 100 with no error; the values stay here, where every read takes them.</summary>
     Public Sub readCompleteDeviceAsync(ByVal a_progress As ProgressDelegate) Implements ICommunication.readCompleteDeviceAsync
         Answer(Sub()
                    For l_Percent As Integer = 0 To 100 Step 25
