@@ -120,7 +120,7 @@ Public Class BooleanJobsTests
         Dim l_Host As Host = NewHost()
         Assert.Equal(True, l_Host.Start("CSIL_Protection.Check_SIL_Capability"))
         Assert.Equal(1, l_Host.Arguments(2).IntValue)
-        l_Host.Parameter("1042").Value = "OW7400-1A2"
+        l_Host.Parameter("1042").Value = "XY0000-1A2"
         l_Host.Start("CSIL_Protection.Check_SIL_Capability")
         Assert.Equal(0, l_Host.Arguments(2).IntValue)
     End Sub

@@ -90,7 +90,9 @@ Public Class ConversionTableTests
     Private Shared Sub WithFixedFile(ByVal a_Extension As String, ByVal a_Test As Action(Of String))
         Dim l_Folder As String = Path.GetFullPath(Environment.GetFolderPath(Environment.SpecialFolder.Personal))
         Assert.True(l_Folder.StartsWith(Path.GetFullPath(Path.GetTempPath())), "HOME must be a temp folder (./run-tests sets it): " & l_Folder)
-        Dim l_File As String = Path.Combine(l_Folder, "Senator2480" & a_Extension)
+        ' The jobs' default file name, as the project's code names it.
+        Dim l_Name As String = CStr(GetType(CPVCLoadSave).GetField("DEFAULT_FILE_NAME", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetRawConstantValue())
+        Dim l_File As String = Path.Combine(l_Folder, l_Name & a_Extension)
         File.Delete(l_File)
         Try
             a_Test(l_File)

@@ -1,6 +1,6 @@
 ' ImportExport (CImportExport) from the host stand-in, and the recording file format it reads and
 ' writes (COW7400RecordingFile with its header and blocks). The wizard runs without private dialogs:
-' its file is the fixed Obsatix.cfg in the user's Personal folder, which ./run-tests points at a
+' its file is a fixed .cfg file in the user's Personal folder, which ./run-tests points at a
 ' temp folder (HOME). Every other file lies in a temp folder of the test.
 Imports System.IO
 Imports System.Reflection
@@ -11,11 +11,21 @@ Public Class ImportExportTests
 
 #Region "Helpers"
 
-    ''' <summary>The fixed file of the wizard without private dialogs; only in a temp folder.</summary>
+    Private Shared s_FixedFile As String
+
+    ''' <summary>
+    ''' The fixed file of the wizard without private dialogs, only in a temp folder: the .cfg file an
+    ''' offline export writes there.
+    ''' </summary>
     Private Shared Function FixedFile() As String
-        Dim l_Folder As String = Path.GetFullPath(Environment.GetFolderPath(Environment.SpecialFolder.Personal))
-        Assert.True(l_Folder.StartsWith(Path.GetFullPath(Path.GetTempPath())), "HOME must be a temp folder (./run-tests sets it): " & l_Folder)
-        Return Path.Combine(l_Folder, "Obsatix.cfg")
+        If s_FixedFile Is Nothing Then
+            Dim l_Folder As String = Path.GetFullPath(Environment.GetFolderPath(Environment.SpecialFolder.Personal))
+            Assert.True(l_Folder.StartsWith(Path.GetFullPath(Path.GetTempPath())), "HOME must be a temp folder (./run-tests sets it): " & l_Folder)
+            Dim l_Before As String() = Directory.GetFiles(l_Folder, "*.cfg")
+            Export(NewWizardHost(False), "", "")
+            s_FixedFile = Directory.GetFiles(l_Folder, "*.cfg").Except(l_Before).DefaultIfEmpty(l_Before.FirstOrDefault()).Single()
+        End If
+        Return s_FixedFile
     End Function
 
     Private Shared Function NewTempFolder() As String

@@ -349,7 +349,7 @@ Public Class TrendHost
         Dim l_Seconds As Double = 5
         Dim l_Interval As Integer = 200
         Dim l_TimeSignal As Boolean = False
-        Dim l_File As String = Path.Combine(Path.GetTempPath(), "TrendHost", "Senator2480.dat")
+        Dim l_File As String = Nothing
         Dim l_Shots As String = Nothing
         Dim l_CloseAfter As Double = -1
         Dim l_DeviceSets As New List(Of String)
@@ -401,6 +401,10 @@ Public Class TrendHost
                                 Console.WriteLine("Recorded " & l_Trend.DataSets.Count & " data sets.")
                                 If l_Trend.DataSets.Count = 0 Then
                                     Return
+                                End If
+                                If l_File Is Nothing Then
+                                    ' The recorder's own default file name, in a temp folder.
+                                    l_File = Path.Combine(Path.GetTempPath(), "TrendHost", l_Trend.LoadSave.DefaultFileName & "." & l_Trend.LoadSave.DefaultFileType.TrimStart("."c))
                                 End If
                                 Directory.CreateDirectory(Path.GetDirectoryName(l_File))
                                 l_Trend.Save(l_File)
