@@ -102,9 +102,9 @@ Public Class DeviceBlockTransfer
     ''' (meters); types 1 and 3 (average) give a lower echo than 0 and 2 (maximum).
     ''' </summary>
     Public Sub RecordEmptySpectrum(ByVal a_Type As Integer, ByVal a_PartialDistance As Double)
-        Dim l_Factor As Double = Value(ITEM_CONVERSION_FACTOR, 0.02)
-        Dim l_Offset As Double = Value(ITEM_CONVERSION_OFFSET, 0)
-        Dim l_Lines As UInteger() = Spectrum(Value(ITEM_DISTANCE, 5), If(a_Type = 1 OrElse a_Type = 3, 0.6, 1.0))
+        Dim l_Factor As Double = m_Device.Number(ITEM_CONVERSION_FACTOR, 0.02)
+        Dim l_Offset As Double = m_Device.Number(ITEM_CONVERSION_OFFSET, 0)
+        Dim l_Lines As UInteger() = Spectrum(m_Device.Number(ITEM_DISTANCE, 5), If(a_Type = 1 OrElse a_Type = 3, 0.6, 1.0))
         If a_Type = 2 OrElse a_Type = 3 Then
             For i As Integer = 0 To LINES - 1
                 If l_Offset + l_Factor * i > a_PartialDistance Then
@@ -126,7 +126,7 @@ Public Class DeviceBlockTransfer
     Public Function EmptySpectrum() As UInteger()
         SyncLock m_Ports
             If m_Lines Is Nothing Then
-                RecordEmptySpectrum(0, Value(ITEM_CONVERSION_OFFSET, 0) + Value(ITEM_CONVERSION_FACTOR, 0.02) * (LINES - 1))
+                RecordEmptySpectrum(0, m_Device.Number(ITEM_CONVERSION_OFFSET, 0) + m_Device.Number(ITEM_CONVERSION_FACTOR, 0.02) * (LINES - 1))
             End If
             Return CType(m_Lines.Clone(), UInteger())
         End SyncLock
@@ -314,8 +314,8 @@ Public Class DeviceBlockTransfer
 
     ''' <summary>1024 line counts: a noise floor of 100..149 and an echo of a_Level * 4,000,000 at the distance.</summary>
     Private Function Spectrum(ByVal a_Distance As Double, ByVal a_Level As Double) As UInteger()
-        Dim l_Factor As Double = Value(ITEM_CONVERSION_FACTOR, 0.02)
-        Dim l_Echo As Double = (a_Distance - Value(ITEM_CONVERSION_OFFSET, 0)) / l_Factor
+        Dim l_Factor As Double = m_Device.Number(ITEM_CONVERSION_FACTOR, 0.02)
+        Dim l_Echo As Double = (a_Distance - m_Device.Number(ITEM_CONVERSION_OFFSET, 0)) / l_Factor
         Dim l_Lines(LINES - 1) As UInteger
         For i As Integer = 0 To LINES - 1
             Dim l_Noise As Double = 100 + (i * 37 Mod 50)
@@ -378,7 +378,7 @@ Public Class DeviceBlockTransfer
 
     ''' <summary>The time signal (port 131): 1024 UInt16 samples of the beat tone whose frequency follows the distance.</summary>
     Private Function TimeSignal() As Byte()
-        Dim l_Echo As Double = (Value(ITEM_DISTANCE, 5) - Value(ITEM_CONVERSION_OFFSET, 0)) / Value(ITEM_CONVERSION_FACTOR, 0.02)
+        Dim l_Echo As Double = (m_Device.Number(ITEM_DISTANCE, 5) - m_Device.Number(ITEM_CONVERSION_OFFSET, 0)) / m_Device.Number(ITEM_CONVERSION_FACTOR, 0.02)
         Dim l_Data As New List(Of Byte)
         For i As Integer = 0 To 1023
             Dim l_Sample As Double = 32768 + 12000 * Math.Cos(Math.PI * l_Echo * i / 1024)
@@ -389,8 +389,8 @@ Public Class DeviceBlockTransfer
 
     ''' <summary>The analysis data (port 135): the 128-byte header and the packets of the measured spectrum.</summary>
     Private Function AnalysisData() As Byte()
-        Dim l_Factor As Double = Value(ITEM_CONVERSION_FACTOR, 0.02)
-        Dim l_Lines As UInteger() = Spectrum(Value(ITEM_DISTANCE, 5), 1.0)
+        Dim l_Factor As Double = m_Device.Number(ITEM_CONVERSION_FACTOR, 0.02)
+        Dim l_Lines As UInteger() = Spectrum(m_Device.Number(ITEM_DISTANCE, 5), 1.0)
         Dim l_Peak As Integer = 0
         For i As Integer = 1 To LINES - 1
             If l_Lines(i) > l_Lines(l_Peak) Then
@@ -415,10 +415,10 @@ Public Class DeviceBlockTransfer
         l_Put(44, BitConverter.GetBytes(CUInt(NOISE_THRESHOLD)))
         l_Put(48, BitConverter.GetBytes(CSng(l_Factor)))
         l_Put(52, BitConverter.GetBytes(CSng(24000000000.0)))               ' middle frequency, Hz
-        l_Put(56, BitConverter.GetBytes(CSng(Value(ITEM_SENSOR_TEMPERATURE, 25))))
+        l_Put(56, BitConverter.GetBytes(CSng(m_Device.Number(ITEM_SENSOR_TEMPERATURE, 25))))
         l_Put(60, BitConverter.GetBytes(CSng(0)))                           ' inner diameter of extensions
         l_Put(64, BitConverter.GetBytes(CSng(l_Factor)))
-        l_Put(68, BitConverter.GetBytes(CSng(Value(ITEM_CONVERSION_OFFSET, 0))))
+        l_Put(68, BitConverter.GetBytes(CSng(m_Device.Number(ITEM_CONVERSION_OFFSET, 0))))
         Dim l_Data As New List(Of Byte)(l_Header)
         l_Data.AddRange(Compress(l_Lines))
         Return l_Data.ToArray()
@@ -427,15 +427,6 @@ Public Class DeviceBlockTransfer
 #End Region
 
 #Region "Helpers"
-
-    ''' <summary>A device value as a number (invariant culture), or the default when missing.</summary>
-    Private Function Value(ByVal a_Item As String, ByVal a_Default As Double) As Double
-        Dim l_Value As Double
-        If Double.TryParse(m_Device.Item(a_Item), NumberStyles.Float, CultureInfo.InvariantCulture, l_Value) Then
-            Return l_Value
-        End If
-        Return a_Default
-    End Function
 
     Private Shared Function Number(ByVal a_Request As Dictionary(Of String, String), ByVal a_Item As String) As Integer
         Dim l_Text As String = Nothing

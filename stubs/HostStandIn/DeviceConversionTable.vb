@@ -63,11 +63,11 @@ Public Class DeviceConversionTable
         If a_Device.HasItem(ITEM_TYPE) Then
             m_Type = a_Device.Item(ITEM_TYPE)
         End If
-        Dim l_Count As Integer = CInt(Math.Min(ToDouble(a_Device.Item(ITEM_COUNT)), MAX_PAIRS))
+        Dim l_Count As Integer = CInt(Math.Min(a_Device.Number(ITEM_COUNT), MAX_PAIRS))
         For k As Integer = 1 To l_Count
             Dim l_Name As String = ITEM_PAIR & k.ToString(CultureInfo.InvariantCulture)
-            m_Pairs.Add(New Pair With {.LengthUnit = If(a_Device.Item(l_Name & PART_LENGTH_UNIT), "0"), .Length = ToDouble(a_Device.Item(l_Name & PART_LENGTH)),
-                                       .ConversionUnit = If(a_Device.Item(l_Name & PART_CONVERSION_UNIT), "0"), .Conversion = ToDouble(a_Device.Item(l_Name & PART_CONVERSION))})
+            m_Pairs.Add(New Pair With {.LengthUnit = If(a_Device.Item(l_Name & PART_LENGTH_UNIT), "0"), .Length = a_Device.Number(l_Name & PART_LENGTH),
+                                       .ConversionUnit = If(a_Device.Item(l_Name & PART_CONVERSION_UNIT), "0"), .Conversion = a_Device.Number(l_Name & PART_CONVERSION)})
         Next
     End Sub
 
@@ -206,16 +206,16 @@ Public Class DeviceConversionTable
             Dim l_Pair As Pair = m_Pairs(l_Index - 1)
             Select Case l_Part.ToLowerInvariant()
                 Case PART_LENGTH_UNIT.ToLowerInvariant() : l_Pair.LengthUnit = a_Value
-                Case PART_LENGTH.ToLowerInvariant() : l_Pair.Length = ToDouble(a_Value)
+                Case PART_LENGTH.ToLowerInvariant() : l_Pair.Length = DeviceStandIn.ToNumber(a_Value)
                 Case PART_CONVERSION_UNIT.ToLowerInvariant() : l_Pair.ConversionUnit = a_Value
-                Case PART_CONVERSION.ToLowerInvariant() : l_Pair.Conversion = ToDouble(a_Value)
+                Case PART_CONVERSION.ToLowerInvariant() : l_Pair.Conversion = DeviceStandIn.ToNumber(a_Value)
             End Select
         End SyncLock
     End Sub
 
     ''' <summary>The pair of an entry write: the entry's four values (written in the same command) become pair index + 1.</summary>
     Private Sub StoreEntry(ByVal a_Device As DeviceStandIn, ByVal a_Index As String)
-        Dim l_Name As String = ITEM_PAIR & (CInt(ToDouble(a_Index)) + 1).ToString(CultureInfo.InvariantCulture)
+        Dim l_Name As String = ITEM_PAIR & (CInt(DeviceStandIn.ToNumber(a_Index)) + 1).ToString(CultureInfo.InvariantCulture)
         For Each l_Part As String In {PART_LENGTH_UNIT, PART_LENGTH, PART_CONVERSION_UNIT, PART_CONVERSION}
             StorePairPart(l_Name & l_Part, If(a_Device.Item(ITEM_ENTRY & l_Part), "0"))
         Next
@@ -224,9 +224,9 @@ Public Class DeviceConversionTable
     ''' <summary>The wet calibration: the current level and the value written become the next pair.</summary>
     Private Sub AddWetPoint(ByVal a_Device As DeviceStandIn)
         Dim l_LengthUnit As String = If(a_Device.Item(ITEM_LENGTH_UNIT), "0")
-        Dim l_Level As Double = ToDouble(a_Device.Item(ITEM_LEVEL))
+        Dim l_Level As Double = a_Device.Number(ITEM_LEVEL)
         Dim l_Pair As New Pair With {.LengthUnit = l_LengthUnit, .Length = l_Level,
-                                     .ConversionUnit = a_Device.Item(ITEM_WET_ADJUSTED_UNIT), .Conversion = ToDouble(a_Device.Item(ITEM_WET_ADJUSTED_VALUE))}
+                                     .ConversionUnit = a_Device.Item(ITEM_WET_ADJUSTED_UNIT), .Conversion = a_Device.Number(ITEM_WET_ADJUSTED_VALUE)}
         Dim l_Index As Integer
         SyncLock m_Pairs
             l_Index = m_Pairs.Count
@@ -236,14 +236,6 @@ Public Class DeviceConversionTable
         a_Device.Item(ITEM_WET_SENSOR_UNIT) = l_LengthUnit
         a_Device.Item(ITEM_WET_SENSOR_VALUE) = l_Level.ToString(CultureInfo.InvariantCulture)
     End Sub
-
-    Private Shared Function ToDouble(ByVal a_Text As String) As Double
-        Dim l_Value As Double
-        If a_Text IsNot Nothing AndAlso Double.TryParse(a_Text, NumberStyles.Float, CultureInfo.InvariantCulture, l_Value) Then
-            Return l_Value
-        End If
-        Return 0
-    End Function
 
 #End Region
 

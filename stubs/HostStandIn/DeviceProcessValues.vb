@@ -85,11 +85,11 @@ Public Class DeviceProcessValues
     ''' <summary>Takes a new sample of every process value at the device's time a_Seconds.</summary>
     Public Sub Sample(ByVal a_Seconds As Double)
         If Double.IsNaN(m_MeanDistance) Then
-            m_MeanDistance = Value(ITEM_DISTANCE, 5)
-            m_MeanTemperature = Value(ITEM_SENSOR_TEMPERATURE, 25)
+            m_MeanDistance = m_Device.Number(ITEM_DISTANCE, 5)
+            m_MeanTemperature = m_Device.Number(ITEM_SENSOR_TEMPERATURE, 25)
         End If
         Dim l_Phase As Double = 2 * Math.PI * a_Seconds / Period
-        Dim l_Height As Double = Value(ITEM_TANK_HEIGHT, 12)
+        Dim l_Height As Double = m_Device.Number(ITEM_TANK_HEIGHT, 12)
         Dim l_Distance As Double = m_MeanDistance + Amplitude * Math.Sin(l_Phase)
         Dim l_Level As Double = l_Height - l_Distance
         Dim l_Table As DeviceConversionTable = m_Device.Behaviours.OfType(Of DeviceConversionTable)().FirstOrDefault()
@@ -155,7 +155,7 @@ Public Class DeviceProcessValues
             If Integer.TryParse(a_Item.Substring(ITEM_CMD48_BYTE.Length), l_Byte) AndAlso l_Byte < 4 Then
                 Dim l_Bits As Integer = 0
                 For l_Bit As Integer = 0 To 7
-                    If Value(ITEM_DETAILED_STATUS & (l_Byte * 8 + l_Bit), 0) <> 0 Then
+                    If m_Device.Number(ITEM_DETAILED_STATUS & (l_Byte * 8 + l_Bit), 0) <> 0 Then
                         l_Bits = l_Bits Or (1 << l_Bit)
                     End If
                 Next
@@ -168,14 +168,6 @@ Public Class DeviceProcessValues
     End Function
 
 #End Region
-
-    Private Function Value(ByVal a_Item As String, ByVal a_Default As Double) As Double
-        Dim l_Value As Double
-        If Double.TryParse(m_Device.Item(a_Item), NumberStyles.Float, CultureInfo.InvariantCulture, l_Value) Then
-            Return l_Value
-        End If
-        Return a_Default
-    End Function
 
     Private Sub SetValue(ByVal a_Item As String, ByVal a_Value As Double)
         m_Device.Item(a_Item) = a_Value.ToString("R", CultureInfo.InvariantCulture)

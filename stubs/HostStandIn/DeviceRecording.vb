@@ -54,13 +54,13 @@ Public Class DeviceRecording
         If Not a_Items.Contains(ITEM_STEP, StringComparer.OrdinalIgnoreCase) Then
             Return
         End If
-        Dim l_Code As Integer = CInt(Value(ITEM_CODE))
-        Dim l_Step As Integer = CInt(Value(ITEM_STEP))
+        Dim l_Code As Integer = CInt(m_Device.Number(ITEM_CODE))
+        Dim l_Step As Integer = CInt(m_Device.Number(ITEM_STEP))
         SyncLock m_Lock
             If l_Code = FUNCTION_RECORD_EMPTY_SPECTRUM AndAlso l_Step = STEP_RECORD Then
                 m_RecordingEnd = DateTime.UtcNow.AddSeconds(RecordingTime)
                 SetAccessRestricted(True)
-            ElseIf l_Code = NONE AndAlso l_Step = NONE AndAlso CInt(Value(ITEM_SCOPE)) = NONE AndAlso CInt(Value(ITEM_CHANNEL)) = NO_CHANNEL Then
+            ElseIf l_Code = NONE AndAlso l_Step = NONE AndAlso CInt(m_Device.Number(ITEM_SCOPE)) = NONE AndAlso CInt(m_Device.Number(ITEM_CHANNEL)) = NO_CHANNEL Then
                 ' Reset: a recording still running is dropped.
                 If m_RecordingEnd.HasValue Then
                     m_RecordingEnd = Nothing
@@ -91,7 +91,7 @@ Public Class DeviceRecording
                     m_RecordingEnd = Nothing
                     Dim l_BlockTransfer As DeviceBlockTransfer = m_Device.Behaviours.OfType(Of DeviceBlockTransfer)().FirstOrDefault()
                     If l_BlockTransfer IsNot Nothing Then
-                        l_BlockTransfer.RecordEmptySpectrum(CInt(Value(ITEM_TYPE)), InMeters(Value(ITEM_PARTIAL_DISTANCE), CInt(Value(ITEM_UNIT))))
+                        l_BlockTransfer.RecordEmptySpectrum(CInt(m_Device.Number(ITEM_TYPE)), InMeters(m_Device.Number(ITEM_PARTIAL_DISTANCE), CInt(m_Device.Number(ITEM_UNIT))))
                     End If
                     SetAccessRestricted(False)
                 End If
@@ -121,13 +121,6 @@ Public Class DeviceRecording
             Case 17713 : Return a_Value * 0.001
             Case Else : Return a_Value
         End Select
-    End Function
-
-    ''' <summary>A device value as a number (invariant culture), 0 when missing.</summary>
-    Private Function Value(ByVal a_Item As String) As Double
-        Dim l_Value As Double
-        Double.TryParse(m_Device.Item(a_Item), NumberStyles.Float, CultureInfo.InvariantCulture, l_Value)
-        Return l_Value
     End Function
 
 End Class

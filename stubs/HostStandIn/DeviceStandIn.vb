@@ -73,6 +73,20 @@ Public Class DeviceStandIn
         End Set
     End Property
 
+    ''' <summary>A text as a number (invariant culture), or the default when it is missing or no number.</summary>
+    Public Shared Function ToNumber(ByVal a_Text As String, Optional ByVal a_Default As Double = 0) As Double
+        Dim l_Value As Double
+        If a_Text IsNot Nothing AndAlso Double.TryParse(a_Text, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, l_Value) Then
+            Return l_Value
+        End If
+        Return a_Default
+    End Function
+
+    ''' <summary>An item's value as a number, or the default when the device has none.</summary>
+    Public Function Number(ByVal a_Item As String, Optional ByVal a_Default As Double = 0) As Double
+        Return ToNumber(Item(a_Item), a_Default)
+    End Function
+
     Public Function HasItem(ByVal a_Item As String) As Boolean
         SyncLock m_Lock
             Return m_Values.ContainsKey(a_Item)

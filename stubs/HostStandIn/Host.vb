@@ -158,6 +158,24 @@ Public Class Host
     ''' <summary>How long the host waits for a wizard page to report ready to be closed, in ms.</summary>
     Public Property PrepareTimeout As Integer = 10000
 
+    ''' <summary>Sets device values given as "item=value" (the --device option).</summary>
+    Public Sub SetDeviceValues(ByVal a_Sets As IEnumerable(Of String))
+        For Each l_Set As String In a_Sets
+            Dim l_Pos As Integer = l_Set.IndexOf("="c)
+            Device.Item(l_Set.Substring(0, l_Pos)) = l_Set.Substring(l_Pos + 1)
+        Next
+    End Sub
+
+    ''' <summary>Saves a picture of a window's client area as it is on the screen.</summary>
+    Public Shared Sub SaveScreenshot(ByVal a_Window As Control, ByVal a_File As String)
+        Using l_Bitmap As New Bitmap(a_Window.ClientSize.Width, a_Window.ClientSize.Height)
+            Using l_Graphics As Graphics = Graphics.FromImage(l_Bitmap)
+                l_Graphics.CopyFromScreen(a_Window.PointToScreen(Point.Empty), Point.Empty, a_Window.ClientSize)
+            End Using
+            l_Bitmap.Save(a_File, Imaging.ImageFormat.Png)
+        End Using
+    End Sub
+
     ''' <summary>One line per argument: index, parameter and value.</summary>
     Public Function DescribeArguments() As String
         Dim l_Text As New Text.StringBuilder()

@@ -70,10 +70,7 @@ Public Module Program
             l_Host.Data.Parameters(l_Set.Substring(0, l_Pos)).Value = l_Set.Substring(l_Pos + 1)
         Next
         If l_Host.Device IsNot Nothing Then
-            For Each l_Set As String In l_DeviceSets
-                Dim l_Pos As Integer = l_Set.IndexOf("="c)
-                l_Host.Device.Item(l_Set.Substring(0, l_Pos)) = l_Set.Substring(l_Pos + 1)
-            Next
+            l_Host.SetDeviceValues(l_DeviceSets)
         End If
 
         Dim l_Result As Object = l_Host.Start(l_Job)
@@ -85,12 +82,7 @@ Public Module Program
                 AddHandler l_Timer.Tick, Sub(s, e)
                                              l_Timer.Stop()
                                              If l_Screenshot IsNot Nothing Then
-                                                 Using l_Bitmap As New Bitmap(l_Form.ClientSize.Width, l_Form.ClientSize.Height)
-                                                     Using l_Graphics As Graphics = Graphics.FromImage(l_Bitmap)
-                                                         l_Graphics.CopyFromScreen(l_Form.PointToScreen(Point.Empty), Point.Empty, l_Form.ClientSize)
-                                                     End Using
-                                                     l_Bitmap.Save(l_Screenshot, Imaging.ImageFormat.Png)
-                                                 End Using
+                                                 Host.SaveScreenshot(l_Form, l_Screenshot)
                                              End If
                                              l_Form.Close()
                                              If l_Form.Visible Then

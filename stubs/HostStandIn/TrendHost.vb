@@ -379,10 +379,7 @@ Public Class TrendHost
         Application.EnableVisualStyles()
         Dim l_Host As New Host()
         l_Host.Environment.Scripted = True
-        For Each l_Set As String In l_DeviceSets
-            Dim l_Pos As Integer = l_Set.IndexOf("="c)
-            l_Host.Device.Item(l_Set.Substring(0, l_Pos)) = l_Set.Substring(l_Pos + 1)
-        Next
+        l_Host.SetDeviceValues(l_DeviceSets)
         If l_Table IsNot Nothing Then
             SetTable(l_Host.Device, l_Table)
         End If
@@ -468,12 +465,7 @@ Public Class TrendHost
     Public Sub Screenshot(ByVal a_File As String)
         Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(a_File)))
         Window.Refresh()
-        Using l_Bitmap As New Bitmap(Window.ClientSize.Width, Window.ClientSize.Height)
-            Using l_Graphics As Graphics = Graphics.FromImage(l_Bitmap)
-                l_Graphics.CopyFromScreen(Window.PointToScreen(Point.Empty), Point.Empty, Window.ClientSize)
-            End Using
-            l_Bitmap.Save(a_File, Imaging.ImageFormat.Png)
-        End Using
+        Host.SaveScreenshot(Window, a_File)
     End Sub
 
 #End Region
