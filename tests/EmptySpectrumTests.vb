@@ -73,6 +73,7 @@ Public Class EmptySpectrumTests
             Assert.Contains("ESR_PartialDistance=6", l_Log)
             Assert.True(l_Log.LastIndexOf("ESR_EmptySpectrumEnabled=1") < l_Log.IndexOf("ESR_FunctionStep=3"))
             Assert.Equal("1", h.Device.Item("ESR_EmptySpectrumEnabled"))
+            Assert.Equal("1", Field(Of Control)(l_Screen, "ParameterControl2").Controls.OfType(Of TextBox)().Single().Text)
             Assert.False(Field(Of Label)(l_Screen, "LabelComDoneRejected").Visible)
 
             ' The preview: the device's 1024 counts (type 3: partial, average; the echo at 5 m) as √count · scaling.
@@ -86,6 +87,7 @@ Public Class EmptySpectrumTests
             Assert.Equal(0.0, l_Drawn(350))
             f.Close()
         End Using
+        Assert.Equal("1", h.Parameter("1664").Value)
     End Sub
 
     ''' <summary>The screen's fields (the fixed IDs 1933 and 1929) edit the values the recording writes.</summary>

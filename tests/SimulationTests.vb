@@ -280,7 +280,8 @@ Public Class SimulationTests
             l_Screen.Host.Environment.Answers.Enqueue(DialogResult.Yes)
             l_Screen.Form.Close()
             Assert.False(l_Screen.Form.Visible)
-            Assert.True(WaitFor(Function() Not IsSimulated(l_Screen.Host, 5)))
+            l_Screen.Host.HandleQueuedAnswers()
+            Assert.False(IsSimulated(l_Screen.Host, 5))
             Assert.Equal(0, l_Screen.Host.Arguments(0).IntValue)
             Assert.Equal(2, l_Screen.Host.Environment.Messages.Count)
         End Using

@@ -99,11 +99,6 @@ Public Class ViewTests
         GetType(Control).GetMethod("OnValidated", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(l_Box, New Object() {EventArgs.Empty})
     End Sub
 
-    ''' <summary>What the host does after its parameters changed: hands them to the control again.</summary>
-    Private Shared Sub HostUpdate(ByVal a_Host As Host, ByVal a_View As CJaldetoAuxPrivateGUI)
-        a_View.UpdateDataToExternalControl(a_Host.Arguments, a_Host.Environment)
-    End Sub
-
 #Region "Tank views"
 
     <Fact>
@@ -299,11 +294,10 @@ Public Class ViewTests
         Assert.False(l_Stillwell.Visible)
         EditParameter(CType(Field(l_View, "ParameterControl_TankType"), Control), "3")
         Assert.Equal(3, l_Host.Parameter("1858").IntValue)
-        HostUpdate(l_Host, l_View)
         Assert.True(l_Stillwell.Visible)
 
         l_Host.Parameter("3008").IntValue = 6
-        HostUpdate(l_Host, l_View)
+        l_Host.DataModelChanged()
         Assert.Equal("C1.2 (hmax)", CType(Field(l_View, "m_Label_C1_2"), Label).Text)
         Assert.False(l_Stillwell.Visible)
         l_Form.Close()
@@ -322,7 +316,6 @@ Public Class ViewTests
         EditParameter(CType(Field(l_View, "ParameterControlStilwellHeight"), Control), "9")
         Assert.Equal("9", l_Host.Parameter("1857").Value)
         EditParameter(CType(Field(l_View, "ParameterControl_TankType"), Control), "3")
-        HostUpdate(l_Host, l_View)
         Assert.False(l_TankHeight.Visible)
         Assert.True(l_StillwellHeight.Visible)
         Assert.True(CType(Field(l_View, "m_Label_C1_4"), Label).Visible)
@@ -368,7 +361,6 @@ Public Class ViewTests
         Assert.Equal({"3041", "3042"}, l_Controls.Select(Function(c) c.ParameterId).ToArray())
         EditParameter(l_Controls(1), "20")
         Assert.Equal("20", l_Host.Parameter("3042").Value)
-        HostUpdate(l_Host, l_View)
         Assert.Equal(20.0, CType(Field(l_View, "CCurrentOutputSettings1"), CommonCtrls.Controls.CCurrentOutputSettings).RangeMax)
         l_Form.Close()
         l_Form.Dispose()

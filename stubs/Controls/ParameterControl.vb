@@ -4,8 +4,10 @@
 '
 ' The host hands its parameters over through the shared ParameterSource: a function from a
 ' parameter ID to the parameter (Nothing when the ID is unknown). A control looks its parameter up
-' when its handle is created and whenever ParameterId changes afterwards. Leaving the text box after
-' an edit writes the text to the parameter's Value.
+' whenever ParameterId is set and again when its handle is created, and shows the parameter's
+' value as it is now whenever the host says its data changed (RefreshValue). Leaving the text box
+' after the user changed the shown text writes the text to the parameter's Value and tells the host
+' (ParameterEdited). A parameter that the host does not flag ShowToUser is not shown.
 Namespace Global.IKS.DTM.GUI.ParameterControl
 
     Public Class ParameterControl
@@ -13,9 +15,13 @@ Namespace Global.IKS.DTM.GUI.ParameterControl
 
         ''' <summary>Set by the host: returns the parameter with the given ID, or Nothing.</summary>
         Public Shared Property ParameterSource As Func(Of String, Global.IKS.DTM.PrivateFunctions.IFunctionArgument)
+        ''' <summary>Set by the host: called after the user's text was written to a parameter.</summary>
+        Public Shared Property ParameterEdited As Action
 
         Private m_ParameterId As String = ""
         Private m_Parameter As Global.IKS.DTM.PrivateFunctions.IFunctionArgument
+        ''' <summary>The value as last shown: a text that differs from it is the user's.</summary>
+        Private m_ShownValue As String = ""
         Private m_LabelWidth As Integer = 150
         Private m_UnitWidth As Integer = 50
 
@@ -46,9 +52,7 @@ Namespace Global.IKS.DTM.GUI.ParameterControl
             End Get
             Set(ByVal value As String)
                 m_ParameterId = If(value, "")
-                If Me.IsHandleCreated Then
-                    BindParameter()
-                End If
+                BindParameter()
             End Set
         End Property
 
@@ -92,29 +96,35 @@ Namespace Global.IKS.DTM.GUI.ParameterControl
             RefreshValue()
         End Sub
 
-        ''' <summary>Shows the parameter's name, value and unit as they are now.</summary>
-        Private Sub RefreshValue()
+        ''' <summary>Shows the parameter's name, value and unit as they are now; hidden when not flagged ShowToUser.</summary>
+        Public Sub RefreshValue()
             If m_Parameter Is Nothing Then
                 m_Label.Text = m_ParameterId
+                m_ShownValue = ""
                 m_ValueBox.Text = ""
                 m_UnitLabel.Text = ""
                 m_ValueBox.Enabled = False
                 Return
             End If
             m_Label.Text = m_Parameter.Name
-            m_ValueBox.Text = m_Parameter.Value
+            m_ShownValue = m_Parameter.Value
+            m_ValueBox.Text = m_ShownValue
             m_UnitLabel.Text = m_Parameter.Unit
             m_ValueBox.Enabled = True
+            Me.Visible = (m_Parameter.ParameterFlags And Global.IKS.DTM.PrivateFunctions.eArgParamFlags.ShowToUser) <> 0
         End Sub
 
-        ''' <summary>An edited text goes to the parameter's Value when the box is left.</summary>
+        ''' <summary>A text the user changed goes to the parameter's Value when the box is left.</summary>
         Private Sub m_ValueBox_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles m_ValueBox.Validated
             If m_Parameter Is Nothing Then
                 Return
             End If
-            If m_ValueBox.Text <> m_Parameter.Value Then
+            If m_ValueBox.Text <> m_ShownValue Then
                 m_Parameter.Value = m_ValueBox.Text
                 RefreshValue()
+                If ParameterEdited IsNot Nothing Then
+                    ParameterEdited.Invoke()
+                End If
             End If
         End Sub
 

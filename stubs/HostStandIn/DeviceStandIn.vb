@@ -41,6 +41,7 @@ Public Class DeviceStandIn
     Private ReadOnly m_Lock As New Object()
     Private m_Generation As Integer
     Private m_LastAnswer As Tasks.Task = Tasks.Task.FromResult(0)
+    Private m_QueuedAnswers As Integer
 
     ''' <summary>The behaviours beyond keeping values.</summary>
     Public ReadOnly Behaviours As New List(Of IDeviceBehaviour)
@@ -48,6 +49,12 @@ Public Class DeviceStandIn
     Public ReadOnly WriteLog As New List(Of String)
     ''' <summary>Delay of an answer in milliseconds.</summary>
     Public Property ResponseDelay As Integer = 5
+    ''' <summary>The answers requested and not yet given.</summary>
+    Public ReadOnly Property QueuedAnswers As Integer
+        Get
+            Return Volatile.Read(m_QueuedAnswers)
+        End Get
+    End Property
     ''' <summary>True while a connection is open.</summary>
     Public Property IsConnected As Boolean
 
@@ -189,13 +196,21 @@ Public Class DeviceStandIn
     Private Sub Answer(ByVal a_Work As Action)
         Dim l_Context As SynchronizationContext = SynchronizationContext.Current
         Dim l_Delay As Integer = ResponseDelay
+        Dim l_Work As Action = Sub()
+                                   Try
+                                       a_Work()
+                                   Finally
+                                       Interlocked.Decrement(m_QueuedAnswers)
+                                   End Try
+                               End Sub
+        Interlocked.Increment(m_QueuedAnswers)
         SyncLock m_Lock
             m_LastAnswer = m_LastAnswer.ContinueWith(Sub(a_Previous)
                                                          Thread.Sleep(l_Delay)
                                                          If l_Context IsNot Nothing Then
-                                                             l_Context.Post(Sub(s) a_Work(), Nothing)
+                                                             l_Context.Post(Sub(s) l_Work(), Nothing)
                                                          Else
-                                                             a_Work()
+                                                             l_Work()
                                                          End If
                                                      End Sub, Tasks.TaskScheduler.Default)
         End SyncLock

@@ -17,6 +17,8 @@ Public Class Host
     Public ReadOnly ParametersByID As New Dictionary(Of String, FunctionArgument)(StringComparer.OrdinalIgnoreCase)
     ''' <summary>The arguments of the last call.</summary>
     Public Property Arguments As IFunctionArgument()
+    ''' <summary>The screen shown last (CreateForm): the host hands it its data after each change of its data model.</summary>
+    Private m_Screen As JALDETO.GUI.CJaldetoAuxPrivateGUI
 
     Private Shared ReadOnly Property AppFolder As String
         Get
@@ -24,12 +26,14 @@ Public Class Host
         End Get
     End Property
 
-    Public Sub New(Optional ByVal a_Online As Boolean = True, Optional ByVal a_DataPath As String = Nothing)
+    ''' <summary>A host with its data file; online, the device starts with the values of the parameters and the data file's device values, then a_DeviceSets ("item=value", the --device option).</summary>
+    Public Sub New(Optional ByVal a_Online As Boolean = True, Optional ByVal a_DataPath As String = Nothing, Optional ByVal a_DeviceSets As IEnumerable(Of String) = Nothing)
         Data = HostData.Load(If(a_DataPath, Path.Combine(AppFolder, "HostData.txt")))
         Environment = New HostEnvironment(Data)
         ' The parameter controls on the screens show and edit the host's parameters by ID.
         IKS.DTM.GUI.ParameterControl.ParameterControl.ParameterSource =
             Function(a_ID As String) If(Data.Parameters.ContainsKey(a_ID), Parameter(a_ID), Nothing)
+        IKS.DTM.GUI.ParameterControl.ParameterControl.ParameterEdited = AddressOf DataModelChanged
         If a_Online Then
             Dim l_Values As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
             For Each l_Par As HostData.Parameter In Data.Parameters.Values
@@ -39,6 +43,10 @@ Public Class Host
             Next
             For Each l_Pair As KeyValuePair(Of String, String) In Data.DeviceValues
                 l_Values(l_Pair.Key) = l_Pair.Value
+            Next
+            For Each l_Set As String In If(a_DeviceSets, New String() {})
+                Dim l_Pos As Integer = l_Set.IndexOf("="c)
+                l_Values(l_Set.Substring(0, l_Pos)) = l_Set.Substring(l_Pos + 1)
             Next
             Device = New DeviceStandIn(l_Values)
             Device.Behaviours.Add(New DeviceBlockTransfer(Device))
@@ -123,6 +131,11 @@ Public Class Host
         l_Control.Dock = DockStyle.Fill
         l_Form.Controls.Add(l_Control)
         AddHandler l_Form.Shown, Sub(s, e) a_Control.SetLanguage(Environment.Language)
+        m_Screen = TryCast(a_Control, JALDETO.GUI.CJaldetoAuxPrivateGUI)
+        If m_Screen IsNot Nothing Then
+            ' The screen hands its arguments to the data model (the same objects here): the parameter controls show them.
+            AddHandler m_Screen.UpdateDataFromExternalControl, Sub(s, e) RefreshParameterControls(l_Form)
+        End If
         AddHandler l_Form.FormClosing, Sub(s, e)
                                            PrepareToBeClosed(TryCast(a_Control, JALDETO.GUI.CWizardParameterView))
                                            If Not a_Control.Close() Then
@@ -158,12 +171,39 @@ Public Class Host
     ''' <summary>How long the host waits for a wizard page to report ready to be closed, in ms.</summary>
     Public Property PrepareTimeout As Integer = 10000
 
-    ''' <summary>Sets device values given as "item=value" (the --device option).</summary>
-    Public Sub SetDeviceValues(ByVal a_Sets As IEnumerable(Of String))
-        For Each l_Set As String In a_Sets
-            Dim l_Pos As Integer = l_Set.IndexOf("="c)
-            Device.Item(l_Set.Substring(0, l_Pos)) = l_Set.Substring(l_Pos + 1)
+    ''' <summary>
+    ''' The host's data model changed (a parameter control or the host edited it): the parameter
+    ''' controls show it, and the shown screen gets the data again (UpdateDataToExternalControl).
+    ''' </summary>
+    Public Sub DataModelChanged()
+        If m_Screen Is Nothing Then
+            Return
+        End If
+        RefreshParameterControls(m_Screen)
+        m_Screen.UpdateDataToExternalControl(Arguments, Environment)
+    End Sub
+
+    ''' <summary>Every parameter control in a control shows its parameter's value as it is now.</summary>
+    Private Shared Sub RefreshParameterControls(ByVal a_Control As Control)
+        For Each l_Child As Control In a_Control.Controls
+            Dim l_ParameterControl As IKS.DTM.GUI.ParameterControl.ParameterControl = TryCast(l_Child, IKS.DTM.GUI.ParameterControl.ParameterControl)
+            If l_ParameterControl IsNot Nothing Then
+                l_ParameterControl.RefreshValue()
+            Else
+                RefreshParameterControls(l_Child)
+            End If
         Next
+    End Sub
+
+    ''' <summary>Handles events (the UI running) until the device has no answer queued.</summary>
+    Public Sub HandleQueuedAnswers()
+        If Device Is Nothing Then
+            Return
+        End If
+        While Device.QueuedAnswers > 0
+            Application.DoEvents()
+            Threading.Thread.Sleep(5)
+        End While
     End Sub
 
     ''' <summary>Saves a picture of a window's client area as it is on the screen.</summary>

@@ -54,7 +54,7 @@ Public Module Program
         End While
 
         Application.EnableVisualStyles()
-        Dim l_Host As New Host(l_Online, l_DataPath)
+        Dim l_Host As New Host(l_Online, l_DataPath, l_DeviceSets)
         l_Host.Environment.Scripted = l_Script
         l_Host.Environment.DialogsEnabled = Not l_NoDialogs
         If l_Action IsNot Nothing Then
@@ -69,9 +69,6 @@ Public Module Program
             Dim l_Pos As Integer = l_Set.IndexOf("="c)
             l_Host.Data.Parameters(l_Set.Substring(0, l_Pos)).Value = l_Set.Substring(l_Pos + 1)
         Next
-        If l_Host.Device IsNot Nothing Then
-            l_Host.SetDeviceValues(l_DeviceSets)
-        End If
 
         Dim l_Result As Object = l_Host.Start(l_Job)
         Dim l_Control As DTMLib.Interfaces.IExternGUIControl = TryCast(l_Result, DTMLib.Interfaces.IExternGUIControl)
@@ -97,6 +94,7 @@ Public Module Program
         Else
             Console.WriteLine("Result: " & If(l_Result Is Nothing, "Nothing", ResultText(l_Result)))
         End If
+        l_Host.HandleQueuedAnswers()
         Console.Write(l_Host.DescribeArguments())
         If l_Host.Device IsNot Nothing AndAlso l_Host.Device.WriteLog.Count > 0 Then
             Console.WriteLine("Written to the device: " & String.Join(", ", l_Host.Device.WriteLog))

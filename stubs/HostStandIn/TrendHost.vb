@@ -377,9 +377,8 @@ Public Class TrendHost
         End While
 
         Application.EnableVisualStyles()
-        Dim l_Host As New Host()
+        Dim l_Host As New Host(True, Nothing, l_DeviceSets)
         l_Host.Environment.Scripted = True
-        l_Host.SetDeviceValues(l_DeviceSets)
         If l_Table IsNot Nothing Then
             SetTable(l_Host.Device, l_Table)
         End If

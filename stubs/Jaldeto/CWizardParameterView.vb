@@ -5,7 +5,8 @@ Imports IKS.DTM.PrivateFunctions
 Namespace Global.JALDETO.GUI
 
     ''' <summary>
-    ''' A quick setup wizard page: argument 0 gives its headline, InitializeParameterControls adds
+    ''' A quick setup wizard page: argument 0 gives its headline (a key of the host's DTMDataModel
+    ''' dictionary), InitializeParameterControls adds
     ''' the parameter controls. Before the wizard closes it, the host calls PrepareToBeClosed and
     ''' waits for ReadyToBeClosed.
     ''' </summary>
@@ -14,22 +15,27 @@ Namespace Global.JALDETO.GUI
 
         Private Const HEADLINE_INDEX As Integer = 0
         Private Const HEADLINE_HEIGHT As Integer = 40
+        ''' <summary>The host's dictionary, which holds the headline keys.</summary>
+        Private Const HEADLINE_DICTIONARY As String = "DTMDataModel"
 
         ''' <summary>The parameter controls of the page, as the subclass registers them.</summary>
         Protected m_Dependencies As New CParameterDependencies()
         Private m_Headline As Label
+        Private ReadOnly m_HeadlineTranslator As CJaldetoPrivateGUITranslator
 
         ''' <summary>Raised when the page may now be closed (OnReadyToBeClosed).</summary>
         Public Event ReadyToBeClosed As EventHandler
 
         Public Sub New()
             MyBase.New()
+            m_HeadlineTranslator = New CJaldetoPrivateGUITranslator(Nothing)
             InitializeView()
         End Sub
 
         ''' <summary>Builds the page: the headline, then the parameter controls for the arguments.</summary>
         Public Sub New(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment)
             MyBase.New(a_args, a_env)
+            m_HeadlineTranslator = New CJaldetoPrivateGUITranslator(a_env, HEADLINE_DICTIONARY, False)
             InitializeView()
             InitializeParameterControls(a_args, a_env)
         End Sub
@@ -50,8 +56,9 @@ Namespace Global.JALDETO.GUI
         ''' <summary>Translates, then shows the headline key of argument 0 in the language.</summary>
         Public Overrides Sub SetLanguage(ByVal a_strLanguage As String)
             MyBase.SetLanguage(a_strLanguage)
+            m_HeadlineTranslator.RunTranslation(a_strLanguage)
             If FunctionArguments IsNot Nothing AndAlso FunctionArguments.Length > HEADLINE_INDEX AndAlso FunctionArguments(HEADLINE_INDEX) IsNot Nothing Then
-                m_Headline.Text = Translator.GetEntry(FunctionArguments(HEADLINE_INDEX).Value)
+                m_Headline.Text = m_HeadlineTranslator.GetEntry(FunctionArguments(HEADLINE_INDEX).Value)
             End If
         End Sub
 
