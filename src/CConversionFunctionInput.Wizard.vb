@@ -71,6 +71,7 @@ Partial Public Class CConversionFunctionInput
   ''' </summary>
   Private Const ENTER_VALUE_GREATER_INDEX As Integer = 1
   Private Const ENTER_VALUE_LESS_INDEX As Integer = 2
+  Private Const PRIVATE_DIALOGS_DISABLED_INDEX As Integer = 3
   Private Const DEVICE_NOT_CONNECTED_INDEX As Integer = 4
   Private Const ROW_NUMBER_INDEX As Integer = 5
   Private Const INCOMPLETE_DATA_SET_INDEX As Integer = 6
@@ -444,6 +445,7 @@ Partial Public Class CConversionFunctionInput
     ' The angle of the short approach flume is in degrees.
     LabelPage3_DegreeUnit.Text = "°"
     LabelPage3_DegreeUnit.Visible = TextBoxDoublePage3_C_or_A.Visible
+    LabelPage3_DegreeUnit.BringToFront()
     ' Linearisation: A is the linearised value at the height H, in the conversion unit.
     If l_Form = FORM_LINEAR Then
       LabelPage3_A_or_hMax_Unit.Text = SelectedText(ComboBoxPage_2_ConversionUnit)
@@ -810,6 +812,68 @@ Partial Public Class CConversionFunctionInput
     Next i
     C1FlexGridPage4(C1FlexGridPage4.Rows.Count - 1, FLEXGRID_LEVEL_COLUMN_INDEX) = Nothing
     C1FlexGridPage4(C1FlexGridPage4.Rows.Count - 1, FLEXGRID_CONVERSION_COLUMN_INDEX) = Nothing
+    UploadFlexGridToChart()
+  End Sub
+
+  ''' <summary>
+  ''' Writes the filled pairs to the CSV file chosen in the save dialog: a "Level;Conversion"
+  ''' header and one "level;conversion" line per pair (as the Wet wizard's export).
+  ''' </summary>
+  Private Sub ButtonPage4_Export_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonPage4_Export.Click
+    If Not AppEnvironment.PrivateDialogEnabled Then
+      ShowError(GetErrorText(PRIVATE_DIALOGS_DISABLED_INDEX))
+      Exit Sub
+    End If
+    SaveFileDialogPage4.Filter = "CSV files (*.csv)|*.csv"
+    If SaveFileDialogPage4.ShowDialog() <> DialogResult.OK Then
+      Exit Sub
+    End If
+
+    Dim l_Lines As New List(Of String)
+    l_Lines.Add("Level;Conversion")
+    For i As Integer = 1 To C1FlexGridPage4.Rows.Count - 1
+      If Not IsNothing(C1FlexGridPage4(i, FLEXGRID_LEVEL_COLUMN_INDEX)) And Not IsNothing(C1FlexGridPage4(i, FLEXGRID_CONVERSION_COLUMN_INDEX)) Then
+        l_Lines.Add(CDbl(C1FlexGridPage4(i, FLEXGRID_LEVEL_COLUMN_INDEX)).ToString + ";" + CDbl(C1FlexGridPage4(i, FLEXGRID_CONVERSION_COLUMN_INDEX)).ToString)
+      End If
+    Next i
+    System.IO.File.WriteAllLines(SaveFileDialogPage4.FileName, l_Lines)
+  End Sub
+
+  ''' <summary>
+  ''' Reads such a file, chosen in the open dialog, into the grid (as the Edit screen's import) and
+  ''' redraws the chart: the header is skipped, at most 50 pairs are read, and the import stops at
+  ''' a line without two numbers or with a value that is negative or lower than the one before.
+  ''' </summary>
+  Private Sub ButtonPage4_Import_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonPage4_Import.Click
+    If Not AppEnvironment.PrivateDialogEnabled Then
+      ShowError(GetErrorText(PRIVATE_DIALOGS_DISABLED_INDEX))
+      Exit Sub
+    End If
+    OpenFileDialog1.Filter = "CSV files (*.csv)|*.csv"
+    If OpenFileDialog1.ShowDialog() <> DialogResult.OK Then
+      Exit Sub
+    End If
+
+    Try
+      Dim l_Lines() As String = System.IO.File.ReadAllLines(OpenFileDialog1.FileName)
+      For i As Integer = 1 To C1FlexGridPage4.Rows.Count - 1
+        C1FlexGridPage4(i, FLEXGRID_LEVEL_COLUMN_INDEX) = Nothing
+        C1FlexGridPage4(i, FLEXGRID_CONVERSION_COLUMN_INDEX) = Nothing
+      Next i
+      For i As Integer = 1 To Min(l_Lines.Length - 1, MAX_CONVERSION_TABLE_SIZE)
+        ' "," or "." as the decimal separator.
+        Dim l_Cells() As String = l_Lines(i).Replace(",", ".").Split(";"c)
+        Dim l_Level As Double = Double.Parse(l_Cells(0), Globalization.CultureInfo.InvariantCulture)
+        Dim l_Value As Double = Double.Parse(l_Cells(1), Globalization.CultureInfo.InvariantCulture)
+        If l_Level < 0 Or l_Value < 0 OrElse (i > 1 AndAlso (l_Level < CDbl(C1FlexGridPage4(i - 1, FLEXGRID_LEVEL_COLUMN_INDEX)) Or l_Value < CDbl(C1FlexGridPage4(i - 1, FLEXGRID_CONVERSION_COLUMN_INDEX)))) Then
+          Exit For
+        End If
+        C1FlexGridPage4(i, FLEXGRID_LEVEL_COLUMN_INDEX) = l_Level
+        C1FlexGridPage4(i, FLEXGRID_CONVERSION_COLUMN_INDEX) = l_Value
+      Next i
+    Catch ex As Exception
+      ' An unreadable file or line ends the import, as in the Edit screen.
+    End Try
     UploadFlexGridToChart()
   End Sub
 

@@ -86,6 +86,21 @@ Public Class ConversionTableTests
         Application.DoEvents()
     End Sub
 
+    ''' <summary>Answers the next file dialog as the user does: types a_File as the file name and presses Save or Open.</summary>
+    Private Shared Sub AnswerFileDialog(ByVal a_File As String)
+        Dim l_Timer As New Timer With {.Interval = 50}
+        AddHandler l_Timer.Tick,
+            Sub()
+                Dim l_Dialog As Form = Application.OpenForms.OfType(Of Form)().LastOrDefault(Function(a_Open) a_Open.Modal)
+                If l_Dialog IsNot Nothing Then
+                    l_Timer.Dispose()
+                    l_Dialog.Controls.OfType(Of ComboBox)().First(Function(a_Box) a_Box.DropDownStyle = ComboBoxStyle.DropDown).Text = a_File
+                    CType(l_Dialog.AcceptButton, Button).PerformClick()
+                End If
+            End Sub
+        l_Timer.Start()
+    End Sub
+
     ''' <summary>Runs a test with the fixed file the jobs use without private dialogs; only in a temp folder.</summary>
     Private Shared Sub WithFixedFile(ByVal a_Extension As String, ByVal a_Test As Action(Of String))
         Dim l_Folder As String = Path.GetFullPath(Environment.GetFolderPath(Environment.SpecialFolder.Personal))
@@ -231,7 +246,7 @@ Public Class ConversionTableTests
 #Region "ConversionInputTable"
 
     <Fact>
-    Public Sub ConversionInputTable_WizardCalculatesAStandingCylinderAndWritesTheTable()
+    Public Sub ConversionInputTable_WizardCalculatesAStandingCylinderExportsImportsAndWritesTheTable()
         Dim l_Host As Host = NewHost()
         Dim l_Form As Form = Show(l_Host, "ConversionInputTable")
         Dim l_Wizard As JALDETO.GUI.CWizardCtrl = l_Form.Controls.OfType(Of JALDETO.GUI.CWizardCtrl)().Single()
@@ -246,15 +261,35 @@ Public Class ConversionTableTests
         Assert.Equal(4.0, CDbl(l_Grid(20, 1)), 9)
         Assert.Equal(Math.PI * 4, CDbl(l_Grid(20, 2)), 9)
         Assert.Null(l_Grid(21, 1))
+
+        ' Page 4's Export and Import: without private dialogs the host shows the text; with them the
+        ' table goes to the chosen file and a changed file comes back up to its first falling row.
+        l_Host.Environment.DialogsEnabled = False
+        Click(l_Form, "ButtonPage4_Export")
+        Click(l_Form, "ButtonPage4_Import")
+        Assert.Equal({"Conversion Table: File dialogs are not allowed here.", "Conversion Table: File dialogs are not allowed here."}, l_Host.Environment.Messages)
+        l_Host.Environment.Messages.Clear()
+        l_Host.Environment.DialogsEnabled = True
+        Dim l_File As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".csv")
+        AnswerFileDialog(l_File)
+        Click(l_Form, "ButtonPage4_Export")
+        Dim l_Lines As String() = File.ReadAllLines(l_File)
+        Assert.Equal({"Level;Conversion", "0;0", "4;" & (Math.PI * 4).ToString()}, {l_Lines(0), l_Lines(1), l_Lines(20)})
+        Assert.Equal(21, l_Lines.Length)
+        File.WriteAllLines(l_File, {"Level;Conversion", "0;0", "1,5;20", "3;70", "2.5;80", "4;90"})
+        AnswerFileDialog(l_File)
+        Click(l_Form, "ButtonPage4_Import")
+        File.Delete(l_File)
+        Assert.Equal({"0/0", "1.5/20", "3/70", "/"}, {Row(l_Grid, 1), Row(l_Grid, 2), Row(l_Grid, 3), Row(l_Grid, 4)})
+        Dim l_Chart As C1.Win.C1Chart.ChartDataSeries = Find(Of C1.Win.C1Chart.C1Chart)(l_Form, "C1ChartPage4").ChartGroups(0).ChartData.SeriesList(0)
+        Assert.Equal({0.0, 20.0, 70.0, Double.NaN}, Enumerable.Range(0, 4).Select(Function(i) CDbl(l_Chart.Y(i))))
         NextPage(l_Wizard)
         l_Host.Parameter("4002").Value = "0"
         NextPage(l_Wizard)
         Dim l_Done As Label = Find(Of Label)(l_Form, "LabelPage6_1_Info")
         Assert.True(WaitFor(Function() l_Done.Visible))
-        Dim l_Pairs As DeviceConversionTable.Pair() = Table(l_Host).Pairs()
-        Assert.Equal(20, l_Pairs.Length)
+        Assert.Equal({"0/0", "1.5/20", "3/70"}, Table(l_Host).PairTexts())
         Assert.Equal(5, Table(l_Host).TableType)
-        Assert.Equal(Math.PI * 4, l_Pairs(19).Conversion, 9)
         Assert.Equal(1, l_Host.Parameter("4002").IntValue)
         Assert.Empty(l_Host.Environment.Messages)
         CloseForm(l_Form)
