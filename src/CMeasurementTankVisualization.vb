@@ -27,10 +27,10 @@ Partial Public Class CMeasurementTankVisualization
     Private m_ControlType As Integer
 
     ''' <summary>
-    ''' Control type given to the constructor: 1 draws a level.
+    ''' Control type given to the constructor: 3 draws a level without offsets.
     ''' </summary>
     Public Enum eMeasurementValueType
-        Level = 1
+        Level = 3
     End Enum
 
     Private myColorLiquidBlue As Drawing.Color = Color.FromArgb(0, 92, 169)
