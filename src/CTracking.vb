@@ -156,10 +156,10 @@ Public Class CTracking
         Me.m_TrendCtrl.ShowDot = a_TrendConfigCtrl.ValueMarksVisible
         Me.m_TrendCtrl.LegendVisible = a_TrendConfigCtrl.LegendVisible
 
-        Me.m_TrendCtrl.Chart.ChartGroups(0).ChartData.SeriesList(0).LineStyle.Color = a_TrendConfigCtrl.CColorPickerLastEvaluatedPeakIndex.SelectedColor
-        Me.m_TrendCtrl.Chart.ChartGroups(0).ChartData.SeriesList(0).SymbolStyle.Color = a_TrendConfigCtrl.CColorPickerLastEvaluatedPeakIndex.SelectedColor
-        Me.m_TrendCtrl.Chart.ChartGroups(0).ChartData.SeriesList(1).LineStyle.Color = a_TrendConfigCtrl.CColorPickerMaxPeakIndex.SelectedColor
-        Me.m_TrendCtrl.Chart.ChartGroups(0).ChartData.SeriesList(1).SymbolStyle.Color = a_TrendConfigCtrl.CColorPickerMaxPeakIndex.SelectedColor
+        Me.m_TrendCtrl.Chart.ChartGroups(0).ChartData.SeriesList(0).LineStyle.Color = a_TrendConfigCtrl.CColorPickerMaxPeakIndex.SelectedColor
+        Me.m_TrendCtrl.Chart.ChartGroups(0).ChartData.SeriesList(0).SymbolStyle.Color = a_TrendConfigCtrl.CColorPickerMaxPeakIndex.SelectedColor
+        Me.m_TrendCtrl.Chart.ChartGroups(0).ChartData.SeriesList(1).LineStyle.Color = a_TrendConfigCtrl.CColorPickerLastEvaluatedPeakIndex.SelectedColor
+        Me.m_TrendCtrl.Chart.ChartGroups(0).ChartData.SeriesList(1).SymbolStyle.Color = a_TrendConfigCtrl.CColorPickerLastEvaluatedPeakIndex.SelectedColor
 
         Me.m_TrendCtrl.Chart.ChartGroups(1).ChartData.SeriesList(0).LineStyle.Color = a_TrendConfigCtrl.CColorPickerPlausibilityRange.SelectedColor
         Me.m_TrendCtrl.Chart.ChartGroups(1).ChartData.SeriesList(0).SymbolStyle.Color = a_TrendConfigCtrl.CColorPickerPlausibilityRange.SelectedColor

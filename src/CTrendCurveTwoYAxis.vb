@@ -130,6 +130,7 @@ Public Class CTrendCurveTwoYAxis
         Chart1.ChartArea.AxisY.Min = Y_AXIS_MIN_DEFAULT
         Chart1.ChartArea.AxisY.Max = Y_AXIS_MAX_DEFAULT
 
+        Chart1.ChartArea.AxisY2.Visible = True
         Chart1.ChartArea.AxisY2.VerticalText = True
         Chart1.ChartArea.AxisY2.Alignment = StringAlignment.Far
         Chart1.ChartArea.AxisY2.Text = "[UNIT]Test"

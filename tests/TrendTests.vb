@@ -60,11 +60,21 @@ Public Class TrendTests
         Return Enumerable.Range(0, a_Array.Length).Select(Function(i) CDbl(a_Array(i))).ToArray()
     End Function
 
-    ''' <summary>The values of a series of a trend control's chart (CTrendCurve / CTrendCurveTwoYAxis in m_TrendCtrl).</summary>
-    Private Shared Function Trend(ByVal a_Trend As TrendHost, ByVal a_Class As String, Optional ByVal a_Group As Integer = 0, Optional ByVal a_Series As Integer = 0) As Double()
+    ''' <summary>A series of a trend control's chart (CTrendCurve / CTrendCurveTwoYAxis in m_TrendCtrl).</summary>
+    Private Shared Function Series(ByVal a_Trend As TrendHost, ByVal a_Class As String, Optional ByVal a_Group As Integer = 0, Optional ByVal a_Series As Integer = 0) As C1.Win.C1Chart.ChartDataSeries
         Dim l_Chart As C1.Win.C1Chart.C1Chart = CType(Member(Member(a_Trend.TrendControls(a_Class), "m_TrendCtrl"), "Chart"), C1.Win.C1Chart.C1Chart)
-        Return Values(l_Chart.ChartGroups(a_Group).ChartData.SeriesList(a_Series).Y)
+        Return l_Chart.ChartGroups(a_Group).ChartData.SeriesList(a_Series)
     End Function
+
+    ''' <summary>The values of a series of a trend control's chart.</summary>
+    Private Shared Function Trend(ByVal a_Trend As TrendHost, ByVal a_Class As String, Optional ByVal a_Group As Integer = 0, Optional ByVal a_Series As Integer = 0) As Double()
+        Return Values(Series(a_Trend, a_Class, a_Group, a_Series).Y)
+    End Function
+
+    ''' <summary>Picks a colour on the config page of a trend control (its ConfigControl), as a user does.</summary>
+    Private Shared Sub PickColor(ByVal a_Trend As TrendHost, ByVal a_Class As String, ByVal a_Picker As String, ByVal a_Color As Color)
+        CType(a_Trend.TrendControls(a_Class).ConfigControl.Controls.Find(a_Picker, True)(0), CColorPicker).SelectedColor = a_Color
+    End Sub
 
     ''' <summary>The drawn values of a spectrum or time signal display.</summary>
     Private Shared Function Drawn(ByVal a_Trend As TrendHost, ByVal a_Class As String) As Double()
@@ -130,9 +140,10 @@ Public Class TrendTests
     End Sub
 
     ''' <summary>
-    ''' Job "trend of a process value": each member of the CSensorTrend family shows its own value of
-    ''' each data set; the linearized ones only for their conversion type (4 level, 5 volume, 6 mass,
-    ''' 10 volume flow), else the notice and no curve.
+    ''' Job "trend of a process value": CSensorTrend and each member of its family show their own value
+    ''' of each data set; the linearized ones only for their conversion type (4 level, 5 volume, 6 mass,
+    ''' 10 volume flow), else the notice and no curve. A colour picked on the family's config page
+    ''' recolours the sensor value trend.
     ''' </summary>
     <Theory>
     <InlineData(4, 45, "CLevelLinValue,CDistanceLinValue")>
@@ -144,16 +155,16 @@ Public Class TrendTests
             Record(l_Trend, 2)
             Dim l_Values As CMeasurementData() = Sets(l_Trend).Select(Function(s) s.MeasurementValues).ToArray()
             Dim l_Expected As New Dictionary(Of String, Func(Of CMeasurementData, Double)) From {
-                {"CDistanceValue", Function(v) v.DistanceValue}, {"CLevel", Function(v) v.LevelValue}, {"CReflectionValue", Function(v) v.ReflectionValue},
+                {"CSensorTrend", Function(v) v.SensorValue}, {"CDistanceValue", Function(v) v.DistanceValue}, {"CLevel", Function(v) v.LevelValue}, {"CReflectionValue", Function(v) v.ReflectionValue},
                 {"CLevelLinValue", Function(v) v.LevelLinValue}, {"CDistanceLinValue", Function(v) v.DistanceLinValue},
                 {"CVolumeValue", Function(v) v.VolumeValue}, {"CUllageVolumeValue", Function(v) v.UllageVolumeValue},
                 {"CMassValue", Function(v) v.MassValue}, {"CUllageMassValue", Function(v) v.UllageMassValue},
                 {"CVolumeFlowValue", Function(v) v.VolumeFlow}}
-            Dim l_Shown As String() = {"CDistanceValue", "CLevel", "CReflectionValue"}.Concat(a_Converted.Split(","c)).ToArray()
+            Dim l_Shown As String() = {"CSensorTrend", "CDistanceValue", "CLevel", "CReflectionValue"}.Concat(a_Converted.Split(","c)).ToArray()
             ' The device converts the level through its table (6 m -> 6000, 9 m -> 10000), whose type
             ' the trend reads as the conversion.
             Assert.Equal(a_ConversionType, Sets(l_Trend)(1).FullConfiguration.ConversionType)
-            Assert.Equal(6000 + (l_Values(1).LevelValue - 6) * 4000 / 3, l_Expected(l_Shown(3))(l_Values(1)), 6)
+            Assert.Equal(6000 + (l_Values(1).LevelValue - 6) * 4000 / 3, l_Expected(l_Shown(4))(l_Values(1)), 6)
             For Each l_Pair As KeyValuePair(Of String, Func(Of CMeasurementData, Double)) In l_Expected
                 If l_Shown.Contains(l_Pair.Key) Then
                     AssertClose(l_Values.Select(l_Pair.Value), Last(Trend(l_Trend, l_Pair.Key), 2), l_Pair.Key)
@@ -161,6 +172,8 @@ Public Class TrendTests
                     Assert.Equal(0, CInt(Member(Member(l_Trend.TrendControls(l_Pair.Key), "m_TrendCtrl"), "Count")))
                 End If
             Next
+            PickColor(l_Trend, "CSensorTrend", "CColorPickerSensorValue", Color.Blue)
+            Assert.Equal(Color.Blue, Series(l_Trend, "CSensorTrend").LineStyle.Color)
         End Using
     End Sub
 
@@ -190,7 +203,10 @@ Public Class TrendTests
         End Using
     End Sub
 
-    ''' <summary>Job "tracking": the peak indices, and the plausibility window and search range in the length unit.</summary>
+    ''' <summary>
+    ''' Job "tracking": the peak indices, and the plausibility window and search range in the length
+    ''' unit; each peak index in the colour of its picker (on the loop current's config page, shared).
+    ''' </summary>
     <Fact>
     Public Sub Tracking_ShowsThePeakIndicesAndThePlausibilityWindowInMeters()
         Using l_Trend As TrendHost = NewTrend()
@@ -201,6 +217,9 @@ Public Class TrendTests
             Dim l_Meters = Function(s As CTrendData, i As Integer) CDbl(s.AnalysisData.DeviceCalculatedConversionFactor) * i + s.AnalysisData.DeviceCalculatedConversionOffset
             AssertClose(l_Sets.Select(Function(s) l_Meters(s, s.AnalysisData.PlausibilityRangeStartIndex)), Last(Trend(l_Trend, "CTracking", 1, 0), 2), "plausibility window start")
             AssertClose(l_Sets.Select(Function(s) l_Meters(s, s.AnalysisData.PlausibilityRangeEndIndex)), Last(Trend(l_Trend, "CTracking", 1, 1), 2), "plausibility window end")
+            PickColor(l_Trend, "CLoopCurrent", "CColorPickerMaxPeakIndex", Color.Blue)
+            PickColor(l_Trend, "CLoopCurrent", "CColorPickerLastEvaluatedPeakIndex", Color.Purple)
+            Assert.Equal({Color.Blue, Color.Purple}, {Series(l_Trend, "CTracking", 0, 0).LineStyle.Color, Series(l_Trend, "CTracking", 0, 1).LineStyle.Color})
         End Using
     End Sub
 
@@ -248,12 +267,15 @@ Public Class TrendTests
             CType(l_Trend.Communicator.ConfigControl.Controls.Find("CheckBoxReadTimeSignal", True)(0), CheckBox).Checked = True
             Record(l_Trend, 1)
             Dim l_Signal As UShort() = Sets(l_Trend)(0).AnalysisData.getTimeSignalAsUInt16()
-            Assert.Equal(1024, l_Signal.Length)
-            AssertClose(l_Signal.Select(Function(v) CDbl(v)), Drawn(l_Trend, "CTimeSignalDisplay").Take(1024), "time signal")
+            Assert.Equal(2048, l_Signal.Length)
+            AssertClose(l_Signal.Select(Function(v) CDbl(v)), Drawn(l_Trend, "CTimeSignalDisplay").Take(2048), "time signal")
         End Using
     End Sub
 
-    ''' <summary>Job "save and load a recording": the .dat file brings the data sets back into every display.</summary>
+    ''' <summary>
+    ''' Job "save and load a recording": the .dat file brings the data sets back into every display,
+    ''' the recorded time signal too.
+    ''' </summary>
     <Fact>
     Public Sub SaveAndLoad_TheRecordingComesBackFromTheDatFileIntoTheDisplays()
         Dim l_Folder As String = Path.Combine(Path.GetTempPath(), "TrendTests_" & Guid.NewGuid().ToString("N"))
@@ -262,6 +284,7 @@ Public Class TrendTests
             Directory.CreateDirectory(l_Folder)
             Dim l_Saved As CTrendData()
             Using l_Trend As TrendHost = NewTrend()
+                CType(l_Trend.Communicator.ConfigControl.Controls.Find("CheckBoxReadTimeSignal", True)(0), CheckBox).Checked = True
                 Record(l_Trend, 3)
                 l_Saved = Sets(l_Trend)
                 l_Trend.Save(l_File)
@@ -277,6 +300,9 @@ Public Class TrendTests
                 Assert.Equal(12.0, l_Loaded(2).FullConfiguration.TankHeight)
                 AssertClose(l_Loaded.Select(Function(s) s.MeasurementValues.LevelValue), Trend(l_Trend, "CLevel"), "level trend")
                 Assert.Equal(1024, Drawn(l_Trend, "CSpectrumDisplay").Length)
+                Dim l_Signal As UShort() = l_Saved(2).AnalysisData.getTimeSignalAsUInt16()
+                Assert.Equal(l_Signal, l_Loaded(2).AnalysisData.getTimeSignalAsUInt16())
+                AssertClose(l_Signal.Select(Function(v) CDbl(v)), Drawn(l_Trend, "CTimeSignalDisplay"), "loaded time signal")
             End Using
         Finally
             Directory.Delete(l_Folder, True)

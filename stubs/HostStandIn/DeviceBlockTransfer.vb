@@ -3,7 +3,7 @@
 ' 112 serves the next bytes of an open port (CBlockTransfer) or takes the bytes written to it
 ' (CBlockTransferWrite). The data behind each port comes from the device's own values:
 '   127       the empty spectrum: 1024 lines of UInt32 counts, big-endian (4096 bytes)
-'   131 (&H83) the time signal: 1024 samples of UInt16, big-endian
+'   131 (&H83) the time signal: 2048 samples of UInt16, big-endian
 '   132       the empty spectrum compressed: 6-byte packets (UInt32 count, UInt16 line index,
 '             both big-endian) for each line above the noise threshold
 '   133 (&H85) the empty spectrum record: a 24-byte header (all fields big-endian: recording type
@@ -11,9 +11,10 @@
 '             UInt16, high pass filter UInt16) followed by the packets as on 132
 '   134       write only: a record in the 133 format; on "ready to close" it becomes the empty
 '             spectrum, served again on 127, 132 and 133
-'   135 (&H87) the analysis data: a 128-byte header (search/plausibility/tank bottom ranges, peak,
-'             thresholds, conversion factors, temperatures; big-endian) followed by the packets of
-'             the measured spectrum
+'   135 (&H87) the analysis data: a 128-byte header (the size of the complete analysis block, 128
+'             bytes and 1024 UInt32 lines; search/plausibility/tank bottom ranges, peak, thresholds,
+'             conversion factors, temperatures; big-endian) followed by the packets of the measured
+'             spectrum
 Imports System.Globalization
 
 ''' <summary>The device's block transfer (HART commands 111/112) and the data behind its ports.</summary>
@@ -43,6 +44,7 @@ Public Class DeviceBlockTransfer
     Private Const RESP_ACCESS_RESTRICTED As Byte = 16
 
     Private Const LINES As Integer = 1024
+    Private Const TIME_SIGNAL_SAMPLES As Integer = 2048
     ''' <summary>The longest segment the device grants; a block carries the segment length minus 9 bytes.</summary>
     Private Const MAX_SEGMENT_LENGTH As Integer = 128
     Private Const SEGMENT_OVERHEAD As Integer = 9
@@ -376,11 +378,11 @@ Public Class DeviceBlockTransfer
         m_HighPassFilter = BitConverter.ToUInt16(BigEndian(a_Data, 22, 2), 0)
     End Sub
 
-    ''' <summary>The time signal (port 131): 1024 UInt16 samples of the beat tone whose frequency follows the distance.</summary>
+    ''' <summary>The time signal (port 131): 2048 UInt16 samples of the beat tone whose frequency follows the distance.</summary>
     Private Function TimeSignal() As Byte()
         Dim l_Echo As Double = (m_Device.Number(ITEM_DISTANCE, 5) - m_Device.Number(ITEM_CONVERSION_OFFSET, 0)) / m_Device.Number(ITEM_CONVERSION_FACTOR, 0.02)
         Dim l_Data As New List(Of Byte)
-        For i As Integer = 0 To 1023
+        For i As Integer = 0 To TIME_SIGNAL_SAMPLES - 1
             Dim l_Sample As Double = 32768 + 12000 * Math.Cos(Math.PI * l_Echo * i / 1024)
             l_Data.AddRange(BigEndian(BitConverter.GetBytes(CUShort(l_Sample))))
         Next
@@ -399,6 +401,7 @@ Public Class DeviceBlockTransfer
         Next
         Dim l_Header(127) As Byte
         Dim l_Put = Sub(a_Offset As Integer, a_Bytes As Byte()) BigEndian(a_Bytes).CopyTo(l_Header, a_Offset)
+        l_Put(0, BitConverter.GetBytes(CUShort(128 + LINES * 4)))           ' size of the complete block
         l_Put(2, BitConverter.GetBytes(CUShort(1)))                         ' search range
         l_Put(4, BitConverter.GetBytes(CUShort(LINES - 1)))
         l_Put(6, BitConverter.GetBytes(CUShort(Math.Max(0, l_Peak - 20))))  ' plausibility range

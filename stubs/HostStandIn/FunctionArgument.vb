@@ -55,9 +55,10 @@ Public Class FunctionArgument
         Return 0
     End Function
 
+    ''' <summary>The value as a 32-bit integer: an unsigned word past Integer.MaxValue comes back with the same bits.</summary>
     Public Property IntValue As Integer Implements IFunctionArgument.IntValue
         Get
-            Return CInt(Math.Round(ToDouble(m_Value)))
+            Return CInt(CLng(Math.Round(ToDouble(m_Value))) << 32 >> 32)
         End Get
         Set(ByVal value As Integer)
             m_Value = value.ToString(CultureInfo.InvariantCulture)

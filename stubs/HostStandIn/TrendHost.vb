@@ -21,7 +21,7 @@ Public Class TrendHost
     Public Const CLASS_LOAD_SAVE As String = "CPVCLoadSave"
     ''' <summary>The trend controls the recorder loads, by class name.</summary>
     Public Shared ReadOnly TREND_CLASSES As String() = {
-        "CDistanceValue", "CLevel", "CLevelLinValue", "CDistanceLinValue", "CVolumeValue", "CMassValue",
+        "CSensorTrend", "CDistanceValue", "CLevel", "CLevelLinValue", "CDistanceLinValue", "CVolumeValue", "CMassValue",
         "CUllageVolumeValue", "CUllageMassValue", "CVolumeFlowValue", "CReflectionValue",
         "CLoopCurrent", "CMaxPeakAmplitude", "CTemperature", "RecordingTimeInterval",
         "CTracking", "ErrorTracking",
