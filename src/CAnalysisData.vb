@@ -47,9 +47,9 @@ Public Class CAnalysisData
    ''' values parsed here.
    ''' </summary>
    Public Sub New(ByVal a_Bytes As Byte())
-       ' Header values are parsed only for buffers longer than 56 bytes. Shorter buffers leave
+       ' Header values are parsed only for buffers of at least 72 bytes. Shorter buffers leave
        ' every value at 0 and SpectrumRawData at Nothing.
-       If a_Bytes.Length > SENSOR_TEMPERATURE_START Then
+       If a_Bytes.Length >= DEVICE_CALCULATED_CONVERSION_OFFSET_START + 4 Then
            m_SpectrumRawData = a_Bytes
            ' Every read passes the same True flag, so all header fields are decoded with one byte
            ' order.
@@ -245,7 +245,7 @@ Public Class CAnalysisData
 
    ''' <summary>
    ''' Returns the buffer given to the constructor, header bytes included, or Nothing if that
-   ''' buffer was 56 bytes or shorter.
+   ''' buffer was shorter than 72 bytes.
    ''' </summary>
    Public ReadOnly Property SpectrumRawData() As Byte()
        Get
