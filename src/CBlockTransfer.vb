@@ -701,7 +701,7 @@ Public Class CBlockTransfer
                             If m_Retries <= MAX_RETRIES Then
                                 m_Retries += 1
                                 SimpleSleep(2000)
-                                OpenPort()
+                                If m_CurrentState = eCurrentState.OpenPort Then OpenPort()
                             Else
                                 'abort and report communication error
                                 AbortCommunication(True)
@@ -711,7 +711,7 @@ Public Class CBlockTransfer
                         ElseIf (a_args.ResponseCode(0) = CMD_111_RESP_CODE_PORT_IN_USE) Or (a_args.ResponseCode(0) = CMD_111_RESP_CODE_ALL_PORTS_IN_USE) Then
                             ' Port in use or all ports in use: every listed port is reset from
                             ' index 0, and the port is opened again afterwards.
-                            AbortCommunication(False)
+                            m_ICommunication.abortAllAsync()
                             m_IndexOfCurrentlyResettingPort = 0
                             ResetPort()
                         Else
@@ -728,7 +728,14 @@ Public Class CBlockTransfer
 
                 Case Is = eCurrentState.ResetPort
                     If a_args.ResponseCode.Length > 0 AndAlso ((a_args.ResponseCode(0) = CMD_111_RESP_CODE_PORT_IN_USE) Or (a_args.ResponseCode(0) = CMD_111_RESP_CODE_ALL_PORTS_IN_USE)) Then
-                        'do nothing and leave with ResetPort hopefully no infinity-loop will happen
+                        'continue with the next port, or open the port again after the last one
+                        m_ICommunication.abortAllAsync()
+                        If m_IndexOfCurrentlyResettingPort < m_AllPossiblePorts.Length - 1 Then
+                            m_IndexOfCurrentlyResettingPort += 1
+                            ResetPort()
+                        Else
+                            OpenPort()
+                        End If
                     Else
                         AbortCommunication(True)
                         ' After this the ports on the device are not closed, because only the
