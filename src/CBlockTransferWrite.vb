@@ -261,7 +261,7 @@ Public Class CBlockTransferWrite
         m_CurrentState = eCurrentState.DisconnectRequest
         m_TransactionManager.Clear()
 
-        For i As Integer = CMD_112_BLOCK_DATA_START_INDEX + 1 To CMD_112_REQUEST_COMM_ITEMS_VALUES.Length - 1
+        For i As Integer = CMD_112_BLOCK_DATA_START_INDEX To CMD_112_REQUEST_COMM_ITEMS_VALUES.Length - 1
             CMD_112_REQUEST_COMM_ITEMS_VALUES(i) = "0"
         Next
 
@@ -331,7 +331,7 @@ Public Class CBlockTransferWrite
     ''' <summary>
     ''' With a_CloseConection, pending requests are dropped and the connection is closed without
     ''' raising any event. Otherwise the ports are closed through the normal close sequence,
-    ''' starting at m_IndexOfCurrentlyClosingPort, which ends in SequenceSendSuccessful.
+    ''' starting at index 0, which ends in SequenceSendSuccessful.
     ''' </summary>
     Private Sub AbortCommunication(ByVal a_CloseConection As Boolean)
         m_CurrentState = eCurrentState.Sleep
@@ -345,6 +345,7 @@ Public Class CBlockTransferWrite
             m_CurrentState = eCurrentState.Sleep
         Else
             m_TransactionManager.Clear()
+            m_IndexOfCurrentlyClosingPort = 0
             ClosePort()
         End If
     End Sub
@@ -374,10 +375,10 @@ Public Class CBlockTransferWrite
                 If m_TransactionManager.AreReadItemsAllUpdated Then
                     ' The byte items are added only after the port is open. WriteSequence
                     ' rebuilds the item arrays with just the five header items each time, so
-                    ' this appends 33 names (Byte0 to Byte32), giving 38 request items and 38
+                    ' this appends 32 names (Byte0 to Byte31), giving 37 request items and 37
                     ' value slots.
                     If CMD_112_REQUESTED_COMM_ITEMS.Length = CMD_112_BLOCK_DATA_START_INDEX Then
-                        For i As Integer = 0 To BLOCK_LENGTH
+                        For i As Integer = 0 To BLOCK_LENGTH - 1
                             ReDim Preserve CMD_112_REQUEST_COMM_ITEMS(CMD_112_REQUEST_COMM_ITEMS.Length)
                             ReDim Preserve CMD_112_REQUEST_COMM_ITEMS_VALUES(CMD_112_REQUEST_COMM_ITEMS_VALUES.Length)
                             CMD_112_REQUEST_COMM_ITEMS(CMD_112_REQUEST_COMM_ITEMS.Length - 1) = COMM_ITEM_CMD_112_BYTE_X + i.ToString
@@ -437,7 +438,7 @@ Public Class CBlockTransferWrite
                         ' m_AllPossiblePorts is closed in turn, starting at index 0, and then
                         ' the port is opened again.
                         If a_args.ResponseCode(0) = CMD_111_RESP_CODE_PORT_IN_USE Or a_args.ResponseCode(0) = CMD_111_RESP_CODE_ALL_PORTS_IN_USE Or a_args.ResponseCode(0) = CMD_111_ACCESS_RESTRICTED Then
-                            AbortCommunication(False)
+                            m_ICommunication.abortAllAsync()
                             m_IndexOfCurrentlyResettingPort = 0
                             ResetPort()
                         Else
@@ -455,6 +456,15 @@ Public Class CBlockTransferWrite
                     If a_args.ResponseCode.Length > 0 Then
                         If a_args.ResponseCode(0) = CMD_111_RESP_CODE_PORT_IN_USE Or a_args.ResponseCode(0) = CMD_111_RESP_CODE_ALL_PORTS_IN_USE Or a_args.ResponseCode(0) = CMD_111_ACCESS_RESTRICTED Then
                             'If this occurs the Port is certainly already reset
+                            m_TransactionManager.UpdateReadTransaction(a_args.Item, Nothing)
+                            If m_TransactionManager.AreReadItemsAllUpdated Then
+                                If m_IndexOfCurrentlyResettingPort < m_AllPossiblePorts.Length - 1 Then
+                                    m_IndexOfCurrentlyResettingPort += 1
+                                    ResetPort()
+                                Else
+                                    OpenPort()
+                                End If
+                            End If
                         Else
                             AbortCommunication(True)
                             RaiseEvent CommErrorOccured(DICT_ENTRY_ERROR_CLOSE_PORT)
@@ -468,6 +478,8 @@ Public Class CBlockTransferWrite
                     RaiseEvent CommErrorOccured(DICT_ENTRY_ERROR_CLOSE_PORT)
 
                 Case eCurrentState.DisconnectRequest, eCurrentState.WriteBlocks
+                    AbortCommunication(True)
+                    RaiseEvent CommErrorOccured(DICT_ENTRY_ERROR_READING_BLOCK_DATA)
                 Case Else
             End Select
         End If
