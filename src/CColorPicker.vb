@@ -26,8 +26,9 @@ Public Class CColorPicker
         If e.Index >= 0 Then
 
             If TypeOf MyBase.Items(e.Index) Is System.Drawing.Color Then
-                Dim ColorBrush As Brush = New SolidBrush(DirectCast(MyBase.Items(e.Index), Color))
-                e.Graphics.FillRectangle(ColorBrush, New Rectangle(e.Bounds.Left + 2, e.Bounds.Top + 2, 10, 10))
+                Using ColorBrush As Brush = New SolidBrush(DirectCast(MyBase.Items(e.Index), Color))
+                    e.Graphics.FillRectangle(ColorBrush, New Rectangle(e.Bounds.Left + 2, e.Bounds.Top + 2, 10, 10))
+                End Using
             Else
 
                 e.Graphics.DrawString(MyBase.Items(e.Index).ToString(), e.Font, New SolidBrush(e.ForeColor), e.Bounds.Left, e.Bounds.Top)
@@ -60,9 +61,8 @@ Public Class CColorPicker
             ' Assumes MyBase.Items holds COLOR_LIST in the same order, as the constructor
             ' loads it.
             For i As Integer = 0 To Me.COLOR_LIST.Length - 1
-                ' Color equality also compares the name, so Color.FromArgb(0, 0, 0) does not
-                ' match Color.Black and is rejected.
-                If CType(MyBase.Items(i), Color) = value Then
+                ' Compare by ARGB value, so Color.FromArgb(0, 0, 0) matches Color.Black.
+                If CType(MyBase.Items(i), Color).ToArgb() = value.ToArgb() Then
                     Me.SelectedIndex = i
                     Return
                 End If
