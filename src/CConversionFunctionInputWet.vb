@@ -362,7 +362,8 @@ Public Class CConversionFunctionInputWet
                 End With
 
             Catch ex As Exception
-
+                AppEnvironment.ShowMessage(ex.Message, "ConversionFunctionInputWet", _
+                           MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
             End Try
         Else
             ' Export runs only with private dialogs enabled; otherwise the translated text at
