@@ -174,9 +174,13 @@ Public Class CCorrectedSpectrumDisplay
             ldata.spcMaximumPeakAmplitude = a_AnalysisData.TBF_MaximumPeakAmplitude
             ldata.spcLastEvaluatedPeakIndex = a_AnalysisData.TBF_LastEvaluatedPeakIndex
         End If
-        ldata.spcMaximumPeakIndex = a_AnalysisData.MaximumPeakIndex
-        ldata.spcLastEvaluatedPeakIndex = a_AnalysisData.LastEvaluatedPeakIndex
-        ldata.spcMaximumPeakAmplitude = Math.Sqrt(CDbl(a_AnalysisData.MaximumPeakAmplitude)) * a_FullConfiguration.AmplitudeScalingFactor
+        If Not (a_FullConfiguration.MeasuringMode = MEASURING_MODE_TBF_AUTO Or _
+           a_FullConfiguration.MeasuringMode = MEASURING_MODE_TBF_FULL) Then
+            ldata.spcMaximumPeakIndex = a_AnalysisData.MaximumPeakIndex
+            ldata.spcLastEvaluatedPeakIndex = a_AnalysisData.LastEvaluatedPeakIndex
+            ldata.spcMaximumPeakAmplitude = a_AnalysisData.MaximumPeakAmplitude
+        End If
+        ldata.spcMaximumPeakAmplitude = Math.Sqrt(CDbl(ldata.spcMaximumPeakAmplitude)) * a_FullConfiguration.AmplitudeScalingFactor
         ' Device amplitudes are converted by square root and then by the scaling factor. For
         ' example, a raw 400 with factor 0.5 gives 20 × 0.5 = 10. Thresholds and spectrum lines
         ' must use the same conversion, or the markers will not line up with the curve.
