@@ -188,7 +188,7 @@ Public Class CDeviceTypeSelection
         ' The parameter is read and written as a list position, not matched against the Value
         ' column. A position outside the list throws.
         ComboBoxCurrentDeviceType.SelectedIndex = FunctionArguments(PARAM_DEVICE_TYPE_INDEX).IntValue
-        If ComboBoxNewDeviceType.SelectedIndex = -1 Then
+        If ComboBoxNewDeviceType.SelectedIndex = -1 AndAlso ComboBoxNewDeviceType.Items.Count > 0 Then
             ComboBoxNewDeviceType.SelectedIndex = 0
         End If
     End Sub
