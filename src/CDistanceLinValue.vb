@@ -213,6 +213,9 @@ Public Class CDistanceLinValue
                 ' In history mode the target unit is that of the selected record, not of the
                 ' latest one.
                 LatestUnitCode = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex()), CTrendData).MeasurementValues.DistanceLinUnitCode
+                If m_LastLengthUnit <> LatestUnitCode Then
+                    m_TrendCtrl.Clear()
+                End If
                 If m_StorageManager.GetLatestDataIndex() + 1 > m_TrendCtrl.Count Then ' Protection for framework lag
                     ' Appends only the records beyond those already plotted. With Count 5 and a
                     ' latest index of 8, indexes 5 to 8 are added.
