@@ -246,11 +246,19 @@ Friend Class CDistanceSimulationCtrl
 
 
     ''' <summary>
-    ''' Dragging updates the text and the tank on every step. The host is told only when the mouse
-    ''' is released, because ValueChanged raises no event.
+    ''' Dragging updates the text and the tank on every step. The host is told when the mouse
+    ''' is released, or on a keyboard or wheel move, because ValueChanged raises no event.
     ''' </summary>
     Private Sub tbr_SimulationValue_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbr_SimulationValue.MouseUp
         RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
+    End Sub
+
+    Private Sub tbr_SimulationValue_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbr_SimulationValue.Scroll
+        If Control.MouseButtons = System.Windows.Forms.MouseButtons.None Then
+            ' Scroll comes before ValueChanged, so the value is taken from the slider first.
+            tbr_SimulationValue_ValueChanged(sender, e)
+            RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
+        End If
     End Sub
 
     ''' <summary>
@@ -289,7 +297,6 @@ Friend Class CDistanceSimulationCtrl
 
     Public Sub UpdateSimulationValue()
         'Value Changes by textbox, event is not sent to the outside world
-        m_TextChanged = True
         Dim l_NewSimulationValue As Double = 0
         ' If parsing fails, non-empty text is reverted to the last accepted text. Empty text is
         ' left as it is, and no event is raised.
@@ -303,7 +310,9 @@ Friend Class CDistanceSimulationCtrl
                     ' example, with limits 0..200 and 50 typed, 50/200*100 = 25, so Value becomes
                     ' 75. Setting Value raises ValueChanged synchronously, and the m_TextChanged
                     ' flag set above stops that handler from overwriting the typed text.
+                    m_TextChanged = True
                     tbr_SimulationValue.Value = 100 - CInt((m_SimulationValue - m_LowerTransducerLimit) / (m_UpperTransducerLimit - m_LowerTransducerLimit) * 100)
+                    m_TextChanged = False
 
                     'Update Tank visual
                     If Not m_env Is Nothing And m_UnitCode <> 0 Then
@@ -345,6 +354,7 @@ Friend Class CDistanceSimulationCtrl
         m_SupressSimulationValueChanged = True
         m_SupressUpdateControlForXTimes = 6
         UpdateSimulationValue()
+        m_SupressSimulationValueChanged = False
     End Sub
 
 End Class
