@@ -277,7 +277,8 @@ Partial Public Class CEmptySpectrumDisplayTwoWirePlatform
             m_DrawSpectrumRunning = False
 
         Catch ex As Exception
-
+            m_DrawSpectrumRunning = False
+            System.Diagnostics.Trace.TraceError(ex.ToString())
         End Try
     End Sub
 
@@ -436,7 +437,9 @@ Partial Public Class CEmptySpectrumDisplayTwoWirePlatform
             End If
 
             ' Distance is computed from the point index even when the X axis shows indices.
-            dist = GetDistanceScale(m_SpectrumData, idx)
+            If m_SpectrumData IsNot Nothing Then
+                dist = GetDistanceScale(m_SpectrumData, idx)
+            End If
             ' The computation is performed inside the module and is not related with this module's responsibilies. If the computation 
             ' changes also the Toolktip will change and no modification is necessary in this module.
             ' We only represent data from values received after the computation.
@@ -444,13 +447,17 @@ Partial Public Class CEmptySpectrumDisplayTwoWirePlatform
 
             Dim str As String = vbCrLf + m_TooltipIndex + " = " + idx.ToString() + vbCrLf _
                           + m_TooltipAmplitude + " = " + amplitude.ToString(Precision, CultureInfo.InvariantCulture) + " %" + vbCrLf
-            Dim strDistance As String = m_TooltipDistance + " = " + dist.ToString("F3", CultureInfo.InvariantCulture) + " " + m_SpectrumData.LengthUnitText + vbCrLf
+            Dim strDistance As String = ""
+            If m_SpectrumData IsNot Nothing Then
+                strDistance = m_TooltipDistance + " = " + dist.ToString("F3", CultureInfo.InvariantCulture) + " " + m_SpectrumData.LengthUnitText + vbCrLf
+            End If
 
             e.TooltipText = ""
             e.TooltipText += str
+            e.TooltipText += strDistance
 
 
-            ' Cuts the final line break so the tooltip ends on the amplitude line.
+            ' Cuts the final line break so the tooltip ends on its last line.
             e.TooltipText = e.TooltipText.Remove(e.TooltipText.LastIndexOf(vbCrLf))
         End If
     End Sub
