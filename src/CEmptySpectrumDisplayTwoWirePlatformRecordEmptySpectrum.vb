@@ -389,7 +389,7 @@ Partial Public Class CEmptySpectrumDisplayTwoWirePlatformRecordEmptySpectrum
 
     Private Sub Chart1_ShowTooltip(ByVal sender As Object, ByVal e As C1.Win.C1Chart.ShowTooltipEventArgs) Handles Chart1.ShowTooltip
         ' Only points of the spectrum series get tooltip text.
-        If (sender Is m_SpectrumSeries) Then
+        If (sender Is m_SpectrumSeries) AndAlso m_SpectrumData IsNot Nothing Then
             Dim index As Integer = e.PointIndex
 
             Dim amplitudeValue As Double = 0
@@ -406,7 +406,7 @@ Partial Public Class CEmptySpectrumDisplayTwoWirePlatformRecordEmptySpectrum
             Dim strDistance As String = TooltipDistance & " = " & distanceValue.ToString(Precision, System.Globalization.CultureInfo.InvariantCulture) & " " & m_SpectrumData.UnitText & Environment.NewLine
 
             e.TooltipText = ""
-            e.TooltipText += strIdx & strAmplitude
+            e.TooltipText += strIdx & strAmplitude & strDistance
             ' Cuts the trailing line break. The leading one stays.
             e.TooltipText = e.TooltipText.Remove(e.TooltipText.LastIndexOf(Environment.NewLine))
         End If
