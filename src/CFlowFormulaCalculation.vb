@@ -351,7 +351,7 @@ Public Class CFlowFormulaCalculation
                 ' point.
                 While countPointCalculation < a_maxTableSize
                     'only if hUnscaled > 1 mm
-                    If hUnscaled > 0.001 Then
+                    If hUnscaled > 0.001 AndAlso hUnscaled > 0.003 * L_Uppercase Then
 
                         ' The second factor needs hUnscaled above 0.003 * L; below that, the
                         ' fractional power of a negative base gives NaN. Example: L = 0.5 m, b
