@@ -1461,11 +1461,11 @@ Public Class CImportExport
                         NumericUpDownConfiguration.Value = 1
 
                         NumericUpDownConversion.Minimum = 1
-                        NumericUpDownConversion.Maximum = m_ConfigDataProp.ConvTables.Length
+                        NumericUpDownConversion.Maximum = Math.Max(1, m_ConfigDataProp.ConvTables.Length)
                         NumericUpDownConversion.Value = 1
 
                         NumericUpDownEmptySpectrum.Minimum = 1
-                        NumericUpDownEmptySpectrum.Maximum = m_ConfigDataProp.EmptySpectrumDataBlocks.Length
+                        NumericUpDownEmptySpectrum.Maximum = Math.Max(1, m_ConfigDataProp.EmptySpectrumDataBlocks.Length)
                         NumericUpDownEmptySpectrum.Value = 1
 
                         ' Setting Value to 1 raises ValueChanged only when the value actually
@@ -1816,7 +1816,9 @@ Public Class CImportExport
     ''' Unlike CommunicationReadEndedCorrect, this ends the export read and releases the interlock.
     ''' </summary>
     Private Sub CommunicationReadEndedIncorrect()
-        MyBase.ICommunication.closeConnection()
+        If Not MyBase.ICommunication Is Nothing Then
+            MyBase.ICommunication.closeConnection()
+        End If
         ResetStateMashine()
 
         SetWizzardButtons(True)
@@ -1958,7 +1960,9 @@ Public Class CImportExport
 
         SetWizzardButtons(True)
         ResetStateMashine()
-        MyBase.ICommunication.closeConnection()
+        If Not MyBase.ICommunication Is Nothing Then
+            MyBase.ICommunication.closeConnection()
+        End If
     End Sub
 
     ''' <summary>
