@@ -276,6 +276,7 @@ Public Class CInstallParameters
             m_Label_C1_10_Minus.Visible = False
             m_Label_C1_11_Plus.Visible = False
             m_Label_C1_11_Minus.Visible = False
+            m_Label_D2_12.Visible = False
 
             ' Last visible pixel row. For example, a 479 px high picture box gives 478.
             PictureBoxBottom = TankPictureBox.Height - 1
@@ -307,7 +308,7 @@ Public Class CInstallParameters
                 ' Both labels sit 80 px below the reference line. The C1.5 label ends 5 px left of
                 ' its arrow.
                 m_Label_C1_2.Location = New Point(bottom + 1, YOffset + 80)
-                m_Label_C1_5.Location = New Point(SensorLeftOffset - (m_Label_C1_5.Width) - 5, YOffset + 80)
+                m_Label_C1_5.Location = New Point(SensorLeftOffset - 10 - (m_Label_C1_5.Width) - 5, YOffset + 80)
 
             End Using
 
@@ -316,6 +317,11 @@ Public Class CInstallParameters
         Else
 
             Dim tanktyp As Integer = FunctionArguments(PARAM_TANK_TYPE).IntValue
+
+            m_Label_C1_2.Text = C_MENU_INDEX_TANK_HEIGHT
+            m_Label_C1_9.Visible = True
+            m_Label_C1_10.Visible = True
+            m_Label_C1_11.Visible = True
 
             ' Each surface image has its own y because the shapes differ in height. The tank
             ' outline is drawn over all of them later.
