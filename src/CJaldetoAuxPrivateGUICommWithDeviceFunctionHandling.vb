@@ -362,7 +362,7 @@ Partial Public Class CJaldetoAuxPrivateGUICommWithDeviceFunctionHandling
         Function_Step(0) = Me.m_CommunicationHeader.functionScope
         Function_Step(1) = Me.m_CommunicationHeader.functionChannel
         Function_Step(2) = Me.m_CommunicationHeader.functionCode
-        Function_Step(3) = Me.m_CommunicationHeader.functionTime
+        Function_Step(3) = Me.m_CommunicationHeader.functionStep
         Function_Step(4) = Me.m_CommunicationHeader.functionState
         Function_Step(5) = Me.m_CommunicationHeader.functionTime
 
