@@ -263,9 +263,6 @@ Friend Class CLevelSimulationCtrl
         Dim l_Result As Boolean
         Dim l_ValueInPercent As Double
 
-        'Set flag to prevent restoring the old value in tbr_SimulationValue_ValueChanged
-        m_TextChanged = True
-
         'Try to parse the number
         l_Result = Double.TryParse(PrepareStringForParsing(tbx_SimulationValue.Text), l_EnteredValue)
 
@@ -285,7 +282,10 @@ Friend Class CLevelSimulationCtrl
                     ' an entry of 101, the percentage is 50.5 and the bar moves to 50. Setting the
                     ' bar raises ValueChanged, and m_TextChanged makes that handler keep the typed
                     ' value rather than recompute it from the rounded position.
+                    'Set flag to prevent restoring the old value in tbr_SimulationValue_ValueChanged
+                    m_TextChanged = True
                     tbr_SimulationValue.Value = l_ValueInPercent
+                    m_TextChanged = False
                     If Not m_env Is Nothing And m_UnitCode <> 0 Then
                         m_TankVisualization.UpdateTankGraphicLevelOrDistance(tbr_SimulationValue.Value, m_SimulationValue - VirtualOffset, VirtualOffset, DALNOTEC.HART.DTMFunctions.HART7.CSimulationUnits.GetUnitText(m_UnitClass, m_UnitCode, m_env), "%1.3lf")
                     End If
@@ -331,9 +331,10 @@ Friend Class CLevelSimulationCtrl
         ' untouched.
         m_SupressUpdateControlForXTimes = 6 '(2. cycle)
 
-        ' With both flags set, the first ValueChanged from this call clears only the suppression
-        ' flag. m_TextChanged stays set and swallows the next ValueChanged as well.
+        ' With both flags set, the ValueChanged from this call clears only the suppression flag;
+        ' it is cleared below also when the bar did not move.
         UpdateSimulationValue()
+        m_SupressSimulationValueChanged = False
 
     End Sub
 
