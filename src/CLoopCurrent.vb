@@ -442,8 +442,10 @@ End Class
             Dim TD As CTrendData = CType(m_StorageManager.GetDataByIndex(index), CTrendData)
             ' Plotted value is the square root of the raw amplitude times the record's scaling
             ' factor. A raw 400 with factor 2.5 gives 20 × 2.5 = 50 %.
-            m_TrendCtrl.AddValues(TD.TimeStamp, _
-                                  New Double() {System.Math.Sqrt(TD.AnalysisData.MaximumPeakAmplitude) * TD.FullConfiguration.AmplitudeScalingFactor})
+            If Not TD Is Nothing Then
+                m_TrendCtrl.AddValues(TD.TimeStamp, _
+                                      New Double() {System.Math.Sqrt(TD.AnalysisData.MaximumPeakAmplitude) * TD.FullConfiguration.AmplitudeScalingFactor})
+            End If
         End Sub
 
         Public Overrides Sub UpdateAllDataBegin()
@@ -523,6 +525,7 @@ End Class
         Inherits CLoopCurrent
 
         Private Const LOOP_CURRENT As String = "Trend.Temperature"
+        Private Const NAME_GROUP As String = "Trend.GroupNameTrendGraphs"
         Private Const CONVERTER_TEMPERATURE As String = "Trends.ConverterTemperature"
         Private Const SENSOR_TEMPERATURE As String = "Trends.SensorTemperature"
 
@@ -585,8 +588,9 @@ End Class
         End Property
 
         Public Overrides Sub SetLanguage(ByVal a_Translator As JALDETO.GUI.CJaldetoPrivateGUITranslator)
-            ' Does not call the base, so the group name, configuration name and panel language are
-            ' not set here.
+            ' Does not call the base, so the configuration name and panel language are not set
+            ' here.
+            m_GroupName = a_Translator.GetEntry(NAME_GROUP)
             m_ControlName = a_Translator.GetEntry(LOOP_CURRENT)
             m_ConverterTemperature = a_Translator.GetEntry(CONVERTER_TEMPERATURE)
             m_SensorTemperature = a_Translator.GetEntry(SENSOR_TEMPERATURE)
@@ -599,9 +603,11 @@ End Class
             ' own recorded unit into it, so a unit change in the history still plots on one scale.
             Dim currunit As String = UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(CType(m_StorageManager.GetLatestData, CTrendData).FullConfiguration.LengthUnitCodeAndClass)
             Dim TD As CTrendData = CType(m_StorageManager.GetDataByIndex(index), CTrendData)
-            m_TrendCtrl.AddValues(TD.TimeStamp, _
-                                  New Double() {UnitConversionForTrendControls.ConvertTemperatureUnitDerrivedFromImperialAndMetricLength(UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(TD.FullConfiguration.LengthUnitCodeAndClass), currunit, TD.MeasurementValues.ConverterTemperature),
-                                   UnitConversionForTrendControls.ConvertTemperatureUnitDerrivedFromImperialAndMetricLength(UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(TD.FullConfiguration.LengthUnitCodeAndClass), currunit, TD.MeasurementValues.SensorTemperature)})
+            If Not TD Is Nothing Then
+                m_TrendCtrl.AddValues(TD.TimeStamp, _
+                                      New Double() {UnitConversionForTrendControls.ConvertTemperatureUnitDerrivedFromImperialAndMetricLength(UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(TD.FullConfiguration.LengthUnitCodeAndClass), currunit, TD.MeasurementValues.ConverterTemperature),
+                                       UnitConversionForTrendControls.ConvertTemperatureUnitDerrivedFromImperialAndMetricLength(UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(TD.FullConfiguration.LengthUnitCodeAndClass), currunit, TD.MeasurementValues.SensorTemperature)})
+            End If
         End Sub
 
         Public Overrides Sub UpdateAllDataBegin()
@@ -688,10 +694,10 @@ End Class
                                 m_TrendCtrl.AddValues(TD.TimeStamp, _
                                   New Double() {UnitConversionForTrendControls.ConvertTemperatureUnitDerrivedFromImperialAndMetricLength(UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(TD.FullConfiguration.LengthUnitCodeAndClass), currunit, TD.MeasurementValues.ConverterTemperature), _
                                                 UnitConversionForTrendControls.ConvertTemperatureUnitDerrivedFromImperialAndMetricLength(UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(TD.FullConfiguration.LengthUnitCodeAndClass), currunit, TD.MeasurementValues.SensorTemperature)})
-                                ' Scale and unit text are updated after each appended point, so
-                                ' the last record appended decides the unit text.
+                                ' Scale and unit text are updated after each appended point, and
+                                ' the unit text is the unit the values were converted into.
                                 m_TrendCtrl.AutoScale()
-                                m_TrendCtrl.UnitText = UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(TD.FullConfiguration.LengthUnitCodeAndClass)
+                                m_TrendCtrl.UnitText = currunit
                                 m_TrendCtrl.YAxisText = "[UNIT]"
                                 Application.DoEvents()
                             End If
