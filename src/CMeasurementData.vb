@@ -249,10 +249,10 @@ Public Class CMeasurementData
    ''' <returns></returns>
    Public Property UllageVolumeUnitCode As Integer
        Get
-           Return m_VolumeUnit
+           Return m_UllageVolumeUnit
        End Get
        Set(value As Integer)
-           m_VolumeUnit = value
+           m_UllageVolumeUnit = value
        End Set
    End Property
 
@@ -276,10 +276,10 @@ Public Class CMeasurementData
    ''' <returns></returns>
    Public Property UllageMassUnitCode As Integer
        Get
-           Return m_MassUnit
+           Return m_UllageMassUnit
        End Get
        Set(value As Integer)
-           m_MassUnit = value
+           m_UllageMassUnit = value
        End Set
    End Property
 
