@@ -136,7 +136,9 @@ Partial Public Class CMeasurementTankVisualization
     ''' </summary>
     Private Sub DrawDirectionHintDistance(ByRef a_graphics As System.Drawing.Graphics, ByVal a_MaxPosition As Double)
         a_graphics.DrawLine(Pens.Black, LEFT_SIDE_OF_HORIZONTAL_LINES, CInt(a_MaxPosition), LEFT_SIDE_OF_HORIZONTAL_LINES, 146)
-        a_graphics.DrawImageUnscaled(My.Resources.Arrow_Down, LEFT_SIDE_OF_HORIZONTAL_LINES - My.Resources.Arrow_Down.Width \ 2, CInt(a_MaxPosition) - My.Resources.Arrow_Down.Height)
+        Using _Arrow As System.Drawing.Image = My.Resources.Arrow_Down
+            a_graphics.DrawImageUnscaled(_Arrow, LEFT_SIDE_OF_HORIZONTAL_LINES - _Arrow.Width \ 2, CInt(a_MaxPosition) - _Arrow.Height)
+        End Using
     End Sub
 
     ''' <summary>
@@ -145,7 +147,9 @@ Partial Public Class CMeasurementTankVisualization
     Private Sub DrawDirectionHintLevel(ByRef a_graphics As System.Drawing.Graphics, ByVal a_MinPosition As Double)
         a_graphics.DrawLine(Pens.Black, LEFT_SIDE_OF_HORIZONTAL_LINES, TANK_BOTTOM, LEFT_SIDE_OF_HORIZONTAL_LINES, CInt(a_MinPosition))
 
-        a_graphics.DrawImageUnscaled(My.Resources.Arrow_Up, LEFT_SIDE_OF_HORIZONTAL_LINES - My.Resources.Arrow_Up.Width \ 2, CInt(a_MinPosition))
+        Using _Arrow As System.Drawing.Image = My.Resources.Arrow_Up
+            a_graphics.DrawImageUnscaled(_Arrow, LEFT_SIDE_OF_HORIZONTAL_LINES - _Arrow.Width \ 2, CInt(a_MinPosition))
+        End Using
     End Sub
 
     Private Sub UpdateDistanceLabelText(ByVal a_DistanceInPercent As Double, ByVal a_DistanceInLengthUnit As Double, ByVal a_TankOffset As Double, ByVal a_UnitText As String, ByVal a_Precision As String)
