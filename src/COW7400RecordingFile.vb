@@ -535,14 +535,22 @@ Public Class COW7400RecordingFile
     ''' <param name="a_ByteStream">Byte data to be converted</param>
     ''' <remarks></remarks>
     Private Sub CreateBlocks(ByVal a_ByteStream() As Byte)
-        ' The block arrays are not cleared here. A second Load on the same object appends to the
-        ' blocks already held, so the count check in Load then fails.
+        ' The block arrays are cleared here, so a second Load on the same object replaces the
+        ' blocks already held rather than appending to them.
         Dim a_TempArray() As Byte ' Array to store temp. results
         Dim a_TempIndex As Integer = 0 ' pointer to the current processed datapart of the array
         Dim BlkId As Int16 = 0
         Dim BlkSize As Int16
         Dim BlkHeaderSize As Integer
         Dim BlkTotalSize As Integer
+
+        ReDim m_ConfigBlocks(-1)
+        ReDim m_ConvTableBlocks(-1)
+        ReDim m_EmptySpectrumBlocks(-1)
+        ReDim m_AnalysisBlocks(-1)
+        ReDim m_LinkBlocks(-1)
+        ReDim m_ExtendedDataBlocks(-1)
+        ReDim m_CommentBlocks(-1)
 
         'HEADER
         m_Header = New CRecordingFileHeader(a_ByteStream)
