@@ -242,6 +242,9 @@ Partial Public Class COneCommandReset
     End Sub 'AbortPendingEditSession
 
     Private Sub OnCommTransactionsFinishedWithError(ByVal a_args As IKS.DTM.PrivateFunctions.ICommunicationItemEventArgs) Handles MyBase.CommTransactionsFinishedWithError
+        If m_MyState = MyState.PerformingReset Then
+            EnableButton()
+        End If
         m_MyState = MyState.WaitingForUserInput
     End Sub 'OnCommTransactionsFinishedWithError
 
