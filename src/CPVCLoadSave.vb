@@ -670,7 +670,7 @@ Public Class CPVCLoadSave
 			' empty data manager (latest index -1) runs no pass and writes nothing.
 			For i As Integer = 0 To a_DataManager.GetLatestDataIndex Step MAX_BLOCKS_EACH_FILE
 				Dim m_EndIndex As Integer = 0
-				If ((i + MAX_BLOCKS_EACH_FILE) < a_DataManager.GetLatestDataIndex) Then
+				If ((i + MAX_BLOCKS_EACH_FILE) <= a_DataManager.GetLatestDataIndex) Then
 					m_EndIndex = i + MAX_BLOCKS_EACH_FILE - 1
 					IsAdditionalFileNeeded = True
 				Else
