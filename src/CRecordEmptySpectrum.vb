@@ -590,6 +590,9 @@ Imports IKS.DTM.GUI.ParameterControl
                         AbortDeviceControlCommunication()
                     End If
                 End If
+            Else
+                ' Without private dialogs, the recording is accepted without asking.
+                EnableEmptySpectrumEnabledParameter()
             End If
         End If
     End Sub
@@ -958,12 +961,19 @@ Imports IKS.DTM.GUI.ParameterControl
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub UserControlLoop_CommTransactionsFinishedWithError(ByVal a_args As ICommunicationItemEventArgs) Handles MyBase.CommTransactionsFinishedWithError
-        ' Only the creation and abort phases are ended here. Tree write errors are ended by
-        ' OnParameterTreeCommunicationFinishedWithError.
+        ' The creation, function step and abort phases are ended here. Tree write errors are
+        ' ended by OnParameterTreeCommunicationFinishedWithError.
         If m_MyStateMachineStatus = MyStateMachine.CreateCommunication_CheckFunctionRunning _
             Or m_MyStateMachineStatus = MyStateMachine.CreateCommunication_TerminatingRunningFunction _
             Or m_MyStateMachineStatus = MyStateMachine.CreateCommunication_WaitingForFunctionTermination Then
             ComCreationEndedIncorrect()
+        End If
+        If m_MyStateMachineStatus = MyStateMachine.FunctionStep1_StartingFunction _
+        Or m_MyStateMachineStatus = MyStateMachine.FunctionStep2_PerformMeasurementAveraging _
+        Or m_MyStateMachineStatus = MyStateMachine.FunctionStep2_A_Waiting_For_Function _
+        Or m_MyStateMachineStatus = MyStateMachine.ReadingParameterForSpectrumPreview _
+        Or m_MyStateMachineStatus = MyStateMachine.FunctionStep3_AcceptNewEmptySpectrum Then
+            ResetStateMashine()
         End If
         If m_MyStateMachineStatus = MyStateMachine.AbortCommunication_PerformingResetFunctionStep _
         Or m_MyStateMachineStatus = MyStateMachine.AbortCommunication_ResettingFunctionStep _
