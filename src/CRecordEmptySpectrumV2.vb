@@ -682,6 +682,11 @@ Imports InterlockBlockDataTransfer
                         AbortDeviceControlCommunication()
                     End If
                 End If
+            Else
+                'Dialogs are not allowed, so the recording is accepted without asking
+                m_UserDecision = UserDecision.RecordEmptySpectrum
+                ProgressBarOverallProgress.Value = 2
+                EnableEmptySpectrumEnabledParameter()
             End If
         End If
 
@@ -815,6 +820,7 @@ Imports InterlockBlockDataTransfer
     ''' </summary>
     Private Sub ComAbortionEndedIncorrect()
         ProgressBarOverallProgress.Value = 4
+        interlockBDTManager.EndOperation(INTERLOCK_BDT_CONTROL_NAME)
         ResetStateMashine()
     End Sub
 
@@ -1007,6 +1013,7 @@ Imports InterlockBlockDataTransfer
                     ' with the timeout text and a full overall bar.
                     AppEnvironment.ShowMessage(eckiss, "", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation, System.Windows.Forms.MessageBoxDefaultButton.Button1)
                     'Reset into state machine
+                    interlockBDTManager.EndOperation(INTERLOCK_BDT_CONTROL_NAME)
                     ResetStateMashine()
                     ProgressBarOverallProgress.Value = 4
                     Return
@@ -1142,6 +1149,7 @@ Imports InterlockBlockDataTransfer
     Private Sub UserControlLoop_CommTransactionsFinishedWithError(ByVal a_args As ICommunicationItemEventArgs) Handles Me.CommTransactionsFinishedWithError
         If m_MyStateMachineStatus <> MyStateMachine.DoNothing Then
 
+            interlockBDTManager.EndOperation(INTERLOCK_BDT_CONTROL_NAME)
             ComCreationEndedIncorrect()
 
         End If
