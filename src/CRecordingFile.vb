@@ -41,6 +41,13 @@ Public Class COW7400RecordingFileTrend
     Public Sub Load(ByVal a_Filename As String)
         ' The whole file is read into memory before parsing.
         Dim bytes() As Byte = System.IO.File.ReadAllBytes(a_Filename)
+        m_ConfigBlocks = New CRecordingFileConfigData() {}
+        m_ConvTableBlocks = New CRecordingFileLinTable() {}
+        m_EmptySpectrumBlocks = New CRecordingFileEmptySpectrumData() {}
+        m_AnalysisBlocks = New CRecordingFileAnalysisData() {}
+        m_LinkBlocks = New CRecordingFileLinkData() {}
+        m_CommentBlocks = New CRecordingFileCommentData() {}
+        m_ExtendedDataBlocks = New CRecordingFileExtendedData() {}
         CreateBlocks(bytes)
 
         ' The header counts must match the parsed blocks exactly. Link blocks are not part of this
@@ -107,7 +114,9 @@ Public Class COW7400RecordingFileTrend
             fileStream.Close()
             System.Windows.Forms.Application.DoEvents()
         Catch ex As Exception
-
+            Throw
+        Finally
+            fileStream.Close()
         End Try
 
         ' link blocks (preceding)
@@ -129,7 +138,9 @@ Public Class COW7400RecordingFileTrend
                 Next
                 fileStream.Close()
             Catch ex As Exception
-
+                Throw
+            Finally
+                fileStream.Close()
             End Try
         End If
 
@@ -147,7 +158,9 @@ Public Class COW7400RecordingFileTrend
             Next
             fileStream.Close()
         Catch ex As Exception
-
+            Throw
+        Finally
+            fileStream.Close()
         End Try
 
         ' conv table blocks
@@ -164,7 +177,9 @@ Public Class COW7400RecordingFileTrend
             Next
             fileStream.Close()
         Catch ex As Exception
-
+            Throw
+        Finally
+            fileStream.Close()
         End Try
 
         ' empty spectrum data blocks
@@ -181,7 +196,9 @@ Public Class COW7400RecordingFileTrend
             Next
             fileStream.Close()
         Catch ex As Exception
-
+            Throw
+        Finally
+            fileStream.Close()
         End Try
 
         ' analysis data blocks
@@ -198,7 +215,9 @@ Public Class COW7400RecordingFileTrend
             Next
             fileStream.Close()
         Catch ex As Exception
-
+            Throw
+        Finally
+            fileStream.Close()
         End Try
 
         ' comment blocks
@@ -215,7 +234,9 @@ Public Class COW7400RecordingFileTrend
             Next
             fileStream.Close()
         Catch ex As Exception
-
+            Throw
+        Finally
+            fileStream.Close()
         End Try
 
         'extended data blocks
@@ -232,7 +253,9 @@ Public Class COW7400RecordingFileTrend
             Next
             fileStream.Close()
         Catch ex As Exception
-
+            Throw
+        Finally
+            fileStream.Close()
         End Try
 
 
@@ -255,7 +278,9 @@ Public Class COW7400RecordingFileTrend
                 Next
                 fileStream.Close()
             Catch ex As Exception
-
+                Throw
+            Finally
+                fileStream.Close()
             End Try
         End If
 
