@@ -206,8 +206,9 @@ Public Class CRecordingFileAnalysisData : Inherits CRecordingFileBlock
     Dim m_DeviceCalculatedConversionOffset As Single
 
     ''' <summary>
-    ''' Starts empty, not Nothing. If no compressed spectrum arrives, Length stays 0, so both
-    ''' serializers skip the spectrum without a null check.
+    ''' Starts empty, not Nothing. If no compressed spectrum arrives, Length stays 0, so the
+    ''' device serializer skips the spectrum and the file serializer writes zero lines, without
+    ''' a null check.
     ''' </summary>
     Dim m_SpectrumLines As UInt32() = New UInt32() {}
 
@@ -259,8 +260,8 @@ Public Class CRecordingFileAnalysisData : Inherits CRecordingFileBlock
             m_DetailedStatus(Index) = ByteArrayToInt32(GetSubArray(a_ByteArray, DETAILED_STATUS_START_INDEX + Index * INTEGER32_VALUE_SIZE, INTEGER32_VALUE_SIZE))
         Next
 
-        ' This stored size decides where the time signal is looked for below. The expanded
-        ' 4096-byte spectrum does not.
+        ' This stored size is kept as is. The time signal is looked for after the expanded
+        ' 4096-byte spectrum below.
         m_SizeOfCompleteAnalysisDataBlock = ByteArrayToUInt16(GetSubArray(a_ByteArray, ANALYSE_SPECTRUM_SIZE_OF_THE_COMPLETE_ANALYSIS_DATA_BLOCK_OFFSET, UINT16_VALUE_SIZE))
         m_SearchRangeStartIndex = ByteArrayToUInt16(GetSubArray(a_ByteArray, ANALYSE_SPECTRUM_SEARCH_RANGE_START_INDEX_OFFSET, UINT16_VALUE_SIZE))
         m_SearchRangeEndIndex = ByteArrayToUInt16(GetSubArray(a_ByteArray, ANALYSE_SPECTRUM_SEARCH_RANGE_END_INDEX_OFFSET, UINT16_VALUE_SIZE))
@@ -295,13 +296,12 @@ Public Class CRecordingFileAnalysisData : Inherits CRecordingFileBlock
         Next
 
         'Only if we recorded time signal data and are not comming from the instrument buffer
-        If (BlockSize >= (ANALYSE_START_INDEX + m_SizeOfCompleteAnalysisDataBlock + (TIME_SIGNAL_DATA_SIZE * UINT16_VALUE_SIZE))) Then
+        If (BlockSize >= (ANALYSE_SPECTRUM_SPECTRUM_DATA_OFFSET + SPECTRUM_DATA_SIZE * UINT32_VALUE_SIZE + (TIME_SIGNAL_DATA_SIZE * UINT16_VALUE_SIZE))) Then
             ReDim Preserve m_TimeSignal(TIME_SIGNAL_DATA_SIZE - 1)
             For Index = 0 To TIME_SIGNAL_DATA_SIZE - 1
-                ' Sample i is at 206 + stored size + 2 * i. For example, a stored size of 4224
-                ' (128 header + 4096 spectrum) puts the first sample at 4430, and the test
-                ' above then needs BlockSize of at least 4430 + 4096 = 8526.
-                m_TimeSignal(Index) = ByteArrayToUInt16(GetSubArray(a_ByteArray, ANALYSE_START_INDEX + m_SizeOfCompleteAnalysisDataBlock + Index * UINT16_VALUE_SIZE, UINT16_VALUE_SIZE))
+                ' Sample i is at 334 + 4096 + 2 * i, so the first sample is at 4430, and the
+                ' test above needs BlockSize of at least 4430 + 4096 = 8526.
+                m_TimeSignal(Index) = ByteArrayToUInt16(GetSubArray(a_ByteArray, ANALYSE_SPECTRUM_SPECTRUM_DATA_OFFSET + SPECTRUM_DATA_SIZE * UINT32_VALUE_SIZE + Index * UINT16_VALUE_SIZE, UINT16_VALUE_SIZE))
             Next
         Else
             ' Absence is marked with Nothing, not an empty array, so TimeSignal returns
@@ -642,10 +642,10 @@ Public Class CRecordingFileAnalysisData : Inherits CRecordingFileBlock
             POS_X += 1
         Loop Until POS_X > 55
 
-        ' With the empty initial spectrum, no lines are written, and the time signal then
-        ' starts at 334 instead of 4430.
-        For Index = 0 To m_SpectrumLines.Length - 1
-            l_ByteArray = UInt32ToByteArray(m_SpectrumLines(Index))
+        ' Always 1024 lines are written. With the empty initial spectrum, zero lines fill the
+        ' area, so the time signal still starts at 4430.
+        For Index = 0 To SPECTRUM_DATA_SIZE - 1
+            l_ByteArray = UInt32ToByteArray(If(Index < m_SpectrumLines.Length, m_SpectrumLines(Index), 0UI))
             l_CompletedByteArray = ByteArrCon(l_CompletedByteArray, l_ByteArray)
         Next Index
 
