@@ -170,8 +170,8 @@ Public Class CRecordingFileLinTable
         Dim valid As Boolean = True
 
         ' Must be called only when function block was initialized.
-        If m_ConvTableType = 0 AndAlso m_NumOfPoints = 0 AndAlso ((m_MeasuredDistance Is Nothing OrElse m_MeasuredDistance.Length = 0) AndAlso m_LinearizedDistance Is Nothing) _
-          OrElse m_LinearizedDistance.Length = 0 Then
+        If m_ConvTableType = 0 AndAlso m_NumOfPoints = 0 AndAlso (m_MeasuredDistance Is Nothing OrElse m_MeasuredDistance.Length = 0) _
+          AndAlso (m_LinearizedDistance Is Nothing OrElse m_LinearizedDistance.Length = 0) Then
             valid = False
         End If
         Return valid
