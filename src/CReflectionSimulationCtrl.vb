@@ -261,11 +261,6 @@ Friend Class CReflectionSimulationCtrl
     ''' </summary>
     Public Sub UpdateSimulationValue()
 
-        ' Set first so the ValueChanged raised by moving the trackbar below returns early and does
-        ' not overwrite the typed text with the trackbar's rounded value. The flag is cleared only
-        ' by the next ValueChanged.
-        m_TextChanged = True
-
         Dim tempValue As Double
 
         ' try to parse the new simulation value...
@@ -281,8 +276,11 @@ Friend Class CReflectionSimulationCtrl
                     m_SimulationValue = tempValue
 
 
-                    ' set the trackbar
+                    ' set the trackbar; the flag makes the ValueChanged raised by this move return
+                    ' early so it does not overwrite the typed text with the trackbar's rounded value.
+                    m_TextChanged = True
                     tbr_SimulationValue.Value = CInt((m_SimulationValue - LowerTransducerLimit) / (UpperTransducerLimit - LowerTransducerLimit) * 100)
+                    m_TextChanged = False
 
                     ' Save the current text, so if a wrong value is entered it is possible
                     ' to fall back to the correct value.
