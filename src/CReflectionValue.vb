@@ -4,11 +4,23 @@ Imports PvcProject.AnalysisFunctions
 Imports System.Windows.Forms
 Imports ProcessValueContainer
 Imports ProcessValueContainer.Component
+Imports System.Collections.Generic
 
 Public Class CReflectionValue
     Inherits CSensorTrend
 
     Private Const NAME_REFLECTION_VALUE As String = "Trend.Reflection"
+
+    ' Storage indices of missing records that were skipped since the last clear.
+    Private m_SkippedIndices As New List(Of Integer)
+
+    Private Function PlottedPosition(ByVal a_Index As Integer) As Integer
+        Dim position As Integer = a_Index
+        For Each skipped As Integer In m_SkippedIndices
+            If skipped < a_Index Then position -= 1
+        Next
+        Return position
+    End Function
 
 
     ''' <summary>
@@ -60,15 +72,20 @@ Public Class CReflectionValue
     End Sub
 
     ''' <summary>
-    ''' Requires a CTrendData at index; the result is used without a Nothing check.
+    ''' A missing record adds no point and is counted as skipped.
     ''' </summary>
     Public Overrides Sub UpdateAllData(ByVal index As Integer)
         Dim aTrendData As CTrendData = CType(m_StorageManager.GetDataByIndex(index), CTrendData)
+        If aTrendData Is Nothing Then
+            m_SkippedIndices.Add(index)
+            Exit Sub
+        End If
         m_TrendCtrl.AddValues(aTrendData.TimeStamp, New Double() {aTrendData.MeasurementValues.ReflectionValue})
     End Sub
 
     Public Overrides Sub UpdateAllDataBegin()
         m_TrendCtrl.Clear()
+        m_SkippedIndices.Clear()
     End Sub
 
     Public Overrides Sub UpdateAllDataEnd()
@@ -99,13 +116,15 @@ Public Class CReflectionValue
     Public Overrides Sub UpdateToSpecialData()
         If m_StorageManager.GetCurrentIndex() = -1 Then
             m_TrendCtrl.Clear()
+            m_SkippedIndices.Clear()
             Exit Sub
         End If
-        ' Appends only records past those already plotted. For example, with Count 7 and latest
+        ' Appends only records past those already plotted or skipped. For example, with Count 7 and latest
         ' index 9, indices 7 to 9 are added.
-        If m_StorageManager.GetLatestDataIndex() + 1 > m_TrendCtrl.Count Then
+        Dim handledCount As Integer = m_TrendCtrl.Count + m_SkippedIndices.Count
+        If m_StorageManager.GetLatestDataIndex() + 1 > handledCount Then
             'nur neue Values hinzufuegen
-            For i As Integer = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex()
+            For i As Integer = handledCount To m_StorageManager.GetLatestDataIndex()
                 ' Missing records are skipped rather than plotted.
                 If m_StorageManager.GetDataByIndex(i) Is Nothing = False Then
                     Dim aTrendData As CTrendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
@@ -115,6 +134,8 @@ Public Class CReflectionValue
                         ' handlers run in between.
                         Application.DoEvents()
                     End If
+                Else
+                    m_SkippedIndices.Add(i)
                 End If
             Next
             m_TrendCtrl.SetScale()
@@ -123,17 +144,16 @@ Public Class CReflectionValue
             m_TrendCtrl.UnitText = "%"
             m_TrendCtrl.YAxisText = "[UNIT]"
         End If
-        ' The cursor position is the storage index, which assumes one plotted point per stored
-        ' record.
-        m_TrendCtrl.SetPositionCursor(m_StorageManager.GetCurrentIndex())
+        ' The cursor position is the storage index less the skipped records before it.
+        m_TrendCtrl.SetPositionCursor(PlottedPosition(m_StorageManager.GetCurrentIndex()))
     End Sub
 
     Public Overrides Sub UpdateToNextData()
-        m_TrendCtrl.SetPositionCursor(m_StorageManager.GetCurrentIndex())
+        m_TrendCtrl.SetPositionCursor(PlottedPosition(m_StorageManager.GetCurrentIndex()))
     End Sub
 
     Public Overrides Sub UpdateToPreviousData()
-        m_TrendCtrl.SetPositionCursor(m_StorageManager.GetCurrentIndex())
+        m_TrendCtrl.SetPositionCursor(PlottedPosition(m_StorageManager.GetCurrentIndex()))
     End Sub
 
     ''' <summary>
