@@ -418,8 +418,13 @@ Partial Public Class CSensorTrend
         End If
         If Not m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex) Is Nothing Then
             LastUnitCode = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex), CTrendData).MeasurementValues.SensorValueUnitCode
-            ' Points already on the chart are kept. Only indices from Count up to the latest index
-            ' are added, converted to the unit of the selected sample.
+            ' Points already on the chart are kept while their unit matches; otherwise the chart is
+            ' cleared. Only indices from Count up to the latest index are added, converted to the
+            ' unit of the selected sample.
+            If m_LastLengthUnit <> LastUnitCode Then
+                m_TrendCtrl.Clear()
+                If Not m_Translator Is Nothing Then SetLanguage(m_Translator)
+            End If
             If (m_StorageManager.GetLatestDataIndex + 1) > (m_TrendCtrl.Count) Then
                 'If the length unit changed reinitialize the trend control with the old data's and the current length unit
                 Dim i As Integer
@@ -430,8 +435,11 @@ Partial Public Class CSensorTrend
                             m_TrendCtrl.AddValues(MyTrendDataType.TimeStamp, _
                             UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(MyTrendDataType.MeasurementValues.SensorValueUnitCode, LastUnitCode, MyTrendDataType.MeasurementValues.SensorValue))
                             ' DoEvents lets other UI events, including further update calls, run
-                            ' inside this loop.
+                            ' inside this loop. A call that changed the chart meanwhile has left
+                            ' it in its own state, which is kept.
+                            Dim plottedCount As Integer = m_TrendCtrl.Count
                             Application.DoEvents()
+                            If m_TrendCtrl.Count <> plottedCount Then Exit Sub
                         End If
                     End If
                 Next
