@@ -75,9 +75,14 @@ Partial Friend Class CSensorValueSimulationCtrl
         ' limits.
         tbx_LowerTransducerLimit.Text = m_Parent.LowerTransducerLimit.ToString(m_NumberFormat)
         tbx_UpperTransducerLimit.Text = m_Parent.UpperTransducerLimit.ToString(m_NumberFormat)
-        ' A limit or unit change replaces any typed value with the value taken from the slider
-        ' position.
-        m_SimulationValue = value
+        ' A limit or unit change replaces a typed value with the value taken from the slider
+        ' position, unless the typed value lies on the slider's step.
+        If Math.Abs(m_SimulationValue - value) > (UpperTransducerLimit - LowerTransducerLimit) / 200.0 Then
+            m_SimulationValue = value
+            tbx_SimulationValue.Text = value.ToString(m_NumberFormat)
+            m_OldSimulationValueInTextBox = tbx_SimulationValue.Text
+        End If
+        m_TankVisualization.UpdateTankGraphicLevelOrDistance(GetInvertTrackBarValue(), m_SimulationValue - 0.0, 0.0, CSimulationUnits.GetUnitText(m_UnitClass, m_UnitCode, m_env), "%1.3lf")
     End Sub
 
     Private Sub CenterControl()
@@ -249,6 +254,7 @@ Partial Friend Class CSensorValueSimulationCtrl
                 tbx_SimulationValue.Text = m_OldSimulationValueInTextBox
             End If
         End If
+        m_TextChanged = False
     End Sub
 
     Private Sub tbx_SimulationValue_TextChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbx_SimulationValue.KeyDown
