@@ -209,7 +209,7 @@ Partial Class CSimulationBaseComm
             a_Output(3) = Me.FunctionArguments(PARAM_STILLWELL_HEIGHT)
         End If
         If Me.FunctionArguments(PARAM_READ_LOWER_TRANSDUCER_LIMIT).IntValue = 1 Then
-            a_Output(4) = Me.FunctionArguments(PARAM_TANK_BOTTOM)
+            a_Output(a_NumOutputParams - 6) = Me.FunctionArguments(PARAM_TANK_BOTTOM)
         End If
 
 
