@@ -99,14 +99,20 @@ Partial Class CSimulationBaseCommSensorValue
 
         oArgsWrite(0) = FunctionArguments(2)
 
+        Dim iIndex As Integer = 1
+        oArgsWrite(iIndex) = FunctionArguments(PARAM_TANK_TYPE)
+        iIndex = iIndex + 1
+
         If FunctionArguments(PARAM_READ_UPPER_TRANSDUCER_LIMIT).IntValue = 1 Then
-            oArgsWrite(1) = FunctionArguments(PARAM_TANK_TYPE)
-            oArgsWrite(2) = FunctionArguments(PARAM_TANK_HEIGHT)
-            oArgsWrite(3) = FunctionArguments(PARAM_STILLWELL_HEIGHT)
+            oArgsWrite(iIndex) = FunctionArguments(PARAM_TANK_HEIGHT)
+            iIndex = iIndex + 1
         End If
 
+        oArgsWrite(iIndex) = FunctionArguments(PARAM_STILLWELL_HEIGHT)
+        iIndex = iIndex + 1
+
         If FunctionArguments(PARAM_READ_LOWER_TRANSDUCER_LIMIT).IntValue = 1 Then
-            oArgsWrite(4) = FunctionArguments(6)
+            oArgsWrite(iIndex) = FunctionArguments(6)
         End If
 
         ' The tail is placed relative to iReadSize, so its last five entries always come in this
