@@ -58,7 +58,9 @@ Friend Class CSimulationButton
         ' Each access to My.Resources returns a new bitmap, so the previous caption is never drawn
         ' over.
         imgFromFile = My.Resources.SimButton
+        Dim oldImage As Image = PictureBox1.Image
         PictureBox1.Image = imgFromFile
+        If oldImage IsNot Nothing Then oldImage.Dispose()
         graph = Graphics.FromImage(imgFromFile)
         myFont = New System.Drawing.Font("Arial", 12)
         ' Text band from y=5 to y=30, centered horizontally across the full width.
@@ -75,6 +77,10 @@ Friend Class CSimulationButton
         End If
 
         graph.DrawString(Me.m_Text, myFont, myBrush, rectF1, format1)
+        graph.Dispose()
+        myFont.Dispose()
+        myBrush.Dispose()
+        format1.Dispose()
 
         If Me.Enabled = True Then
             Me.Cursor = Cursors.Hand
@@ -101,7 +107,9 @@ Friend Class CSimulationButton
     '---------------------------------------------------------------------------------------------------------------------
     Private Sub CSimulationButton_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         ' Any size given by a parent, such as 73x35, snaps back to the image size.
-        Me.Size = My.Resources.SimButton.Size
+        Using sizeImage As Image = My.Resources.SimButton
+            Me.Size = sizeImage.Size
+        End Using
     End Sub
 
     '---------------------------------------------------------------------------------------------------------------------
