@@ -123,6 +123,7 @@ Public Class CSimulationOverview
 
         'initialize the statemashine
         m_MyState = MyStateMachine.InitialParameterReading
+        ButtonStop.Enabled = False
 
         'read initial values
         InitialReading()
@@ -144,9 +145,9 @@ Public Class CSimulationOverview
         m_InactiveText = Translator.GetEntry(NAME_SIM_INACTIVE)
         m_UnknownText = Translator.GetEntry(NAME_SIM_UNKNOWN)
 
-        ' Stays disabled until ResetStateMashine ends a sequence, so Stop cannot be pressed before
-        ' the initial reading completes.
-        ButtonStop.Enabled = False
+        ' Enabled only while idle; the constructor keeps it disabled until ResetStateMashine ends
+        ' the initial reading.
+        ButtonStop.Enabled = (m_MyState = MyStateMachine.DoNothing)
     End Sub
 
     ' resets the statemashine and closes the communication connection
@@ -388,14 +389,21 @@ Public Class CSimulationOverview
                     Dim deviceVariableInfo As DeviceVariableInfo = CType(m_ParameterCollection(m_ClosingElementID), DeviceVariableInfo)
                     deviceVariableInfo.ParameterStatusLabel.Text = m_ActiveText
                     deviceVariableInfo.ParameterStatusLabel.BackColor = System.Drawing.Color.LightGreen
+                    m_StepsWaitedForFunctionTermination += 1
+                    If (m_StepsWaitedForFunctionTermination >= MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
+                        ResetStateMashine()
+                        Exit Sub
+                    End If
                 Else
                     Dim deviceVariableInfo As DeviceVariableInfo = CType(m_ParameterCollection(m_ClosingElementID), DeviceVariableInfo)
                     deviceVariableInfo.ParameterStatusLabel.Text = m_InactiveText
                     deviceVariableInfo.ParameterStatusLabel.BackColor = System.Drawing.Color.Transparent
+                    m_StepsWaitedForFunctionTermination = 0
                 End If
 
                 ' Look for the next active variable. The cycle ends in
-                ' ReadDeviceVariableUnitCodeForSimulationStop once none reads 128.
+                ' ReadDeviceVariableUnitCodeForSimulationStop once none reads 128, or above
+                ' when a variable stays active for too many steps.
                 m_MyState = MyStateMachine.ReadUnitInfo
                 ReadDeviceVariableUnitCodeForSimulationStop()
 
@@ -420,6 +428,7 @@ Public Class CSimulationOverview
         If (m_MyState = MyStateMachine.DoNothing) Then
             ButtonStop.Enabled = False
             m_MyState = MyStateMachine.ReadUnitInfo
+            m_StepsWaitedForFunctionTermination = 0
             'command buttons disabled, while function lasts
             ButtonStop.Enabled = False
             ReadDeviceVariableUnitCodeForSimulationStop()
