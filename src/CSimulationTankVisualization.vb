@@ -259,7 +259,7 @@ Public Class CSimulationTankVisualization
         End If
 
         If ((m_DeviceType = 2) Or (m_DeviceType = 3)) Then
-            a_graphics.FillRectangle(SolidBrushColorLiquidBlue, 74, CInt(146 + ((l_PercentageScaling * l_FillPercentage))), My.Resources.Fluessigkeit.Width, _
+            a_graphics.FillRectangle(SolidBrushColorSolidGrey, 74, CInt(146 + ((l_PercentageScaling * l_FillPercentage))), My.Resources.Fluessigkeit.Width, _
                                         (l_TankHeightUnscaled + 12) - CInt((l_PercentageScaling * l_FillPercentage)))
         End If
 
@@ -297,7 +297,7 @@ Public Class CSimulationTankVisualization
         End If
 
         If ((m_DeviceType = 2) Or (m_DeviceType = 3)) Then
-            a_graphics.FillRectangle(SolidBrushColorLiquidBlue, 74, CInt(146 + ((l_PercentageScaling * l_FillPercentage))), My.Resources.Fluessigkeit.Width, _
+            a_graphics.FillRectangle(SolidBrushColorSolidGrey, 74, CInt(146 + ((l_PercentageScaling * l_FillPercentage))), My.Resources.Fluessigkeit.Width, _
                                         (l_TankHeightUnscaled + 12) - CInt((l_PercentageScaling * l_FillPercentage)))
         End If
 
