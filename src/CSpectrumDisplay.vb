@@ -222,7 +222,7 @@ Public Class CSpectrumDisplay
 	''' Draws the newest record after a bulk load.
 	''' </summary>
 	Public Sub UpdateAllDataEnd() Implements ITrendControl.UpdateAllDataEnd
-		If Not (m_DataManager.GetDataByIndex(m_DataManager.GetCurrentIndex)) Is Nothing Then
+		If Not (m_DataManager.GetDataByIndex(m_DataManager.GetLatestDataIndex)) Is Nothing Then
 			Dim myData As CTrendData = CType(m_DataManager.GetDataByIndex(m_DataManager.GetLatestDataIndex), CTrendData)
 			If Not (myData.AnalysisData Is Nothing) Then
 				SetValidState(True)
