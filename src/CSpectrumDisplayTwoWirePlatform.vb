@@ -213,7 +213,13 @@ Public Class CSpectrumDisplayTwoWirePlatform
     Public Sub ClearChart(Optional ByVal a_ResetAllCpectrumData As Boolean = False)
         Dim i As Integer = 0
 
-        If a_ResetAllCpectrumData Then m_SpectrumData = Nothing
+        If a_ResetAllCpectrumData Then
+            m_SpectrumData = Nothing
+            LeftMinPeakTriangleTooltipArea = RectangleF.Empty
+            RighMinPeakTriangleTooltipArea = RectangleF.Empty
+            MaximumPeakMarkerTriangleTooltipArea = RectangleF.Empty
+            LastEvaluatedPeakMarkerTriangleTooltipArea = RectangleF.Empty
+        End If
 
         Chart1.ChartArea.PlotArea.AlarmZones.Clear()
         Chart1.ChartLabels.LabelsCollection.Clear()
@@ -481,6 +487,7 @@ Public Class CSpectrumDisplayTwoWirePlatform
 
                     MaxPixelValueCurrentScale = Chart1.ChartArea.AxisY.ScrollBar.Max * Chart1.ChartArea.AxisY.ScrollBar.Scale
                     PixelValueChartArea = (Chart1.ChartArea.AxisY.ScrollBar.Max - (MaxPixelValueCurrentScale)) * Chart1.ChartArea.AxisY.ScrollBar.Value
+                    ScaleYAxis()
 
                     NewScale = MaxPixelValueCurrentScale / Chart1.ChartArea.AxisY.ScrollBar.Max
                     NewValue = PixelValueChartArea / (Chart1.ChartArea.AxisY.ScrollBar.Max - MaxPixelValueCurrentScale)
@@ -494,6 +501,8 @@ Public Class CSpectrumDisplayTwoWirePlatform
             ' m_MinPeakLeftSeries and m_MinPeakRightSeries are created with Chart1.ChartGroups(1)
             ' and not with Chart1.ChartGroups(0) like the spectrum series
             ' Alarm zone definitions -----------------------------------------------------------
+            Dim TankBottomX As Double = GetDistanceScale(m_SpectrumData, m_SpectrumData.spcTankBottomRangeStartIndex)
+            If m_XAxisOption = SpectrumXAxisOptions.SpectrumLines Then TankBottomX = m_SpectrumData.spcTankBottomRangeStartIndex
             m_MinPeakRightSeries = Chart1.ChartGroups(1).ChartData.SeriesList.AddNewSeries()
             With m_MinPeakRightSeries
                 .SymbolStyle.Shape = SymbolShapeEnum.None
@@ -502,7 +511,7 @@ Public Class CSpectrumDisplayTwoWirePlatform
                 .X.Add(Chart1.ChartArea.AxisX.ScrollBar.Min)
                 .Y.Add(m_SpectrumData.MinPeakRequired)
 
-                .X.Add(GetDistanceScale(m_SpectrumData, m_SpectrumData.spcTankBottomRangeStartIndex))
+                .X.Add(TankBottomX)
                 .Y.Add(m_SpectrumData.MinPeakRequired)
             End With
 
@@ -511,7 +520,7 @@ Public Class CSpectrumDisplayTwoWirePlatform
                 .SymbolStyle.Shape = SymbolShapeEnum.None
                 .LineStyle.Color = Color.Black
 
-                .X.Add(GetDistanceScale(m_SpectrumData, m_SpectrumData.spcTankBottomRangeStartIndex))
+                .X.Add(TankBottomX)
                 .Y.Add(m_SpectrumData.MinPeakRequired)
 
                 .X.Add(Chart1.ChartArea.AxisX.ScrollBar.Max)
@@ -898,7 +907,7 @@ Public Class CSpectrumDisplayTwoWirePlatform
                 e.TooltipText += lastevaluatedpeak_text
             End If
 
-            e.TooltipText.Remove(e.TooltipText.LastIndexOf(vbCrLf))
+            If e.TooltipText.EndsWith(vbCrLf) Then e.TooltipText = e.TooltipText.Remove(e.TooltipText.LastIndexOf(vbCrLf))
         End If
     End Sub
 #Region "5 Cursors - Show tooltip (if mouse over cursor)"
