@@ -285,7 +285,10 @@ Public Class CTankViewUllageVolumeMassLinDistance
             End If
 
         Catch ex As Exception
-
+            ' A failed attempt on the UI thread schedules the next retry.
+            If (Not Me.InvokeRequired) AndAlso (Not Me.IsDisposed) Then
+                Call PerformTimer()
+            End If
         End Try
 
     End Sub
