@@ -195,7 +195,9 @@ Public Class CTimeSignalDisplayTwoWirePlatform
             ScaleXAxis()
             m_DrawSpectrumRunning = False
         Catch ex As Exception
-
+            System.Diagnostics.Trace.WriteLine(ex.ToString())
+        Finally
+            m_DrawSpectrumRunning = False
         End Try
     End Sub
 
