@@ -18,7 +18,7 @@ Partial Public Class CTrendCurve
         Dim Unit As String
     End Structure
 
-    Private m_Trends As TrendInfo() = Nothing
+    Private m_Trends As TrendInfo() = New TrendInfo() {}
     Private m_ChartSeries(-1) As ChartDataSeries
     ''' <summary>
     ''' A value of -1 means no value has been added yet. Count is this value + 1.
@@ -114,7 +114,7 @@ Partial Public Class CTrendCurve
 
         Chart1.ChartArea.AxisY.VerticalText = True
         Chart1.ChartArea.AxisY.Alignment = StringAlignment.Far
-        Chart1.ChartArea.AxisY.Text = "[UNIT]"
+        Me.YAxisText = Me.m_YAxisText
 
         Chart1.ChartArea.AxisY.Min = Y_AXIS_MIN_DEFAULT
         Chart1.ChartArea.AxisY.Max = Y_AXIS_MAX_DEFAULT
@@ -266,6 +266,8 @@ Partial Public Class CTrendCurve
         Dim dblMin As Double = 0
         Dim dblMax As Double = 0
 
+        If Me.Count = 0 Then Return
+
         For Each series As ChartDataSeries In Me.m_ChartSeries
             For j As Integer = 0 To series.Y.Length - 1
                 If CType(series.Y(j), Double) > dblMax Then
@@ -409,6 +411,7 @@ Partial Public Class CTrendCurve
         End Get
         Set(ByVal Value As String)
             Me.m_UnitText = Value
+            Me.YAxisText = Me.m_YAxisText
             For i As Integer = 0 To Me.m_Trends.Length - 1
                 ' Every series gets the shared UnitText instead of its own Unit. The labels are
                 ' rebuilt from the m_Trends names, so names set through SetTrendNames are
