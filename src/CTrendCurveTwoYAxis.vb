@@ -18,8 +18,8 @@ Public Class CTrendCurveTwoYAxis
     Private Const UNIT_REPLACE_STRING As String = "UNIT"
 
     'Members
-    Private m_TrendsGroup0() As TrendInfo = Nothing
-    Private m_TrendsGroup1() As TrendInfo = Nothing
+    Private m_TrendsGroup0() As TrendInfo = New TrendInfo() {}
+    Private m_TrendsGroup1() As TrendInfo = New TrendInfo() {}
 
     Private m_ChartSeriesForGroup0(-1) As ChartDataSeries
     Private m_ChartSeriesForGroup1(-1) As ChartDataSeries
@@ -133,7 +133,7 @@ Public Class CTrendCurveTwoYAxis
         Chart1.ChartArea.AxisY2.Visible = True
         Chart1.ChartArea.AxisY2.VerticalText = True
         Chart1.ChartArea.AxisY2.Alignment = StringAlignment.Far
-        Chart1.ChartArea.AxisY2.Text = "[UNIT]Test"
+        Chart1.ChartArea.AxisY2.Text = IIf(String.IsNullOrEmpty(UnitTextGroup1), m_YAxisTextGroup1.Replace("[UNIT]", ""), m_YAxisTextGroup1.Replace(UNIT_REPLACE_STRING, UnitTextGroup1))
         Chart1.ChartArea.AxisY2.Min = Y_AXIS_MIN_DEFAULT
         Chart1.ChartArea.AxisY2.Max = Y_AXIS_MAX_DEFAULT
 
@@ -378,11 +378,11 @@ Public Class CTrendCurveTwoYAxis
     Public Sub ManuallyScaleY(ByVal a_MinYGroup0 As Double, ByVal a_MaxYGroup0 As Double, ByVal a_MinYGroup1 As Double, ByVal a_MaxYGroup1 As Double)
 
         Chart1.ChartArea.AxisY.Min = a_MinYGroup0
-        ' Adds 10 percent of the maximum as headroom, so 50 gives 55. A maximum of 0 gets no
-        ' headroom, and a negative one drops the top below it, with -10 giving -11.
-        Chart1.ChartArea.AxisY.Max = a_MaxYGroup0 + a_MaxYGroup0 * 0.1   'Avoid, that the highest point of the curves is exactly at the curve top (perhaps this point will not be shown)
+        ' Adds 10 percent of the maximum's size as headroom, so 50 gives 55. A maximum of 0 gets no
+        ' headroom, and a negative one raises the top above it, with -10 giving -9.
+        Chart1.ChartArea.AxisY.Max = a_MaxYGroup0 + Math.Abs(a_MaxYGroup0) * 0.1   'Avoid, that the highest point of the curves is exactly at the curve top (perhaps this point will not be shown)
         Chart1.ChartArea.AxisY2.Min = a_MinYGroup1
-        Chart1.ChartArea.AxisY2.Max = a_MaxYGroup1 + a_MaxYGroup1 * 0.1
+        Chart1.ChartArea.AxisY2.Max = a_MaxYGroup1 + Math.Abs(a_MaxYGroup1) * 0.1
 
     End Sub
 
