@@ -265,6 +265,9 @@ Public Class CUllageMassValue
         m_TrendCtrl.UnitText = GetUnitText(unitcode)
 
         m_TrendCtrl.YAxisText = "[UNIT]"
+
+        ' keep track on last mass unit
+        m_LastMassUnit = unitcode
     End Sub
 
     ''<summary>
@@ -369,6 +372,10 @@ Public Class CUllageMassValue
                 ' add everything up to the actual position
                 ' get unit code
                 Dim unitcode As Integer = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex), CTrendData).MeasurementValues.UllageMassUnitCode
+                ' Points already charted in another unit are removed, so all records are added again in this unit.
+                If m_LastMassUnit <> unitcode Then
+                    m_TrendCtrl.Clear()
+                End If
 
                 ' Here the target unit comes from the record at the current position, not from the
                 ' latest one. Only records from Count onward are added, so charted points are not
