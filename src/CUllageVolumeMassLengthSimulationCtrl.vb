@@ -78,8 +78,13 @@ Friend Class CUllageVolumeMassLengthSimulationCtrl
         Me.tbx_LowerTransducerLimit.Text = m_Parent.LowerTransducerLimit.ToString(m_NumberFormat)
         Me.tbx_UpperTransducerLimit.Text = m_Parent.UpperTransducerLimit.ToString(m_NumberFormat)
         ' Changing a limit, unit or device type resets the value to the slider position on the new
-        ' range, so any typed value between slider steps is lost.
-        m_SimulationValue = TransducerValue
+        ' range, unless the typed value lies on the slider's step.
+        If Math.Abs(m_SimulationValue - TransducerValue) > (UpperTransducerLimit - LowerTransducerLimit) / 200 Then
+            m_SimulationValue = TransducerValue
+            tbx_SimulationValue.Text = TransducerValue.ToString(m_NumberFormat)
+            m_OldSimulationValueInTextBox = Me.tbx_SimulationValue.Text
+        End If
+        m_TankVisualization.UpdateTankGraphicLevelOrDistance(GetInvertTrackBarValue(), m_SimulationValue - FIX_VIRTUEL_OFFSET_ZERO, 0, HART7.CSimulationUnits.GetUnitText(m_UnitClass, m_UnitCode, m_env), "%1.3lf")
     End Sub
     ''' <summary>
     ''' Sets the left position of the control to make it central in the parent container
@@ -258,6 +263,7 @@ Public Property DeviceType() As Int32
                 Me.tbx_SimulationValue.Text = m_OldSimulationValueInTextBox
             End If
         End If
+        m_TextChanged = False
 
     End Sub
 
