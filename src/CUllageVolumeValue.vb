@@ -355,10 +355,10 @@ Public Class CUllageVolumeValue
             ElseIf Not m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex) Is Nothing Then
                 ' add everything up to the actual position
                 ' get unit code
-                Dim unitcode As Integer = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex), CTrendData).MeasurementValues.UllageVolumeUnitCode
+                Dim unitcode As Integer = CType(m_StorageManager.GetLatestData, CTrendData).MeasurementValues.UllageVolumeUnitCode
 
-                ' The target unit is that of the record at the current position, not of the latest
-                ' one. Only records from Count onward are appended; for example, Count 10 and
+                ' The target unit is that of the latest record, as for the points already charted.
+                ' Only records from Count onward are appended; for example, Count 10 and
                 ' latest index 14 adds records 10 to 14.
                 If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
                     Dim i As Integer
