@@ -304,12 +304,9 @@ Public Class CUnlockExtendedRange
                 'SET MYSTATE INITIAL for next unlock
                 ResetStateMashine(True)
             End If
-        End If
-
-        ' This runs in the same call that just issued the reset write, so the state is back to
-        ' Initial and the button is enabled before the reset finishes. The reset's own completion
-        ' then matches no branch above.
-        If (m_MyState = MyState.ResettingDevice) Then
+        ElseIf (m_MyState = MyState.ResettingDevice) Then
+            ' This runs when the reset write itself has finished, so the state returns to
+            ' Initial and the button is enabled only after the reset completes.
             ResetStateMashine(True)
         End If
 
