@@ -427,6 +427,7 @@ Public Class CUnlockSIL
         If AppEnvironment.Communication Is Nothing Then
             'set to not connected state
             Enabled = False
+            m_MyState = MyState.NotConnected
         Else
             Enabled = True
             'initialize state mashine if not busy with reading or writing
