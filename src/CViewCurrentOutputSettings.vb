@@ -112,10 +112,9 @@ Public Class CViewCurrentOutputSettings
     End Sub
     Private Sub SetCurrentOutputSettings()
 
-        ' Range and scale both take the scale arguments, so the chart range and the scale are the
-        ' same span.
-        Me.CCurrentOutputSettings1.RangeMin = MyBase.FunctionArguments(PARAM_SCALE_MIN).DoubleValue
-        Me.CCurrentOutputSettings1.RangeMax = MyBase.FunctionArguments(PARAM_SCALE_MAX).DoubleValue
+        ' Range takes the range arguments and scale takes the scale arguments.
+        Me.CCurrentOutputSettings1.RangeMin = MyBase.FunctionArguments(PARAM_RANGE_MIN).DoubleValue
+        Me.CCurrentOutputSettings1.RangeMax = MyBase.FunctionArguments(PARAM_RANGE_MAX).DoubleValue
         Me.CCurrentOutputSettings1.ScaleMin = MyBase.FunctionArguments(PARAM_SCALE_MIN).DoubleValue
         Me.CCurrentOutputSettings1.ScaleMax = MyBase.FunctionArguments(PARAM_SCALE_MAX).DoubleValue
 
