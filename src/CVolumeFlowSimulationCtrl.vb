@@ -75,9 +75,13 @@ Friend Class CVolumeFlowSimulationCtrl
         ' The limit boxes show the parent's limits, not this control's own fields.
         tbx_LowerTransducerLimit.Text = m_Parent.LowerTransducerLimit.ToString(m_NumberFormat) ' Nicht alles auf konstante umrechnen !
         tbx_UpperTransducerLimit.Text = m_Parent.UpperTransducerLimit.ToString(m_NumberFormat)
-        ' Each limit or unit change re-derives the value from the slider position, replacing any
-        ' typed value that lies between slider steps.
-        m_SimulationValue = SimulationValue ' Nicht alles auf konstante umrechnen !
+        ' Each limit or unit change re-derives the value from the slider position, unless the
+        ' typed value lies on the slider's step.
+        If Math.Abs(m_SimulationValue - SimulationValue) > (UpperTransducerLimit - LowerTransducerLimit) / 200.0 Then
+            m_SimulationValue = SimulationValue ' Nicht alles auf konstante umrechnen !
+            tbx_SimulationValue.Text = SimulationValue.ToString(m_NumberFormat)
+            m_OldSimulationValueInTextBox = tbx_SimulationValue.Text
+        End If
 
     End Sub
 
@@ -230,6 +234,7 @@ Friend Class CVolumeFlowSimulationCtrl
         Else
             If Not tbx_SimulationValue.Text = "" Then tbx_SimulationValue.Text = m_OldSimulationValueInTextBox
         End If
+        m_TextChanged = False
     End Sub
 
     ''' <summary>
