@@ -259,20 +259,20 @@ Public Class CVolumeFlowValue
             If Not m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex()) Is Nothing Then
 
                 Dim latestDataCasted As CTrendData = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex()), CTrendData)
-                Dim measurementTypeLatest As Integer = latestDataCasted.MeasurementValues.VolumeFlowUnit
+                Dim measurementTypeLatest As Integer = CType(m_StorageManager.GetLatestData(), CTrendData).MeasurementValues.VolumeFlowUnit
 
                 If m_StorageManager.GetLatestDataIndex() + 1 > m_TrendCtrl.Count Then
 
-                    ' Starts at the chart's point count, so only records not yet plotted are
-                    ' appended. Points already present keep the unit they were added in.
-                    For i As Integer = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+                    ' The series is rebuilt from index 0, so every point is in the latest
+                    ' record's unit and no record is plotted twice.
+                    m_TrendCtrl.Clear()
+                    For i As Integer = 0 To m_StorageManager.GetLatestDataIndex
                         If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
 
                             Dim dataTemp As CTrendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
 
                             If Not dataTemp Is Nothing Then
-                                ' New points are converted to the unit of the record at the
-                                ' current index, not to the latest record's unit.
+                                ' Points are converted to the latest record's unit.
                                 Dim convertedVolumeFlowValue As Double = UnitConversionForTrendControls.ConvertVolumeFlowUnitToTargetUnit(dataTemp.MeasurementValues.VolumeFlowUnit, measurementTypeLatest, dataTemp.MeasurementValues.VolumeFlow)
 
                                 m_TrendCtrl.AddValues(dataTemp.TimeStamp, New Double() {convertedVolumeFlowValue})
@@ -287,8 +287,7 @@ Public Class CVolumeFlowValue
                 End If
                 m_TrendCtrl.SetPositionCursor(m_StorageManager.GetCurrentIndex())
 
-                ' Remembers the unit at the current index, not the latest one. If the two
-                ' differ, the next recording update rebuilds the whole series.
+                ' Remembers the latest record's unit, which the series is now in.
                 m_LastVolumeUnit = measurementTypeLatest
             End If
         Else
