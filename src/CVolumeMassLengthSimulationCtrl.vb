@@ -340,7 +340,7 @@ Friend Class CVolumeMassLengthSimulationCtrl
         Dim parsingWasSuccessful As Boolean
         Dim newPressureValue As Double = 0
 
-        ' Set before parsing, so it is also left set when the input is rejected.
+        ' Set before parsing and cleared at the end of this method.
         m_TextChanged = True
 
         'Parse the value in the dynamic gauge TextBox and build a double value with his
@@ -393,6 +393,8 @@ Friend Class CVolumeMassLengthSimulationCtrl
             tbx_SimulationValue.Text = m_OldSimulationValueInTextBox
 
         End If
+
+        m_TextChanged = False
 
     End Sub
 
