@@ -360,10 +360,10 @@ Public Class CVolumeValue
             ElseIf Not m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex) Is Nothing Then
                 ' add everything up to the actual position
                 ' get unit code
-                Dim unitcode As Integer = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex), CTrendData).MeasurementValues.VolumeUnitCode
+                Dim unitcode As Integer = CType(m_StorageManager.GetLatestData, CTrendData).MeasurementValues.VolumeUnitCode
 
-                ' The target unit is taken from the record at the current position, not from the
-                ' latest one. Only records from Count onward are added; for example, Count 10 and
+                ' The target unit is taken from the latest record, matching the points already
+                ' charted. Only records from Count onward are added; for example, Count 10 and
                 ' latest index 14 adds records 10 to 14.
                 If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
                     Dim i As Integer
