@@ -50,9 +50,6 @@ Public Class CheckManufacturerAndDeviceID
 
     Public Shared Function CheckDeviceTypeID(ByVal a_args As IKS.DTM.PrivateFunctions.IFunctionArgument(), ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment) As Boolean
         Dim result As Boolean = False
-        If CheckSuppressDeviceVerification(a_args) = True Then
-            Return True
-        End If
         'Check that before and expected device type id is equal to the read one
         For i As Integer = PARAM_DEV_TYPE_ID_EXPECTED To a_args.Length() - 1
             ' The check passes if any expected id matches. The loop does not stop at the first
