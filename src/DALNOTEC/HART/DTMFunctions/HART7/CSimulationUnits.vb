@@ -357,9 +357,9 @@ Public Class CSimulationUnits
                     Case 108 : Return "proof/vol"
                     Case 109 : Return "proof/mass"
                     Case 139 : Return "ppm"
-                    ' Codes 139 and 169 both give "ppm", and "%" comes from code 57 in three
-                    ' classes. The returned text therefore cannot be mapped back to a single code.
-                    Case 169 : Return "ppm"
+                    ' Code 57 gives "%" in three classes. The returned text therefore cannot be
+                    ' mapped back to a single code.
+                    Case 169 : Return "ppb"
                     Case 170 : Return "ppth"
                 End Select
             Case UnitClass.Acceleration
