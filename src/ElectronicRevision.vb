@@ -264,15 +264,12 @@ Public Class ElectronicRevision
                     Dim device_revision_B As Integer = CType(deviceRevision(1), Integer)
                     Dim device_revision_C As Integer = CType(deviceRevision(2), Integer)
 
-                    ' Each part is compared on its own, not in order of significance: 2.0.5
-                    ' against 1.3.0 leaves 0 because part 1 is lower, while 1.3.0 against 1.3.0
+                    ' Parts are compared in order of significance: 2.0.5 against 1.3.0 sets 1
+                    ' because part 0 is higher, while 1.3.0 against 1.3.0
                     ' sets 1.
-                    If device_revision_A >= dtm_revision_A Then
-                        If device_revision_B >= dtm_revision_B Then
-                            If device_revision_C >= dtm_revision_C Then
-                                evAreEqual.IntValue = 1
-                            End If
-                        End If
+                    If device_revision_A > dtm_revision_A OrElse (device_revision_A = dtm_revision_A AndAlso _
+                        (device_revision_B > dtm_revision_B OrElse (device_revision_B = dtm_revision_B AndAlso device_revision_C >= dtm_revision_C))) Then
+                        evAreEqual.IntValue = 1
                     End If
                 Catch ex As Exception
                     Return False

@@ -61,11 +61,15 @@ Public Class BooleanJobsTests
     End Sub
 
     <Fact>
-    Public Sub CheckElectronicRevisionTBM_SetsTheFlagWhenEachPartIsNotOlder()
+    Public Sub CheckElectronicRevisionTBM_SetsTheFlagWhenTheDeviceIsNotOlder()
         Dim l_Host As Host = NewHost()
         Assert.Equal(True, l_Host.Start("CheckElectronicRevisionTBM"))
         Assert.Equal(1, l_Host.Arguments(2).IntValue)
+        ' 2.01.03 against 1.3.0: the higher first part decides.
         l_Host.Parameter("1024").Value = "1.3.0"
+        l_Host.Start("CheckElectronicRevisionTBM")
+        Assert.Equal(1, l_Host.Arguments(2).IntValue)
+        l_Host.Parameter("1024").Value = "2.2.0"
         l_Host.Start("CheckElectronicRevisionTBM")
         Assert.Equal(0, l_Host.Arguments(2).IntValue)
     End Sub
