@@ -24,6 +24,9 @@ Public Class ErrorTracking
 
     Private m_ErrorViewInitialized As Boolean = False
 
+    ' Storage samples that were Nothing and added no point since the chart was last cleared.
+    Private m_SkippedSamples As Integer = 0
+
     Private m_EventInformation As CErrorEventInformation = Nothing
     Private m_NE107Information As CErrorTrendNE107 = Nothing
 
@@ -222,6 +225,8 @@ Public Class ErrorTracking
             l_TrendData = m_StorageManager.GetLatestData
             m_TrendControl.AddValues(l_TrendData.TimeStamp, GetDiagnosisStatusFlags(l_TrendData.ErrorData), True)
 
+        ElseIf m_StorageManager.GetLatestDataIndex >= 0 Then
+            m_SkippedSamples += 1
         End If
 
         m_TrendControl.SetScrollbarToLastValue()
@@ -245,6 +250,8 @@ Public Class ErrorTracking
         If Not l_TrendData Is Nothing Then
             Dim l_DiagnosisInformation As Boolean() = GetDiagnosisStatusFlags(l_TrendData.ErrorData)
             m_TrendControl.AddValues(l_TrendData.TimeStamp, l_DiagnosisInformation, False)
+        Else
+            m_SkippedSamples += 1
         End If
 
 
@@ -252,6 +259,7 @@ Public Class ErrorTracking
 
     Public Sub UpdateAllDataBegin() Implements ITrendControl.UpdateAllDataBegin
         m_TrendControl.Clear()
+        m_SkippedSamples = 0
         If m_Translator IsNot Nothing Then
             ' Labels are re-applied after clearing only once a translator has been received.
             Me.SetLanguage(Me.m_Translator)
@@ -271,16 +279,17 @@ Public Class ErrorTracking
         ' A current index of -1 means there is no data, so the chart is emptied.
         If m_StorageManager.GetCurrentIndex = -1 Then
             m_TrendControl.Clear()
+            m_SkippedSamples = 0
             If m_Translator IsNot Nothing Then
                 Me.SetLanguage(Me.m_Translator)
             End If
 
         Else
 
-            ' The point count stands for the next storage index to load: with 10 points and a
-            ' latest index of 14, indices 10 to 14 are appended.
-            If m_StorageManager.GetLatestDataIndex + 1 > m_TrendControl.Count Then
-                For i As Integer = m_TrendControl.Count To m_StorageManager.GetLatestDataIndex
+            ' The point count plus the skipped samples stands for the next storage index to load:
+            ' with 10 points and a latest index of 14, indices 10 to 14 are appended.
+            If m_StorageManager.GetLatestDataIndex + 1 > m_TrendControl.Count + m_SkippedSamples Then
+                For i As Integer = m_TrendControl.Count + m_SkippedSamples To m_StorageManager.GetLatestDataIndex
 
                     If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
 
@@ -288,6 +297,8 @@ Public Class ErrorTracking
                         Dim l_DiagnosisInformation As Boolean() = GetDiagnosisStatusFlags(l_TrendData.ErrorData)
                         m_TrendControl.AddValues(l_TrendData.TimeStamp, l_DiagnosisInformation, True)
 
+                    Else
+                        m_SkippedSamples += 1
                     End If
                 Next
             End If
