@@ -151,7 +151,7 @@ Public Class CRecordingFileEmptySpectrumData
     Public Overrides Function IsValidBlock() As Boolean
         Dim l_ValidBlock As Boolean = True
 
-        If m_EmptySpectrumRecordingType = 0 AndAlso m_EmptySpectrumNoOfPoints = 0 AndAlso m_EmptySpectrumValid = 0 AndAlso m_EmptySpectrumPartialDistance = 0 AndAlso m_EmptySpectrumMaxDistance = 0 AndAlso m_EmptySpectrumNumberOfSubBands = 0 AndAlso m_EmptySpectrumHighPassFilterType = 0 Then
+        If m_EmptySpectrumRecordingType = 0 AndAlso m_EmptySpectrumNoOfPoints = 0 AndAlso m_EmptySpectrumValid = 0 AndAlso m_EmptySpectrumPartialDistance = 0 AndAlso m_EmptySpectrumZeroDistance = 0 AndAlso m_EmptySpectrumMaxDistance = 0 AndAlso m_EmptySpectrumNumberOfSubBands = 0 AndAlso m_EmptySpectrumHighPassFilterType = 0 Then
             If m_SpectrumLines Is Nothing OrElse m_SpectrumLines.Length = 0 Then
                 l_ValidBlock = False
             End If
