@@ -73,6 +73,7 @@ Public Class RecordingTimeInterval
     Public Overloads Overrides Sub UpdateAllData(ByVal index As Integer)
 
         Dim l_CurrentTrendData As CTrendData = m_StorageManager.GetDataByIndex(index)
+        If l_CurrentTrendData Is Nothing Then Return
 
         ' The first sample has no predecessor and is plotted as 0 s.
         If index <= 0 Then
@@ -133,9 +134,8 @@ Public Class RecordingTimeInterval
             Else
                 Dim l_PreviousTrendData As CTrendData = m_StorageManager.GetDataByIndex(m_StorageManager.GetLatestDataIndex - 1)
                 Dim l_LengthInMs As Double = 0
-                Dim l_Interval As TimeSpan = l_CurrentTrendData.TimeStamp - l_PreviousTrendData.TimeStamp
                 Try
-
+                    Dim l_Interval As TimeSpan = l_CurrentTrendData.TimeStamp - l_PreviousTrendData.TimeStamp
                     l_LengthInMs = l_Interval.TotalMilliseconds
                 Catch ex As Exception
 
