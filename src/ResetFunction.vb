@@ -199,12 +199,12 @@ Public Class ResetFunction
         m_ArgData.functionCode.IntValue = m_ArgData.functionCodeValue.IntValue
         m_ArgData.functionStep.IntValue = 1
 
+        ' CommTransactionsFinished_S acts only in this state.
+        m_MyState = MyState.PerformingResetFunction
+
         ' Only these four arguments are written. State and time go only to the communication setup
         ' and teardown.
         WriteToDevice(New IKS.DTM.PrivateFunctions.IFunctionArgument() {m_ArgData.functionScope, m_ArgData.functionChannel, m_ArgData.functionCode, m_ArgData.functionStep})
-
-        ' CommTransactionsFinished_S acts only in this state.
-        m_MyState = MyState.PerformingResetFunction
     End Sub
 
     Private Sub FunctionDeviceControlCommunicationEstablished(ByVal status As Integer) Handles Me.DeviceControlCommunicationEstablished
