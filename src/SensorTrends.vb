@@ -226,20 +226,31 @@ Public Class CDistanceValue
                 ' The target unit here comes from the selected record, not from the latest
                 ' record as in UpdateAllData.
                 targetUnit = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex), CTrendData).MeasurementValues.DistanceUnitCode
+                ' Points plotted in another unit are removed, so all records are added again in this unit.
+                If m_LastLengthUnit <> targetUnit Then
+                    m_TrendCtrl.Clear()
+                End If
                 If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
                     ' Only records beyond those already on the curve are appended, which
                     ' assumes curve point i belongs to storage index i. Points already plotted
-                    ' are not converted again, so they keep the unit they were drawn in.
+                    ' are in the selected record's unit, so they are not converted again.
+                    Dim plottedCount As Integer = m_TrendCtrl.Count
                     For i As Integer = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex()
                         If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                             trendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
                             If Not trendData Is Nothing Then
                                 m_TrendCtrl.AddValues(trendData.TimeStamp, New Double() {UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(trendData.MeasurementValues.DistanceUnitCode, targetUnit, trendData.MeasurementValues.DistanceValue)})
+                                plottedCount += 1
                                 ' Processes pending window messages after each point so the
                                 ' window stays responsive during long loads. Other event
                                 ' handlers can therefore run in the middle of this loop,
                                 ' including ones that touch this curve.
                                 Application.DoEvents()
+                                ' A handler that changed the curve meanwhile has left it in
+                                ' its own state, which is kept.
+                                If m_TrendCtrl.Count <> plottedCount Then
+                                    Exit Sub
+                                End If
                             End If
                         End If
                     Next
@@ -572,17 +583,28 @@ Public Class CLevelLinValue
                 If Not m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex) Is Nothing Then
                     ' The unit comes from the selected record, as in CDistanceValue.
                     targetUnit = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex), CTrendData).MeasurementValues.LevelLinUnitCode
+                    ' Points plotted in another unit are removed, so all records are added again in this unit.
+                    If m_LastLengthUnit <> targetUnit Then
+                        m_TrendCtrl.Clear()
+                    End If
                     If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
-                        ' Appends only the records not yet plotted; earlier points keep their
-                        ' unit.
+                        ' Appends only the records not yet plotted; earlier points are already in
+                        ' this unit.
+                        Dim plottedCount As Integer = m_TrendCtrl.Count
                         For i As Integer = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex()
                             If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                                 trendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
                                 If Not trendData Is Nothing Then
                                     m_TrendCtrl.AddValues(trendData.TimeStamp, New Double() {UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(trendData.MeasurementValues.LevelLinUnitCode, targetUnit, trendData.MeasurementValues.LevelLinValue)})
+                                    plottedCount += 1
                                     ' Handlers for pending window messages can run between
                                     ' points.
                                     Application.DoEvents()
+                                    ' A handler that changed the curve meanwhile has left it in
+                                    ' its own state, which is kept.
+                                    If m_TrendCtrl.Count <> plottedCount Then
+                                        Exit Sub
+                                    End If
                                 End If
                             End If
                         Next
@@ -854,16 +876,27 @@ Public Class CLevel
         Else
             If Not m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex) Is Nothing Then
                 targetUnit = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex), CTrendData).MeasurementValues.LevelUnitCode
+                ' Points plotted in another unit are removed, so all records are added again in this unit.
+                If m_LastLengthUnit <> targetUnit Then
+                    m_TrendCtrl.Clear()
+                End If
                 If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
                     ' Appends only records past the current point count, and points already on
-                    ' the curve are not converted again.
+                    ' the curve are already in this unit.
+                    Dim plottedCount As Integer = m_TrendCtrl.Count
                     For i As Integer = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex()
                         If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                             trendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
                             m_TrendCtrl.AddValues(trendData.TimeStamp, New Double() {UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(trendData.MeasurementValues.LevelUnitCode, targetUnit, trendData.MeasurementValues.LevelValue)})
+                            plottedCount += 1
                             ' Pending window messages are processed after each point, so other
                             ' handlers can run mid-loop.
                             Application.DoEvents()
+                            ' A handler that changed the curve meanwhile has left it in its own
+                            ' state, which is kept.
+                            If m_TrendCtrl.Count <> plottedCount Then
+                                Exit Sub
+                            End If
                         End If
                     Next
 
