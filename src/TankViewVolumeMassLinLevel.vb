@@ -263,7 +263,9 @@ Public Class CTankViewVolumeMassLinLevel
                 End If
             End If
         Catch ex As Exception
-
+            If Not Me.InvokeRequired AndAlso Not Me.IsDisposed Then
+                PerformTimer()
+            End If
         End Try
     End Sub
 
