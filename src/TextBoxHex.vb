@@ -48,11 +48,11 @@ Public Class TextBoxHex
 
             If (Text.StartsWith("0x") Or Text.StartsWith("0X")) Then
                 ' A bare "0x" is accepted so the prefix can be typed before any digits.
-                If (Text.Replace("0x", "").Replace("0X", "").Length > 0) Then
+                If (Text.Length > 2) Then
                     ' The parse only validates the text and its result is discarded. A failure,
                     ' including more than 8 digits, jumps to the Catch block, which restores
                     ' lastText.
-                    Dim v As Integer = Int32.Parse(Text.Replace("0x", "").Replace("0X", ""), NumberStyles.HexNumber)
+                    Dim v As Integer = Int32.Parse(Text.Substring(2), NumberStyles.HexNumber)
                 End If
             Else
                 If (Text.Length > 0) Then
