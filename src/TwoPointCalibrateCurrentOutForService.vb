@@ -336,6 +336,7 @@ Public Class TwoPointCalibrateCurrentOutForService
                 CreateCommunication_AbortRunningFunction()
             End If
             If result = DialogResult.No Then
+                m_PreviousState = 0
                 Me.ResetStateMashineWithError()
                 Exit Sub
             End If
