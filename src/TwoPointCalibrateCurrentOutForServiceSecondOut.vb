@@ -432,6 +432,7 @@ Private Sub CreateCommunication_WaitForFunctionTerminating()
         Me.m_StepsWaitedForFunctionTermination = Me.m_StepsWaitedForFunctionTermination + 1
         If (Me.m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
             Me.ResetStateMashineWithError()
+            Exit Sub
         End If
         CreateCommunication_CheckIfFunctionTerminatingRunning()
     ElseIf (Me.m_Arguments.functionState.IntValue = 0) Then
@@ -540,6 +541,7 @@ Private Sub AbortCommunication_WaitingForFunctionTermination()
         Me.m_StepsWaitedForFunctionTermination = Me.m_StepsWaitedForFunctionTermination + 1
         If (Me.m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
             Me.ResetStateMashineWithError()
+            Exit Sub
         End If
         AbortCommunication_CheckIfFunctionIsRunning()
     Else
@@ -581,6 +583,7 @@ Private Sub AbortCommunication_WaitingForResetFunctionStep()
         Me.m_StepsWaitedForFunctionTermination = Me.m_StepsWaitedForFunctionTermination + 1
         If (Me.m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
             Me.ResetStateMashineWithError()
+            Exit Sub
         End If
         AbortCommunication_CheckFunctionResetState()
     Else
