@@ -150,6 +150,8 @@ Public Class UserLevelLoginFunction
 
         ' SetLanguage can run again on a language change. Clearing first keeps the items from
         ' being added twice.
+        Dim l_CurrentIndex As Integer = ComboBoxCurrentUserLevel.SelectedIndex
+        Dim l_NewIndex As Integer = ComboBoxNewUserLevel.SelectedIndex
         ComboBoxCurrentUserLevel.Items.Clear()
         ComboBoxNewUserLevel.Items.Clear()
 
@@ -197,6 +199,9 @@ Public Class UserLevelLoginFunction
         ComboBoxNewUserLevel.Items.Add(l_ExpertComboboxItems)
         ComboBoxNewUserLevel.Items.Add(l_ServiceComboboxItems)
         ComboBoxNewUserLevel.Items.Add(l_FactoryComboboxItems)
+
+        ComboBoxCurrentUserLevel.SelectedIndex = l_CurrentIndex
+        ComboBoxNewUserLevel.SelectedIndex = l_NewIndex
 
         m_requestFullDownloadText = Translator.GetEntry("TXT_USER_QUESTION_FULL_DOWNLOAD")
 
@@ -322,8 +327,8 @@ Public Class UserLevelLoginFunction
             ' ArgumentOutOfRangeException.
             ComboBoxCurrentUserLevel.SelectedIndex = m_Arguments.m_CurrentUserLevel.IntValue
 
-            ' This is the baseline for the change message, and it is set only here, after the
-            ' initial read.
+            ' This is the baseline for the change message. It is set here after the initial read
+            ' and again after each read-back.
             m_UserLevelBefore = ComboBoxCurrentUserLevel.SelectedIndex
 
             ButtonSetNewUserLevel.Enabled = True
@@ -367,6 +372,8 @@ Public Class UserLevelLoginFunction
                 Next
 
             End If
+
+            m_UserLevelBefore = ComboBoxCurrentUserLevel.SelectedIndex
 
             ' This state must be set before RaiseUpdateDataEvent, because
             ' UpdateDataFromExternalControlFinished uses it to offer the full download.
