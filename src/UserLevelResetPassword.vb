@@ -173,6 +173,7 @@ Public Class UserLevelResetPassword : Inherits JALDETO.GUI.CJaldetoAuxPrivateGUI
 
         ' The items are rebuilt on every language change. Each item's position equals its value 0
         ' to 4, so the level read from the device can be used directly as SelectedIndex.
+        Dim l_iSelectedIndex As Integer = Me.ComboBoxCurrentUserLevel.SelectedIndex
         Me.ComboBoxCurrentUserLevel.Items.Clear()
 
         Dim l_User As New ComboBoxItem
@@ -206,6 +207,7 @@ Public Class UserLevelResetPassword : Inherits JALDETO.GUI.CJaldetoAuxPrivateGUI
         Me.ComboBoxCurrentUserLevel.Items.Add(l_Expert)
         Me.ComboBoxCurrentUserLevel.Items.Add(l_Service)
         Me.ComboBoxCurrentUserLevel.Items.Add(l_Factory)
+        Me.ComboBoxCurrentUserLevel.SelectedIndex = l_iSelectedIndex
 
         ' RemoveAll drops the texts of the previous language before they are set again. All four
         ' controls share one help text, shown for 15 seconds.
