@@ -227,7 +227,9 @@ Public Class CDistanceLinValue
                                 m_TrendCtrl.AddValues(LatestData.TimeStamp, New Double() {UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(LatestData.MeasurementValues.DistanceLinUnitCode, LatestUnitCode, LatestData.MeasurementValues.DistanceLinValue)})
                                 ' Lets queued UI messages run between records during a long
                                 ' catch-up.
+                                Dim plottedCount As Integer = m_TrendCtrl.Count
                                 Application.DoEvents()
+                                If m_TrendCtrl.Count <> plottedCount Then Exit Sub
                             End If
                         End If
                     Next

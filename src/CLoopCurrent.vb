@@ -363,7 +363,9 @@ Public Class CLoopCurrent
                                               New Double() {TD.MeasurementValues.Current})
                         ' Lets the window repaint during a long catch-up. Events handled here can
                         ' run while the loop is still appending.
+                        Dim plottedCount As Integer = m_TrendCtrl.Count
                         Application.DoEvents()
+                        If m_TrendCtrl.Count <> plottedCount Then Exit Sub
                     End If
                 End If
             Next
@@ -486,7 +488,9 @@ End Class
                         If Not TD Is Nothing Then
                             m_TrendCtrl.AddValues(TD.TimeStamp, _
                                                   New Double() {System.Math.Sqrt(TD.AnalysisData.MaximumPeakAmplitude) * TD.FullConfiguration.AmplitudeScalingFactor})
+                            Dim plottedCount As Integer = m_TrendCtrl.Count
                             Application.DoEvents()
+                            If m_TrendCtrl.Count <> plottedCount Then Exit Sub
                         End If
                     End If
                 Next
@@ -699,7 +703,9 @@ End Class
                                 m_TrendCtrl.AutoScale()
                                 m_TrendCtrl.UnitText = currunit
                                 m_TrendCtrl.YAxisText = "[UNIT]"
+                                Dim plottedCount As Integer = m_TrendCtrl.Count
                                 Application.DoEvents()
+                                If m_TrendCtrl.Count <> plottedCount Then Exit Sub
                             End If
                         End If
                     Next

@@ -575,7 +575,9 @@ Public Class CTracking
 
                             ' Window messages are processed after each added point, so calls into
                             ' this control can run before the loop finishes.
+                            Dim plottedCount As Integer = Me.m_TrendCtrl.CountGroup1
                             System.Windows.Forms.Application.DoEvents()
+                            If Me.m_TrendCtrl.CountGroup1 <> plottedCount Then Exit Sub
                         End If
                     Next
 
