@@ -126,7 +126,7 @@ Public Class CTrendCurveTwoYAxis
 
         Chart1.ChartArea.AxisY.VerticalText = True
         Chart1.ChartArea.AxisY.Alignment = StringAlignment.Far
-        Chart1.ChartArea.AxisY.Text = "[UNIT]"
+        YAxisTextGroup0 = m_YAxisTextGroup0
         Chart1.ChartArea.AxisY.Min = Y_AXIS_MIN_DEFAULT
         Chart1.ChartArea.AxisY.Max = Y_AXIS_MAX_DEFAULT
 
@@ -157,7 +157,7 @@ Public Class CTrendCurveTwoYAxis
             m_ChartSeriesForGroup0(i).X.Add(CountGroup0)
             ' The first AddValuesGroup0 call overwrites this Y at index 0 instead of appending, so
             ' every series starts with exactly one point at X 0. Until that call, the auto-scale
-            ' minimum getters also see this value.
+            ' minimum getters skip this value and return 0.
             m_ChartSeriesForGroup0(i).Y.Add(-1000000)
 
         Next
@@ -391,6 +391,7 @@ Public Class CTrendCurveTwoYAxis
         ' Starting at 0 keeps zero inside the range: the minimum is never above 0, and an empty
         ' group returns 0. Series hidden with Exclude are still included.
         Dim MinYGroup0 As Double = 0
+        If CountGroup0 = 0 Then Return MinYGroup0
         For Each SingleSeries As ChartDataSeries In m_ChartSeriesForGroup0
             For YValueCount As Integer = 0 To SingleSeries.Y.Length - 1
                 If CDbl(SingleSeries.Y(YValueCount)) < MinYGroup0 Then
@@ -422,6 +423,7 @@ Public Class CTrendCurveTwoYAxis
     Public Function GetMinYGroup1ForAutoScaleY() As Double
 
         Dim MinYGroup1 As Double = 0
+        If CountGroup1 = 0 Then Return MinYGroup1
         For Each SingleSeries As ChartDataSeries In m_ChartSeriesForGroup1
             For YValueCount As Integer = 0 To SingleSeries.Y.Length - 1
                 If CDbl(SingleSeries.Y(YValueCount)) < MinYGroup1 Then
