@@ -151,6 +151,7 @@ Public Class CDistanceLinValue
             m_TrendCtrl.AutoScale()
             m_TrendCtrl.UnitText = GetUnitText(l_LatestUnitCode)
             m_TrendCtrl.YAxisText = "[UNIT]"
+            m_LastLengthUnit = l_LatestUnitCode
         End If
     End Sub
 
@@ -217,9 +218,10 @@ Public Class CDistanceLinValue
                     m_TrendCtrl.Clear()
                 End If
                 If m_StorageManager.GetLatestDataIndex() + 1 > m_TrendCtrl.Count Then ' Protection for framework lag
-                    ' Appends only the records beyond those already plotted. With Count 5 and a
-                    ' latest index of 8, indexes 5 to 8 are added.
-                    For i As Integer = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex()
+                    ' Adds all records again from index 0, so a missing record is not followed
+                    ' by records plotted twice.
+                    m_TrendCtrl.Clear()
+                    For i As Integer = 0 To m_StorageManager.GetLatestDataIndex()
                         If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                             Dim LatestData As CTrendData
                             LatestData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)

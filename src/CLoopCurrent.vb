@@ -351,11 +351,12 @@ Public Class CLoopCurrent
             m_TrendCtrl.Clear()
             Return
         End If
-        ' The chart's point count is used as the next storage index to load. With 5 points and
-        ' latest index 7, indices 5 to 7 are appended.
+        ' All records are loaded again from index 0, so a missing record is not followed by
+        ' records plotted twice.
         If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
             Dim TD As CTrendData
-            For i = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+            m_TrendCtrl.Clear()
+            For i = 0 To m_StorageManager.GetLatestDataIndex
                 If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                     TD = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
                     If Not TD Is Nothing Then
@@ -482,7 +483,8 @@ End Class
             End If
             If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
                 Dim TD As CTrendData
-                For i = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+                m_TrendCtrl.Clear()
+                For i = 0 To m_StorageManager.GetLatestDataIndex
                     If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                         TD = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
                         If Not TD Is Nothing Then
@@ -625,6 +627,7 @@ End Class
                 m_TrendCtrl.AutoScale()
                 m_TrendCtrl.UnitText = UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(latestdata.FullConfiguration.LengthUnitCodeAndClass)
                 m_TrendCtrl.YAxisText = "[UNIT]"
+                m_LastTemperatureUnit = m_TrendCtrl.UnitText
             End If
         End Sub
 
@@ -686,11 +689,15 @@ End Class
                 currunit = UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex), CTrendData).FullConfiguration.LengthUnitCodeAndClass)
 
 
+                If m_LastTemperatureUnit <> currunit Then
+                    m_TrendCtrl.Clear()
+                End If
                 If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
                     Dim TD As CTrendData
-                    ' Only points appended here are converted. Points already in the chart keep
-                    ' the unit they were drawn in.
-                    For i = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+                    ' All points are added again from index 0 in the selected record's unit, so
+                    ' none keeps another unit and none is plotted twice.
+                    m_TrendCtrl.Clear()
+                    For i = 0 To m_StorageManager.GetLatestDataIndex
 
                         If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                             TD = CType(m_StorageManager.GetDataByIndex(i), CTrendData)

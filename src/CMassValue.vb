@@ -172,6 +172,7 @@ Public Class CMassValue
             ' converted to.
             m_TrendCtrl.UnitText = GetUnitText(measurementTypeLatest)
             m_TrendCtrl.YAxisText = "[UNIT]"
+            m_LastMassUnit = measurementTypeLatest
 
         End If
     End Sub
@@ -254,20 +255,20 @@ Public Class CMassValue
             If Not m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex()) Is Nothing Then
 
                 Dim latestDataCasted As CTrendData = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex()), CTrendData)
-                Dim measurementTypeLatest As Integer = latestDataCasted.MeasurementValues.MassUnitCode
+                Dim measurementTypeLatest As Integer = CType(m_StorageManager.GetLatestData(), CTrendData).MeasurementValues.MassUnitCode
 
                 If m_StorageManager.GetLatestDataIndex() + 1 > m_TrendCtrl.Count Then
 
-                    ' Starts at the chart's point count, so only records not yet plotted are
-                    ' appended. Points already present keep the unit they were added in.
-                    For i As Integer = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+                    ' The series is rebuilt from index 0, so every point is in the latest
+                    ' record's unit and no record is plotted twice.
+                    m_TrendCtrl.Clear()
+                    For i As Integer = 0 To m_StorageManager.GetLatestDataIndex
                         If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
 
                             Dim dataTemp As CTrendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
 
                             If Not dataTemp Is Nothing Then
-                                ' New points are converted to the unit of the record at the
-                                ' current index, not to the latest record's unit.
+                                ' Points are converted to the latest record's unit.
                                 Dim convertedMassValue As Double = UnitConversionForTrendControls.ConvertMassUnitToTargetUnit(dataTemp.MeasurementValues.MassUnitCode, measurementTypeLatest, dataTemp.MeasurementValues.MassValue)
 
                                 m_TrendCtrl.AddValues(dataTemp.TimeStamp, New Double() {convertedMassValue})
@@ -289,8 +290,7 @@ Public Class CMassValue
                 End If
                 m_TrendCtrl.SetPositionCursor(m_StorageManager.GetCurrentIndex())
 
-                ' Remembers the unit at the current index, not the latest one. If the two
-                ' differ, the next recording update rebuilds the whole series.
+                ' Remembers the latest record's unit, which the series is now in.
                 m_LastMassUnit = measurementTypeLatest
             End If
         Else

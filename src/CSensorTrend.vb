@@ -344,6 +344,7 @@ Partial Public Class CSensorTrend
             m_TrendCtrl.AutoScale()
             m_TrendCtrl.UnitText = GetUnitText(lastUnitCode)
             m_TrendCtrl.YAxisText = "[UNIT]"
+            m_LastLengthUnit = lastUnitCode
         End If
 
     End Sub

@@ -378,13 +378,13 @@ Public Class CUllageMassValue
                 End If
 
                 ' Here the target unit comes from the record at the current position, not from the
-                ' latest one. Only records from Count onward are added, so charted points are not
-                ' converted again; for example, Count 10 and latest index 14 adds records 10 to
-                ' 14.
+                ' latest one. All records are added again from index 0, so a missing record is
+                ' not followed by records plotted twice.
                 If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
                     Dim i As Integer
                     ' restore all values
-                    For i = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+                    m_TrendCtrl.Clear()
+                    For i = 0 To m_StorageManager.GetLatestDataIndex
 
                         If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                             ' get next data

@@ -255,6 +255,9 @@ Public Class CUllageVolumeValue
         m_TrendCtrl.UnitText = GetUnitText(unitcode)
 
         m_TrendCtrl.YAxisText = "[UNIT]"
+
+        ' keep track on last volume unit
+        m_LastVolumeUnit = unitcode
     End Sub
 
     ''<summary>
@@ -358,12 +361,13 @@ Public Class CUllageVolumeValue
                 Dim unitcode As Integer = CType(m_StorageManager.GetLatestData, CTrendData).MeasurementValues.UllageVolumeUnitCode
 
                 ' The target unit is that of the latest record, as for the points already charted.
-                ' Only records from Count onward are appended; for example, Count 10 and
-                ' latest index 14 adds records 10 to 14.
+                ' All records are added again from index 0, so a missing record is not
+                ' followed by records plotted twice.
                 If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
                     Dim i As Integer
                     ' restore all values
-                    For i = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+                    m_TrendCtrl.Clear()
+                    For i = 0 To m_StorageManager.GetLatestDataIndex
 
                         If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                             ' get next data

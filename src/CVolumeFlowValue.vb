@@ -172,6 +172,7 @@ Public Class CVolumeFlowValue
             ' converted to.
             m_TrendCtrl.UnitText = GetUnitText(measurementTypeLatest)
             m_TrendCtrl.YAxisText = "[UNIT]"
+            m_LastVolumeUnit = measurementTypeLatest
 
         End If
     End Sub

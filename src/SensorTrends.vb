@@ -149,6 +149,7 @@ Public Class CDistanceValue
             m_TrendCtrl.AutoScale()
             m_TrendCtrl.UnitText = GetUnitText(targetUnit)
             m_TrendCtrl.YAxisText = "[UNIT]"
+            m_LastLengthUnit = targetUnit
         End If
     End Sub
 #End Region
@@ -507,6 +508,7 @@ Public Class CLevelLinValue
             Me.m_TrendCtrl.AutoScale()
             Me.m_TrendCtrl.UnitText = Me.GetUnitText(targetUnit)
             Me.m_TrendCtrl.YAxisText = "[UNIT]"
+            If Me.IsMeasuredValueValid(trendStartData) Then m_LastLengthUnit = targetUnit
         End If
     End Sub
 #End Region
@@ -810,6 +812,7 @@ Public Class CLevel
             Me.m_TrendCtrl.AutoScale()
             Me.m_TrendCtrl.UnitText = Me.GetUnitText(targetUnit)
             Me.m_TrendCtrl.YAxisText = "[UNIT]"
+            m_LastLengthUnit = targetUnit
         End If
     End Sub
 #End Region
