@@ -220,15 +220,19 @@ Partial Public Class CMeasurementTankVisualization
         Dim _Level As Double = a_DistanceInPercent
         Dim _TankHeight As Integer = 260
         Dim _100PercentValue As Double = _TankHeight * 0.01
+        Dim _FluidWidth As Integer
+        Using _Fluid As System.Drawing.Image = My.Resources.Fluessigkeit
+            _FluidWidth = _Fluid.Width
+        End Using
         If m_DeviceType = OPTIWAVE_7400_24_GHZ_LIQUIDS Or m_DeviceType = OPTIWAVE_7500_80_GHZ_LIQUIDS Or _
         m_DeviceType = OPTIWAVE_3500_80_GHz_LIQUIDS Or m_DeviceType = OPTIWAVE_5400_24_GHz_LIQUIDS Then
-            a_graphics.FillRectangle(SolidBrushColorLiquidBlue, 74, CInt(146 + _100PercentValue * _Level), My.Resources.Fluessigkeit.Width, _TankHeight + 12 - CInt(_100PercentValue * _Level))
+            a_graphics.FillRectangle(SolidBrushColorLiquidBlue, 74, CInt(146 + _100PercentValue * _Level), _FluidWidth, _TankHeight + 12 - CInt(_100PercentValue * _Level))
 
         End If
         ' Types 2 and 3 are the solid devices and get the grey fill. Device types outside 0 to 5
         ' get no fill at all.
         If m_DeviceType = 2 Or m_DeviceType = 3 Then
-            a_graphics.FillRectangle(SolidBrushColorSolidGrey, 74, CInt(146 + _100PercentValue * _Level), My.Resources.Fluessigkeit.Width, _TankHeight + 12 - CInt(_100PercentValue * _Level))
+            a_graphics.FillRectangle(SolidBrushColorSolidGrey, 74, CInt(146 + _100PercentValue * _Level), _FluidWidth, _TankHeight + 12 - CInt(_100PercentValue * _Level))
         End If
 
         UpdateDistanceLabelLocation(TANK_BOTTOM, BOTTOM_OF_FLANGE, BOTTOM_OF_FLANGE + CInt(_100PercentValue * a_DistanceInPercent))
@@ -248,13 +252,17 @@ Partial Public Class CMeasurementTankVisualization
         Dim _Level As Double = 100 - a_LevelInPercent
         Dim _TankHeight As Integer = 260
         Dim _100PercentValue As Double = _TankHeight * 0.01
+        Dim _FluidWidth As Integer
+        Using _Fluid As System.Drawing.Image = My.Resources.Fluessigkeit
+            _FluidWidth = _Fluid.Width
+        End Using
         If m_DeviceType = OPTIWAVE_7400_24_GHZ_LIQUIDS Or m_DeviceType = OPTIWAVE_7500_80_GHZ_LIQUIDS Or _
         m_DeviceType = OPTIWAVE_3500_80_GHz_LIQUIDS Or m_DeviceType = OPTIWAVE_5400_24_GHz_LIQUIDS Then
-            a_graphics.FillRectangle(SolidBrushColorLiquidBlue, 74, CInt(146 + _100PercentValue * _Level), My.Resources.Fluessigkeit.Width, _TankHeight + 12 - CInt(_100PercentValue * _Level))
+            a_graphics.FillRectangle(SolidBrushColorLiquidBlue, 74, CInt(146 + _100PercentValue * _Level), _FluidWidth, _TankHeight + 12 - CInt(_100PercentValue * _Level))
 
         End If
         If m_DeviceType = 2 Or m_DeviceType = 3 Then
-            a_graphics.FillRectangle(SolidBrushColorSolidGrey, 74, CInt(146 + _100PercentValue * _Level), My.Resources.Fluessigkeit.Width, _TankHeight + 12 - CInt(_100PercentValue * _Level))
+            a_graphics.FillRectangle(SolidBrushColorSolidGrey, 74, CInt(146 + _100PercentValue * _Level), _FluidWidth, _TankHeight + 12 - CInt(_100PercentValue * _Level))
         End If
 
         UpdateLevelLabelLocation(TANK_BOTTOM, BOTTOM_OF_FLANGE, TANK_BOTTOM - CInt(_100PercentValue * a_LevelInPercent))
@@ -265,8 +273,10 @@ Partial Public Class CMeasurementTankVisualization
     Private Sub DrawOffsetTop(ByRef a_g As System.Drawing.Graphics)
 
         a_g.DrawLine(Pens.Black, 225, VIRTUAL_TOP, 225, 146)
-        a_g.DrawImageUnscaled(My.Resources.Arrow_Up, 225 - My.Resources.Arrow_Up.Width \ 2, 23)
-        a_g.DrawImageUnscaled(My.Resources.Arrow_Down, 225 - My.Resources.Arrow_Down.Width \ 2, 146 - My.Resources.Arrow_Down.Height)
+        Using _Up As System.Drawing.Image = My.Resources.Arrow_Up, _Down As System.Drawing.Image = My.Resources.Arrow_Down
+            a_g.DrawImageUnscaled(_Up, 225 - _Up.Width \ 2, 23)
+            a_g.DrawImageUnscaled(_Down, 225 - _Down.Width \ 2, 146 - _Down.Height)
+        End Using
 
         a_g.DrawLine(Pens.Black, REFERENCE_OFFSET, 146, RIGHT_SIDE_OF_HORIZONTAL_LINES, 146)
 
@@ -275,8 +285,10 @@ Partial Public Class CMeasurementTankVisualization
     Private Sub DrawOffsetBottom(ByRef a_g As System.Drawing.Graphics)
         a_g.DrawLine(Pens.Black, 225, TANK_BOTTOM, 225, VIRTUAL_BOTTOM)
 
-        a_g.DrawImageUnscaled(My.Resources.Arrow_Up, 225 - My.Resources.Arrow_Up.Width \ 2, TANK_BOTTOM)
-        a_g.DrawImageUnscaled(My.Resources.Arrow_Down, 225 - My.Resources.Arrow_Down.Width \ 2, VIRTUAL_BOTTOM - My.Resources.Arrow_Down.Height)
+        Using _Up As System.Drawing.Image = My.Resources.Arrow_Up, _Down As System.Drawing.Image = My.Resources.Arrow_Down
+            a_g.DrawImageUnscaled(_Up, 225 - _Up.Width \ 2, TANK_BOTTOM)
+            a_g.DrawImageUnscaled(_Down, 225 - _Down.Width \ 2, VIRTUAL_BOTTOM - _Down.Height)
+        End Using
 
         a_g.DrawLine(Pens.Black, TANK_BOTTOM_OFFSET, TANK_BOTTOM, RIGHT_SIDE_OF_HORIZONTAL_LINES, TANK_BOTTOM)
     End Sub
@@ -287,28 +299,28 @@ Partial Public Class CMeasurementTankVisualization
     ''' </summary>
     Private Sub UpdateTankGraphic(ByRef a_TankPicture As System.Drawing.Bitmap)
 
-        Using g = Graphics.FromImage(a_TankPicture)
-            g.DrawImageUnscaled(My.Resources.Tank_Maske, TANK_PICTURE_OFFSET_HORIZONTAL + 18, TANK_PICTURE_OFFSET_VERTICAL + 97)
+        Using g = Graphics.FromImage(a_TankPicture), _Image As System.Drawing.Image = My.Resources.Tank_Maske
+            g.DrawImageUnscaled(_Image, TANK_PICTURE_OFFSET_HORIZONTAL + 18, TANK_PICTURE_OFFSET_VERTICAL + 97)
 
         End Using
 
-        Using g = Graphics.FromImage(a_TankPicture)
-            g.DrawImageUnscaled(My.Resources.Tank, TANK_PICTURE_OFFSET_HORIZONTAL + 30, TANK_PICTURE_OFFSET_VERTICAL + 100)
+        Using g = Graphics.FromImage(a_TankPicture), _Image As System.Drawing.Image = My.Resources.Tank
+            g.DrawImageUnscaled(_Image, TANK_PICTURE_OFFSET_HORIZONTAL + 30, TANK_PICTURE_OFFSET_VERTICAL + 100)
 
         End Using
 
-        Using g = Graphics.FromImage(a_TankPicture)
-            g.DrawImageUnscaled(My.Resources.Sensor, TANK_PICTURE_OFFSET_HORIZONTAL + 43, TANK_PICTURE_OFFSET_VERTICAL + 34)
+        Using g = Graphics.FromImage(a_TankPicture), _Image As System.Drawing.Image = My.Resources.Sensor
+            g.DrawImageUnscaled(_Image, TANK_PICTURE_OFFSET_HORIZONTAL + 43, TANK_PICTURE_OFFSET_VERTICAL + 34)
 
         End Using
 
-        Using g = Graphics.FromImage(a_TankPicture)
-            g.DrawImageUnscaled(My.Resources.Boden, 7, 1)
+        Using g = Graphics.FromImage(a_TankPicture), _Image As System.Drawing.Image = My.Resources.Boden
+            g.DrawImageUnscaled(_Image, 7, 1)
 
         End Using
 
-        Using g = Graphics.FromImage(a_TankPicture)
-            g.DrawImageUnscaled(My.Resources.Boden, 7, 455)
+        Using g = Graphics.FromImage(a_TankPicture), _Image As System.Drawing.Image = My.Resources.Boden
+            g.DrawImageUnscaled(_Image, 7, 455)
 
         End Using
 

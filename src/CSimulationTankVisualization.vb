@@ -147,7 +147,9 @@ Public Class CSimulationTankVisualization
         ' The arrow runs from y = 146, the top of the fill area, down to the surface. The
         ' arrowhead ends exactly at a_MaxPosition.
         a_graphics.DrawLine(System.Drawing.Pens.Black, LEFT_SIDE_OF_HORIZONTAL_LINES, CInt(a_MaxPosition), LEFT_SIDE_OF_HORIZONTAL_LINES, 146)
-        a_graphics.DrawImageUnscaled(My.Resources.Arrow_Down, (LEFT_SIDE_OF_HORIZONTAL_LINES - (My.Resources.Arrow_Down.Width \ 2)), CInt(a_MaxPosition) - My.Resources.Arrow_Down.Height)
+        Using l_Arrow As Image = My.Resources.Arrow_Down
+            a_graphics.DrawImageUnscaled(l_Arrow, (LEFT_SIDE_OF_HORIZONTAL_LINES - (l_Arrow.Width \ 2)), CInt(a_MaxPosition) - l_Arrow.Height)
+        End Using
 
     End Sub
 
@@ -160,7 +162,9 @@ Public Class CSimulationTankVisualization
         ' The arrow runs from the tank bottom (406) up to the surface, with the arrowhead's top at
         ' a_MinPosition.
         a_graphics.DrawLine(System.Drawing.Pens.Black, LEFT_SIDE_OF_HORIZONTAL_LINES, TANK_BOTTOM, LEFT_SIDE_OF_HORIZONTAL_LINES, CInt(a_MinPosition))
-        a_graphics.DrawImageUnscaled(My.Resources.Arrow_Up, (LEFT_SIDE_OF_HORIZONTAL_LINES - (My.Resources.Arrow_Up.Width \ 2)), CInt(a_MinPosition))
+        Using l_Arrow As Image = My.Resources.Arrow_Up
+            a_graphics.DrawImageUnscaled(l_Arrow, (LEFT_SIDE_OF_HORIZONTAL_LINES - (l_Arrow.Width \ 2)), CInt(a_MinPosition))
+        End Using
 
     End Sub
 
@@ -248,18 +252,22 @@ Public Class CSimulationTankVisualization
         ' The usable tank height is 260 px, so one percent is 2.6 px.
         Dim l_TankHeightUnscaled As Integer = (350 - 74 - 16)
         Dim l_PercentageScaling As Double = (l_TankHeightUnscaled * 0.01)
+        Dim l_FluidWidth As Integer
+        Using l_Fluid As Image = My.Resources.Fluessigkeit
+            l_FluidWidth = l_Fluid.Width
+        End Using
 
         If ((m_DeviceType = 0) Or (m_DeviceType = 1) Or (m_DeviceType = 4) Or (m_DeviceType = 5)) Then
             ' The top is 146 + 2.6 × percent and the height is 272 - CInt(2.6 × percent), so the
             ' bottom always stays at 418. Example: distance 25 % gives a top of 211 and a height
             ' of 207.
-            a_graphics.FillRectangle(SolidBrushColorLiquidBlue, 74, CInt(146 + ((l_PercentageScaling * l_FillPercentage))), My.Resources.Fluessigkeit.Width, _
+            a_graphics.FillRectangle(SolidBrushColorLiquidBlue, 74, CInt(146 + ((l_PercentageScaling * l_FillPercentage))), l_FluidWidth, _
                                         (l_TankHeightUnscaled + 12) - CInt((l_PercentageScaling * l_FillPercentage)))
 
         End If
 
         If ((m_DeviceType = 2) Or (m_DeviceType = 3)) Then
-            a_graphics.FillRectangle(SolidBrushColorSolidGrey, 74, CInt(146 + ((l_PercentageScaling * l_FillPercentage))), My.Resources.Fluessigkeit.Width, _
+            a_graphics.FillRectangle(SolidBrushColorSolidGrey, 74, CInt(146 + ((l_PercentageScaling * l_FillPercentage))), l_FluidWidth, _
                                         (l_TankHeightUnscaled + 12) - CInt((l_PercentageScaling * l_FillPercentage)))
         End If
 
@@ -289,15 +297,19 @@ Public Class CSimulationTankVisualization
         Dim l_FillPercentage As Double = (100.0F - a_LevelInPercent)
         Dim l_TankHeightUnscaled As Integer = (350 - 74 - 16)
         Dim l_PercentageScaling As Double = (l_TankHeightUnscaled * 0.01)
+        Dim l_FluidWidth As Integer
+        Using l_Fluid As Image = My.Resources.Fluessigkeit
+            l_FluidWidth = l_Fluid.Width
+        End Using
 
         If ((m_DeviceType = 0) Or (m_DeviceType = 1) Or (m_DeviceType = 4) Or (m_DeviceType = 5)) Then
-            a_graphics.FillRectangle(SolidBrushColorLiquidBlue, 74, CInt(146 + ((l_PercentageScaling * l_FillPercentage))), My.Resources.Fluessigkeit.Width, _
+            a_graphics.FillRectangle(SolidBrushColorLiquidBlue, 74, CInt(146 + ((l_PercentageScaling * l_FillPercentage))), l_FluidWidth, _
                                         (l_TankHeightUnscaled + 12) - CInt((l_PercentageScaling * l_FillPercentage)))
 
         End If
 
         If ((m_DeviceType = 2) Or (m_DeviceType = 3)) Then
-            a_graphics.FillRectangle(SolidBrushColorSolidGrey, 74, CInt(146 + ((l_PercentageScaling * l_FillPercentage))), My.Resources.Fluessigkeit.Width, _
+            a_graphics.FillRectangle(SolidBrushColorSolidGrey, 74, CInt(146 + ((l_PercentageScaling * l_FillPercentage))), l_FluidWidth, _
                                         (l_TankHeightUnscaled + 12) - CInt((l_PercentageScaling * l_FillPercentage)))
         End If
 
@@ -317,8 +329,10 @@ Public Class CSimulationTankVisualization
         ' A double arrow at x = 225 from 22 to 146 shows the reference offset. The horizontal line
         ' at y = 146 marks where the distance measurement starts.
         a_g.DrawLine(Pens.Black, CInt(270 - 45), VIRTUAL_TOP, CInt(270 - 45), 146)
-        a_g.DrawImageUnscaled(My.Resources.Arrow_Up, (270 - 45) - (My.Resources.Arrow_Up.Width \ 2), 23)
-        a_g.DrawImageUnscaled(My.Resources.Arrow_Down, (270 - 45) - (My.Resources.Arrow_Down.Width \ 2), (146 - My.Resources.Arrow_Down.Height))
+        Using l_Up As Image = My.Resources.Arrow_Up, l_Down As Image = My.Resources.Arrow_Down
+            a_g.DrawImageUnscaled(l_Up, (270 - 45) - (l_Up.Width \ 2), 23)
+            a_g.DrawImageUnscaled(l_Down, (270 - 45) - (l_Down.Width \ 2), (146 - l_Down.Height))
+        End Using
         a_g.DrawLine(Pens.Black, REFERENCE_OFFSET, 146, RIGHT_SIDE_OF_HORIZONTAL_LINES, 146)
     End Sub
 #End Region
@@ -329,8 +343,10 @@ Public Class CSimulationTankVisualization
         ' A double arrow at x = 225 from the tank bottom (406) to 454 shows the tank bottom offset
         ' below the measured range.
         a_g.DrawLine(Pens.Black, CInt(270 - 45), CInt(406), CInt(270 - 45), VIRTUAL_BOTTOM)
-        a_g.DrawImageUnscaled(My.Resources.Arrow_Up, (270 - 45) - (My.Resources.Arrow_Up.Width \ 2), CInt(406))
-        a_g.DrawImageUnscaled(My.Resources.Arrow_Down, (270 - 45) - (My.Resources.Arrow_Down.Width \ 2), (VIRTUAL_BOTTOM - My.Resources.Arrow_Down.Height))
+        Using l_Up As Image = My.Resources.Arrow_Up, l_Down As Image = My.Resources.Arrow_Down
+            a_g.DrawImageUnscaled(l_Up, (270 - 45) - (l_Up.Width \ 2), CInt(406))
+            a_g.DrawImageUnscaled(l_Down, (270 - 45) - (l_Down.Width \ 2), (VIRTUAL_BOTTOM - l_Down.Height))
+        End Using
         a_g.DrawLine(Pens.Black, TANK_BOTTOM_OFFSET, CInt(406), RIGHT_SIDE_OF_HORIZONTAL_LINES, CInt(406))
     End Sub
 
@@ -342,25 +358,25 @@ Public Class CSimulationTankVisualization
 
         ' Each image is drawn over the previous ones: mask, then tank, then sensor, then the top
         ' and bottom Boden strips. Changing the order changes which parts stay visible.
-        Using l_Gr As Graphics = Graphics.FromImage(a_TankPicture)
-            l_Gr.DrawImageUnscaled(My.Resources.Tank_Maske, 63, 145 - 3)
+        Using l_Gr As Graphics = Graphics.FromImage(a_TankPicture), l_Image As Image = My.Resources.Tank_Maske
+            l_Gr.DrawImageUnscaled(l_Image, 63, 145 - 3)
         End Using
 
 
-        Using l_Gr As Graphics = Graphics.FromImage(a_TankPicture)
-            l_Gr.DrawImageUnscaled(My.Resources.Tank, 75, 142 + 3)
+        Using l_Gr As Graphics = Graphics.FromImage(a_TankPicture), l_Image As Image = My.Resources.Tank
+            l_Gr.DrawImageUnscaled(l_Image, 75, 142 + 3)
         End Using
 
-        Using l_Gr As Graphics = Graphics.FromImage(a_TankPicture)
-            l_Gr.DrawImageUnscaled(My.Resources.Sensor, 133 - 45, 79)
+        Using l_Gr As Graphics = Graphics.FromImage(a_TankPicture), l_Image As Image = My.Resources.Sensor
+            l_Gr.DrawImageUnscaled(l_Image, 133 - 45, 79)
         End Using
 
-        Using l_Gr As Graphics = Graphics.FromImage(a_TankPicture)
-            l_Gr.DrawImageUnscaled(My.Resources.Boden, 52 - 45, 46 - 45)
+        Using l_Gr As Graphics = Graphics.FromImage(a_TankPicture), l_Image As Image = My.Resources.Boden
+            l_Gr.DrawImageUnscaled(l_Image, 52 - 45, 46 - 45)
         End Using
 
-        Using l_Gr As Graphics = Graphics.FromImage(a_TankPicture)
-            l_Gr.DrawImageUnscaled(My.Resources.Boden, 52 - 45, 500 - 45)
+        Using l_Gr As Graphics = Graphics.FromImage(a_TankPicture), l_Image As Image = My.Resources.Boden
+            l_Gr.DrawImageUnscaled(l_Image, 52 - 45, 500 - 45)
         End Using
 
         Using l_Gr As Graphics = Graphics.FromImage(a_TankPicture)
