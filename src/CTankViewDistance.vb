@@ -178,21 +178,27 @@ Public Class CTankViewDistance
     ''' during the retry, and the handler re-enters itself on the UI thread through Invoke.
     ''' </summary>
     Private Sub m_CommErrorRetryTimer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles m_CommErrorRetryTimer.Elapsed
-        m_CommErrorRetryTimer.Stop()
+        Try
+            m_CommErrorRetryTimer.Stop()
 
-        If (InvokeRequired) Then
-            Invoke(New DelTimerElapsed(AddressOf m_CommErrorRetryTimer_Elapsed), New Object() {sender, e})
-        ElseIf Not ICommunication Is Nothing = True Then
-            If ComCreated = False Then
-                ICommunication.openConnection(TValidateType.validateExternal)
-                ComCreated = True
+            If (InvokeRequired) Then
+                Invoke(New DelTimerElapsed(AddressOf m_CommErrorRetryTimer_Elapsed), New Object() {sender, e})
+            ElseIf Not ICommunication Is Nothing = True Then
+                If ComCreated = False Then
+                    ICommunication.openConnection(TValidateType.validateExternal)
+                    ComCreated = True
+                End If
+                ' Without this state ReadValues would ignore the call after a communication error.
+                m_CurrentState = eState.ReadMeasurementValues
+                ReadValues()
+            Else
+                PerformTimer()
             End If
-            ' Without this state ReadValues would ignore the call after a communication error.
-            m_CurrentState = eState.ReadMeasurementValues
-            ReadValues()
-        Else
-            PerformTimer()
-        End If
+        Catch ex As Exception
+            If Not InvokeRequired AndAlso Not IsDisposed Then
+                PerformTimer()
+            End If
+        End Try
     End Sub
 
     Private Sub CMeasurementTankVisualization_Resize(ByVal sender As System.Object, _

@@ -205,6 +205,9 @@ Public Class CTankViewLevel
             End If
 
         Catch ex As Exception
+            If Not InvokeRequired AndAlso Not IsDisposed Then
+                PerformTimer()
+            End If
         End Try
     End Sub
 

@@ -254,29 +254,35 @@ Partial Public Class CTankViewSensorValue
   ''' <remarks></remarks>
   Private Sub m_CommErrorRetryTimer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles m_CommErrorRetryTimer.Elapsed
 
-    ' The timer is stopped first so that it fires once per start, even though AutoReset is left
-    ' at its default; PerformTimer starts it again when needed.
-    m_CommErrorRetryTimer.Stop()
+    Try
+      ' The timer is stopped first so that it fires once per start, even though AutoReset is left
+      ' at its default; PerformTimer starts it again when needed.
+      m_CommErrorRetryTimer.Stop()
 
-    ' System.Timers.Timer raises Elapsed on a thread-pool thread, so the handler re-invokes
-    ' itself on the UI thread before touching the control or the communication.
-    If Me.InvokeRequired Then
-      Me.Invoke(New DelTimerElapsed(AddressOf m_CommErrorRetryTimer_Elapsed), sender, e)
-    Else
-      If ICommunication IsNot Nothing Then
-        If ComCreated = False Then
-          ICommunication.openConnection(TValidateType.LIVE)
-          ComCreated = True
-        End If
-
-        ' ReadValues reads only in Initialize or ReadMeasurementValues, so the state must be set
-        ' before the call or the retry does nothing.
-        m_CurrentState = eState.ReadMeasurementValues
-        ReadValues()
+      ' System.Timers.Timer raises Elapsed on a thread-pool thread, so the handler re-invokes
+      ' itself on the UI thread before touching the control or the communication.
+      If Me.InvokeRequired Then
+        Me.Invoke(New DelTimerElapsed(AddressOf m_CommErrorRetryTimer_Elapsed), sender, e)
       Else
+        If ICommunication IsNot Nothing Then
+          If ComCreated = False Then
+            ICommunication.openConnection(TValidateType.LIVE)
+            ComCreated = True
+          End If
+
+          ' ReadValues reads only in Initialize or ReadMeasurementValues, so the state must be set
+          ' before the call or the retry does nothing.
+          m_CurrentState = eState.ReadMeasurementValues
+          ReadValues()
+        Else
+          PerformTimer()
+        End If
+      End If
+    Catch ex As Exception
+      If Not Me.InvokeRequired AndAlso Not Me.IsDisposed Then
         PerformTimer()
       End If
-    End If
+    End Try
 
   End Sub
 
