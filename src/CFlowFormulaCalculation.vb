@@ -465,7 +465,7 @@ Public Class CFlowFormulaCalculation
 
                 While countPointCalculation < a_maxTableSize
                     ' only if hUnscaled > 1 mm
-                    If hUnscaled > 0.001 Then
+                    If hUnscaled > 0.001 AndAlso hUnscaled > 0.003 * L_Uppercase Then
                         ' This is the same reduction factor as in the Venturi case, with the L
                         ' term scaled by deltah.
                         reductionCoefficient = (1 - 0.006 * deltah * L_Uppercase / b_LowerCase) * ((1 - 0.003 * L_Uppercase / hUnscaled) ^ (3 / 2))
@@ -589,7 +589,7 @@ Public Class CFlowFormulaCalculation
 
                 While countPointCalculation < a_maxTableSize
                     'only if hUnscaled > 1 mm
-                    If hUnscaled > 0.001 Then
+                    If hUnscaled > 0.001 AndAlso hUnscaled > 0.003 * L_Uppercase Then
                         reductionCoefficient = (1 - 0.006 * L_Uppercase / b_LowerCase) * ((1 - 0.003 * L_Uppercase / hUnscaled) ^ (3 / 2))
 
                         ' flow cross-section of the round channel
