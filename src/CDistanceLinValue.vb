@@ -125,6 +125,7 @@ Public Class CDistanceLinValue
             l_LatestUnitCode = CType(m_StorageManager.GetLatestData(), CTrendData).MeasurementValues.DistanceLinUnitCode
 
             Dim TrendData As CTrendData = CType(m_StorageManager.GetDataByIndex(index), CTrendData)
+            If TrendData Is Nothing Then Return
             m_TrendCtrl.AddValues(TrendData.TimeStamp, New Double() {UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(TrendData.MeasurementValues.DistanceLinUnitCode, l_LatestUnitCode, TrendData.MeasurementValues.DistanceLinValue)})
         End If
     End Sub

@@ -135,6 +135,7 @@ Public Class CMassValue
             Dim mLatestMassUnit As Integer = latestDataCasted.MeasurementValues.MassUnitCode
 
             Dim datatemp As CTrendData = CType(m_StorageManager.GetDataByIndex(index), CTrendData)
+            If datatemp Is Nothing Then Return
             ' Every record is converted to the unit of the latest record, so one call per
             ' index between UpdateAllDataBegin and UpdateAllDataEnd yields a single-unit
             ' series.

@@ -308,13 +308,14 @@ Partial Public Class CSensorTrend
 
         Dim LastUnitCode As Integer
 
-        ' Callers must only use this while storage holds data, because the latest sample and the
-        ' indexed sample are used without a Nothing check.
+        ' Callers must only use this while storage holds data, because the latest sample is used
+        ' without a Nothing check.
         Dim latestData As CTrendData = CType(m_StorageManager.GetLatestData, CTrendData)
         ' Every replayed sample is converted to the newest sample's unit. UpdateAllDataEnd labels
         ' the axis with that same unit.
         LastUnitCode = latestData.MeasurementValues.SensorValueUnitCode
         MyTrendDataType = CType(m_StorageManager.GetDataByIndex(index), CTrendData)
+        If MyTrendDataType Is Nothing Then Return
         ' set all data only if we expect the Storage Manager supplies new values
         m_TrendCtrl.AddValues(MyTrendDataType.TimeStamp, _
             UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(MyTrendDataType.MeasurementValues.SensorValueUnitCode, LastUnitCode, MyTrendDataType.MeasurementValues.SensorValue))

@@ -207,6 +207,7 @@ Public Class CUllageMassValue
             ' get the unit code of our mass value
             Dim unitcode As Integer = CType(m_StorageManager.GetLatestData, CTrendData).MeasurementValues.UllageMassUnitCode
 
+            If m_StorageManager.GetDataByIndex(index) Is Nothing Then Return
             'add values to trendcontrol.
             With CType(m_StorageManager.GetDataByIndex(index), CTrendData)
                 ' Each record is converted from its own unit code to the unit of the latest

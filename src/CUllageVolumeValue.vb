@@ -197,6 +197,7 @@ Public Class CUllageVolumeValue
             ' get the unit code of our volume value
             Dim unitcode As Integer = CType(m_StorageManager.GetLatestData, CTrendData).MeasurementValues.UllageVolumeUnitCode
 
+            If m_StorageManager.GetDataByIndex(index) Is Nothing Then Return
             'add values to trendcontrol.
             With CType(m_StorageManager.GetDataByIndex(index), CTrendData)
                 ' Each record is converted from its own unit code into the unit of the latest

@@ -136,6 +136,7 @@ Public Class CVolumeFlowValue
             Dim mLatestVolumeToolboxUnitCode As Integer = latestDataCasted.MeasurementValues.VolumeFlowUnit
 
             Dim datatemp As CTrendData = CType(m_StorageManager.GetDataByIndex(index), CTrendData)
+            If datatemp Is Nothing Then Return
             ' Every record is converted to the unit of the latest record, so one call per
             ' index between UpdateAllDataBegin and UpdateAllDataEnd yields a single-unit
             ' series.

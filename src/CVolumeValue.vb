@@ -198,6 +198,7 @@ Public Class CVolumeValue
             ' get the unit code of our volume value
             Dim unitcode As Integer = CType(m_StorageManager.GetLatestData, CTrendData).MeasurementValues.VolumeUnitCode
 
+            If m_StorageManager.GetDataByIndex(index) Is Nothing Then Return
             'add values to trendcontrol.
             With CType(m_StorageManager.GetDataByIndex(index), CTrendData)
                 ' Every record is converted from its own unit code into the latest record's unit,

@@ -122,6 +122,7 @@ Public Class CDistanceValue
 
         targetUnit = CType(m_StorageManager.GetLatestData, CTrendData).MeasurementValues.DistanceUnitCode
         trendData = CType(m_StorageManager.GetDataByIndex(index), CTrendData)
+        If trendData Is Nothing Then Return
 
         m_TrendCtrl.AddValues(trendData.TimeStamp, _
                               New Double() _
@@ -473,6 +474,7 @@ Public Class CLevelLinValue
 
             targetUnit = CType(m_StorageManager.GetLatestData, CTrendData).MeasurementValues.LevelLinUnitCode
             trendData = CType(m_StorageManager.GetDataByIndex(index), CTrendData)
+            If trendData Is Nothing Then Return
 
             Me.m_TrendCtrl.AddValues(trendData.TimeStamp, _
                                   New Double() _
@@ -782,10 +784,11 @@ Public Class CLevel
         Dim targetUnit As Integer
         Dim trendData As CTrendData
 
-        ' Converts every point to the latest record's unit. The latest record and the record
-        ' at index must both exist.
+        ' Converts every point to the latest record's unit. The latest record must exist; a
+        ' missing record at index is skipped.
         targetUnit = CType(m_StorageManager.GetLatestData, CTrendData).MeasurementValues.LevelUnitCode
         trendData = CType(m_StorageManager.GetDataByIndex(index), CTrendData)
+        If trendData Is Nothing Then Return
 
         Me.m_TrendCtrl.AddValues(trendData.TimeStamp, _
                               New Double() _
