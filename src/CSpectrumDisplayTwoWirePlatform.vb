@@ -604,6 +604,8 @@ Public Class CSpectrumDisplayTwoWirePlatform
             m_DrawSpectrumRunning = False
 
         Catch ex As Exception
+            m_DrawSpectrumRunning = False
+            System.Diagnostics.Trace.TraceError(ex.ToString())
         End Try
     End Sub
 
@@ -837,7 +839,7 @@ Public Class CSpectrumDisplayTwoWirePlatform
     ''' because points are added in index order.
     ''' </summary>
     Private Sub Chart1_ShowTooltip(ByVal sender As Object, ByVal e As C1.Win.C1Chart.ShowTooltipEventArgs) Handles Chart1.ShowTooltip
-        If sender Is m_SpectrumSeries Then
+        If sender Is m_SpectrumSeries AndAlso m_SpectrumData IsNot Nothing Then
             Dim PtIdx As Integer = e.PointIndex
             Dim Y As Double = 0.0
 
