@@ -118,10 +118,14 @@ Friend Class CDistanceSimulationCtrl
             tbx_LowerTransducerLimit.Text = m_Parent.LowerTransducerLimit.ToString(m_NumberFormat)
             tbx_UpperTransducerLimit.Text = m_Parent.UpperTransducerLimit.ToString(m_NumberFormat)
 
-            ' The value is recomputed from the slider position, so it snaps to 1% steps of the
-            ' span. For example, with limits 0..200, a typed 50.3 gives CInt(25.15) = 25, and the
-            ' value becomes 50.
-            m_SimulationValue = l_VisualizationValue
+            ' The value is recomputed from the slider position, and the text with it, unless it
+            ' lies on the slider's step. For example, with limits 0..200, a typed 50.3 gives
+            ' CInt(25.15) = 25, the step of 50, and stays.
+            If Math.Abs(m_SimulationValue - l_VisualizationValue) > (m_UpperTransducerLimit - m_LowerTransducerLimit) / 200 Then
+                m_SimulationValue = l_VisualizationValue
+                tbx_SimulationValue.Text = l_VisualizationValue.ToString(m_NumberFormat)
+                m_OldSimulationValueInTextBox = tbx_SimulationValue.Text
+            End If
 
             ' The tank is redrawn only when an environment is present and a unit code other than 0
             ' is set.

@@ -92,7 +92,12 @@ Friend Class CLevelSimulationCtrl
             ' The limit boxes show the parent's limits, not this control's own properties.
             tbx_LowerTransducerLimit.Text = m_Parent.LowerTransducerLimit.ToString(m_NumberFormat)
             tbx_UpperTransducerLimit.Text = m_Parent.UpperTransducerLimit.ToString(m_NumberFormat)
-            m_SimulationValue = l_InitialValue
+            ' A typed value on the bar's step stays; else the value and its text follow the bar.
+            If Math.Abs(m_SimulationValue - l_InitialValue) > (UpperTransducerLimit - LowerTransducerLimit) / 200 Then
+                m_SimulationValue = l_InitialValue
+                tbx_SimulationValue.Text = l_InitialValue.ToString(m_NumberFormat)
+                m_OldSimulationValueInTextBox = tbx_SimulationValue.Text
+            End If
 
             ' The tank graphic is redrawn only when an environment exists and a unit code has been
             ' set.
@@ -220,9 +225,17 @@ Friend Class CLevelSimulationCtrl
     End Sub
 
     Private Sub tbr_SimulationValue_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbr_SimulationValue.MouseUp
-        ' Only a mouse release on the bar notifies the parent. Keyboard or wheel moves update the
-        ' display but raise no event.
+        ' A mouse release on the bar notifies the parent; keyboard and wheel moves do so in Scroll.
         RaiseEvent NewSimulationValueAvailable(Me, New System.EventArgs)
+    End Sub
+
+    Private Sub tbr_SimulationValue_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbr_SimulationValue.Scroll
+        ' Keyboard and wheel moves are told here, a drag on release. Scroll comes before
+        ' ValueChanged, so the value is taken from the slider first.
+        If Control.MouseButtons = System.Windows.Forms.MouseButtons.None Then
+            tbr_SimulationValue_ValueChanged(sender, e)
+            RaiseEvent NewSimulationValueAvailable(Me, New System.EventArgs)
+        End If
     End Sub
 
     'The user changed the value of the actual trackbar.

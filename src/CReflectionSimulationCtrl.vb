@@ -105,9 +105,13 @@ Friend Class CReflectionSimulationCtrl
         tbx_LowerTransducerLimit.Text = m_Parent.LowerTransducerLimit.ToString(m_NumberFormat)
         tbx_UpperTransducerLimit.Text = m_Parent.UpperTransducerLimit.ToString(m_NumberFormat)
 
-        ' Recomputes the value from the trackbar position without raising
-        ' NewSimulationValueAvailable or changing the text box.
-        m_SimulationValue = temp
+        ' Recomputes the value, and the text box with it, from the trackbar position without
+        ' raising NewSimulationValueAvailable, unless the value lies on the trackbar's step.
+        If Math.Abs(m_SimulationValue - temp) > (Me.UpperTransducerLimit - Me.LowerTransducerLimit) / 200 Then
+            m_SimulationValue = temp
+            tbx_SimulationValue.Text = temp.ToString(m_NumberFormat)
+            m_OldSimulationValueInTextBox = tbx_SimulationValue.Text
+        End If
 
     End Sub
 
@@ -212,14 +216,23 @@ Friend Class CReflectionSimulationCtrl
     End Sub
 
     ''' <summary>
-    ''' Raised on every mouse release, even if the position did not change. Keyboard moves of the
-    ''' trackbar never notify the host.
+    ''' Raised on every mouse release, even if the position did not change. Keyboard and wheel
+    ''' moves of the trackbar notify the host in Scroll.
     ''' </summary>
     Private Sub tbr_SimulationValue_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbr_SimulationValue.MouseUp
 
         ' send the new selected value to the main content control
         RaiseEvent NewSimulationValueAvailable(Me, New System.EventArgs)
 
+    End Sub
+
+    Private Sub tbr_SimulationValue_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbr_SimulationValue.Scroll
+        ' Keyboard and wheel moves are told here, a drag on release. Scroll comes before
+        ' ValueChanged, so the value is taken from the slider first.
+        If Control.MouseButtons = System.Windows.Forms.MouseButtons.None Then
+            tbr_SimulationValue_ValueChanged(sender, e)
+            RaiseEvent NewSimulationValueAvailable(Me, New System.EventArgs)
+        End If
     End Sub
 
     ''' <summary>

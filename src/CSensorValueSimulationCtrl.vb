@@ -187,11 +187,20 @@ Partial Friend Class CSensorValueSimulationCtrl
 #End Region
 
     ''' <summary>
-    ''' Dragging is announced only on mouse release. Moving the slider with the keyboard updates the
-    ''' value but raises nothing.
+    ''' Dragging is announced only on mouse release. Keyboard and wheel moves are announced in
+    ''' Scroll.
     ''' </summary>
     Private Sub tbr_SimulationValue_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbr_SimulationValue.MouseUp
         RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
+    End Sub
+
+    Private Sub tbr_SimulationValue_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbr_SimulationValue.Scroll
+        ' Keyboard and wheel moves are told here, a drag on release. Scroll comes before
+        ' ValueChanged, so the value is taken from the slider first.
+        If Control.MouseButtons = System.Windows.Forms.MouseButtons.None Then
+            tbr_SimulationValue_ValueChanged(sender, e)
+            RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
+        End If
     End Sub
 
     Private Function GetInvertTrackBarValue() As Integer

@@ -187,12 +187,20 @@ Public Property DeviceType() As Int32
         CenterControl()
     End Sub
     ''' <summary>
-    ''' Only releasing the mouse, the Set button or Enter notifies the host. Dragging or keyboard
-    ''' moves on the slider raise nothing.
+    ''' Releasing the mouse, the Set button, Enter, and keyboard or wheel moves (in Scroll) notify the
+    ''' host. Dragging raises nothing until the release.
     ''' </summary>
     Private Sub tbr_SimulationValue_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbr_SimulationValue.MouseUp
         'Simulation value changed on the slider
         RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
+    End Sub
+    Private Sub tbr_SimulationValue_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbr_SimulationValue.Scroll
+        ' Keyboard and wheel moves are told here, a drag on release. Scroll comes before
+        ' ValueChanged, so the value is taken from the slider first.
+        If Control.MouseButtons = System.Windows.Forms.MouseButtons.None Then
+            tbr_SimulationValue_ValueChanged(sender, e)
+            RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
+        End If
     End Sub
     ''' <summary>
     ''' Returns a value that is inverted to the actual value of the trackbar

@@ -152,9 +152,13 @@ Friend Class CVolumeMassLengthSimulationCtrl
         tbx_LowerTransducerLimit.Text = m_Parent.LowerTransducerLimit.ToString(m_NumberFormat)
         tbx_UpperTransducerLimit.Text = m_Parent.UpperTransducerLimit.ToString(m_NumberFormat)
 
-        ' Only the stored value follows the new limits. The text box and the tank picture are not
-        ' redrawn here.
-        m_SimulationValue = simulationValueAsDouble
+        ' The stored value and the text box follow the new limits, unless the stored value lies on
+        ' the trackbar's step. The tank picture is not redrawn here.
+        If Math.Abs(m_SimulationValue - simulationValueAsDouble) > (UpperTransducerLimit - LowerTransducerLimit) / 200 Then
+            m_SimulationValue = simulationValueAsDouble
+            tbx_SimulationValue.Text = simulationValueAsDouble.ToString(m_NumberFormat)
+            m_OldSimulationValueInTextBox = tbx_SimulationValue.Text
+        End If
 
     End Sub
 
@@ -299,11 +303,20 @@ Friend Class CVolumeMassLengthSimulationCtrl
 
 
     ''' <summary>
-    ''' Only releasing the mouse reports a slider change. Keyboard moves of the trackbar update the
-    ''' value but raise no event until the next mouse-up or Set.
+    ''' Releasing the mouse reports a slider change; keyboard and wheel moves of the trackbar are
+    ''' reported in Scroll.
     ''' </summary>
     Private Sub tbr_SimulationValue_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbr_SimulationValue.MouseUp
         RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
+    End Sub
+
+    Private Sub tbr_SimulationValue_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbr_SimulationValue.Scroll
+        ' Keyboard and wheel moves are told here, a drag on release. Scroll comes before
+        ' ValueChanged, so the value is taken from the slider first.
+        If Control.MouseButtons = System.Windows.Forms.MouseButtons.None Then
+            tbr_SimulationValue_ValueChanged(sender, e)
+            RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
+        End If
     End Sub
 
     Private Sub tbr_SimulationValue_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbr_SimulationValue.ValueChanged
