@@ -338,6 +338,7 @@ Public Class CUnlockExtendedRange
     Private Sub CHARTCurrentOutputCalibration_UpdateDataToExternalControlFinished() Handles MyBase.UpdateDataToExternalControlFinished
         If AppEnvironment.Communication Is Nothing Then
             Me.Enabled = False
+            m_MyState = MyState.NotConnected
         Else
             Me.Enabled = True
             ' This performs the initial read the constructor skipped because no connection was

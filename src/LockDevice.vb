@@ -317,6 +317,7 @@ Public Class LockDevice
     Private Sub CHARTCurrentOutputCalibration_UpdateDataToExternalControlFinished() Handles Me.UpdateDataToExternalControlFinished
         If (AppEnvironment.Communication Is Nothing) Then
             Me.Enabled = False
+            m_MyState = MyState.NotConnected
             Return
         Else
             Me.Enabled = True

@@ -300,6 +300,7 @@ Public Class UserLevelChangePassword
     Private Sub CHARTCurrentOutputCalibration_UpdateDataToExternalControlFinished() Handles Me.UpdateDataToExternalControlFinished
         If (MyBase.AppEnvironment.Communication Is Nothing) Then
             Me.Enabled = False
+            Me.m_MyState = MyState.NotConnected
         Else
             Me.Enabled = True
             ' Only a page that started without a connection begins the initial read here, so a

@@ -424,6 +424,7 @@ Public Class UserLevelLoginFunction
 
         If AppEnvironment.Communication Is Nothing Then
             Me.Enabled = False
+            m_MyState = MyState.NotConnected
         Else
             Me.Enabled = True
 

@@ -295,6 +295,7 @@ Public Class UserLevelResetPassword : Inherits JALDETO.GUI.CJaldetoAuxPrivateGUI
     Private Sub CHARTCurrentOutputCalibration_UpdateDataToExternalControlFinished() Handles Me.UpdateDataToExternalControlFinished
         If Me.AppEnvironment.Communication Is Nothing Then
             Me.Enabled = False
+            m_MyState = MyState.NotConnected
         Else
             Me.Enabled = True
 
