@@ -233,11 +233,11 @@ Partial Public Class ResetDisplayNVRAM
         ' CommTransactionsFinished_S.
         Me.m_ArgData.functionCode.IntValue = Me.m_ArgData.functionCodeValue.IntValue
         Me.m_ArgData.functionStep.IntValue = 1
-        ' Only scope, channel, code and step are written. The state is switched after the write.
-        WriteToDevice(New IKS.DTM.PrivateFunctions.IFunctionArgument() {m_ArgData.functionScope, m_ArgData.functionChannel, m_ArgData.functionCode, m_ArgData.functionStep})
-
         'Sets current state
         Me.m_MyState = MyState.PerformingResetNVRAMFunction
+
+        ' Only scope, channel, code and step are written. The state is switched before the write.
+        WriteToDevice(New IKS.DTM.PrivateFunctions.IFunctionArgument() {m_ArgData.functionScope, m_ArgData.functionChannel, m_ArgData.functionCode, m_ArgData.functionStep})
     End Sub
 
     ''' <summary>
