@@ -567,7 +567,7 @@ Public Class TwoPointCalibrateCurrentOutForService
             args(0) = m_Arguments.functionScope
             args(1) = m_Arguments.functionChannel
             args(2) = m_Arguments.functionCode
-            args(3) = m_Arguments.functionTime
+            args(3) = m_Arguments.functionStep
             args(4) = m_Arguments.functionState
             args(5) = m_Arguments.functionTime
             m_MyState = MyStateMachine.AbortCommunication_WaitingForResetFunctionStep

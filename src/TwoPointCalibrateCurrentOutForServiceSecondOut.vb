@@ -365,6 +365,7 @@ Private Sub CreateCommunication_CheckIfFunctionRunning()
                 CreateCommunication_AbortRunningFunction()
             End If
             If (result = Windows.Forms.DialogResult.No) Then
+                Me.m_PreviousState = 0
                 ResetStateMashineWithError()
                 Exit Sub
             End If
@@ -605,7 +606,7 @@ Private Sub AbortCommunication_CheckFunctionResetState()
     args(0) = Me.m_Arguments.functionScope
     args(1) = Me.m_Arguments.functionChannel
     args(2) = Me.m_Arguments.functionCode
-    args(3) = Me.m_Arguments.functionTime
+    args(3) = Me.m_Arguments.functionStep
     args(4) = Me.m_Arguments.functionState
     args(5) = Me.m_Arguments.functionTime
     Me.m_MyState = MyStateMachine.AbortCommunication_WaitingForResetFunctionStep
