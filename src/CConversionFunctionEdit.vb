@@ -678,7 +678,7 @@ Partial Public Class CConversionFunctionEdit
             FileExportStream.Close()
 
         Catch ex As Exception
-
+            AppEnvironment.ShowMessage(ex.Message, "Conversion Table", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
         End Try
 
     End Sub
