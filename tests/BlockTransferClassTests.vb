@@ -67,4 +67,36 @@ Public Class BlockTransferClassTests
         Assert.Equal("BT_ErrorReadingBlockData", l_Error)
     End Sub
 
+    <Fact>
+    Public Sub ReadSequence_CancelledDuringTheRetryWait_OpensNoMore()
+        Dim l_Host As Host = NewOnlineHost()
+        Behaviour(l_Host).AccessRestricted = True
+        Dim l_Transfer As New CBlockTransfer(l_Host.Device)
+        ' The cancel comes while the transfer waits 2 s to open again after "access restricted".
+        Dim l_Timer As New System.Windows.Forms.Timer With {.Interval = 300}
+        AddHandler l_Timer.Tick, Sub()
+                                     l_Timer.Stop()
+                                     Behaviour(l_Host).AccessRestricted = False
+                                     l_Transfer.CancelCommunication(True)
+                                 End Sub
+        l_Timer.Start()
+        Assert.True(l_Transfer.ReadSequence(127, Globals.ALL_POSSIBLE_PORTS))
+        Dim l_Opens As Func(Of Integer) = Function() l_Host.Device.WriteLog.Where(Function(a_Line) a_Line = "BT_CMD111_FunctionCodeReq=1").Count()
+        Assert.False(WaitFor(Function() l_Opens() > 1, 3500))
+        Assert.True(l_Transfer.ReadSequence(127, Globals.ALL_POSSIBLE_PORTS))
+        l_Transfer.CancelCommunication(True)
+    End Sub
+
+    <Fact>
+    Public Sub WriteSequence_PortClosedMidway_RaisesTheBlockError()
+        Dim l_Host As Host = NewOnlineHost()
+        Dim l_Transfer As New CBlockTransferWrite(l_Host.Device)
+        Dim l_Error As String = Nothing
+        AddHandler l_Transfer.CommErrorOccured, Sub(a_Key) l_Error = a_Key
+        AddHandler l_Transfer.TransmissionStep, Sub(a_Step) Behaviour(l_Host).CloseAllPorts()
+        Assert.True(l_Transfer.WriteSequence(134, New Byte(99) {}, Globals.ALL_POSSIBLE_PORTS))
+        Assert.True(WaitFor(Function() l_Error IsNot Nothing, 10000))
+        Assert.Equal("BT_ErrorReadingBlockData", l_Error)
+    End Sub
+
 End Class

@@ -101,6 +101,16 @@ Public Class BooleanJobsTests
     End Sub
 
     <Fact>
+    Public Sub CheckDeviceTypeID_WithTwoAcceptedTypesStillRefusesAnother()
+        Dim l_Host As Host = NewHost()
+        l_Host.Data.Jobs("CheckDeviceTypeID").Add("231")
+        l_Host.Parameter("1034").IntValue = 231
+        Assert.Equal(True, l_Host.Start("CheckDeviceTypeID"))
+        l_Host.Parameter("1034").IntValue = 9
+        Assert.Equal(False, l_Host.Start("CheckDeviceTypeID"))
+    End Sub
+
+    <Fact>
     Public Sub CheckSILProtection_RefusesSILOnOnlyOffline()
         Dim l_Host As Host = NewHost()
         l_Host.Parameter("1040").IntValue = 1

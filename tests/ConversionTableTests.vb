@@ -352,6 +352,25 @@ Public Class ConversionTableTests
         Assert.Equal(242.452, l_Table(2).Conversion, 2)
     End Sub
 
+    ''' <summary>
+    ''' A Venturi flume with a 1 m throat and a fine table (head 0 to 5 cm in 2 mm steps): a head of
+    ''' at most 0.003 * L (3 mm) gives no flow, every row is a number and the flow rises from there.
+    ''' </summary>
+    <Fact>
+    Public Sub CalculateFlowConversionTable_VenturiFlumeGivesNoFlowUpTo0003TimesTheThroatLength()
+        Dim l_Host As Host = NewHost()
+        Dim l_Job As List(Of String) = l_Host.Data.Jobs("CFlowFormulaCalculation.CalculateFlowConversionTable")
+        l_Job.Clear()
+        l_Job.AddRange({"26", "3", "LengthUnits", "FlowUnits", "45", "28", "0.05", "0.3", "0", "0.1", "0.5", "1", "0", "0", "0.05"})
+        Dim l_Table As CConversionParameter() = CType(l_Host.Start("CFlowFormulaCalculation.CalculateFlowConversionTable"), CConversionParameter())
+        Assert.Equal(26, l_Table.Length)
+        Assert.Equal(0.002, l_Table(1).Length, 9)
+        Assert.Equal(0.0, l_Table(1).Conversion)
+        For i As Integer = 2 To l_Table.Length - 1
+            Assert.True(l_Table(i).Conversion > l_Table(i - 1).Conversion, "row " & i & ": " & l_Table(i).Conversion)
+        Next
+    End Sub
+
 #End Region
 
 End Class

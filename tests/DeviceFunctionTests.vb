@@ -315,6 +315,24 @@ Public Class DeviceFunctionTests
     End Sub
 
     <Fact>
+    Public Sub TwoPointCalibration_NoToTheAbortQuestionLeavesTheRunningFunctionAlone()
+        Dim l_Host As Host = NewHost()
+        Functions(l_Host).BusyTime = 100
+        l_Host.Device.Write({DeviceFunctions.ITEM_SCOPE, DeviceFunctions.ITEM_CHANNEL, DeviceFunctions.ITEM_CODE, DeviceFunctions.ITEM_STEP}, {"3", "0", "31", "1"})
+        Dim l_Form As Form = Show(l_Host, "TwoPointCalibrateCurrentOutForService")
+        Dim l_Page As CWizardCtrl = CType(Page(l_Form), CWizardCtrl)
+        Dim l_Next As Button = Member(Of Button)(l_Page.ProgressBar, "m_ButtonNext")
+        l_Host.Environment.Answers.Enqueue(DialogResult.No)
+        l_Next.PerformClick()
+        l_Next.PerformClick()
+        Assert.True(WaitFor(Function() l_Host.Environment.Messages.Count = 1))
+        WaitFor(Function() False, 1000)
+        Assert.Equal(1, l_Page.CurrentStep)
+        Assert.Equal({"3/0/31/1"}, Functions(l_Host).History)
+        CloseForm(l_Form)
+    End Sub
+
+    <Fact>
     Public Sub TwoPointCalibration_ClosingWhileTheFunctionRunsAsksFirst()
         Dim l_Host As Host = NewHost()
         Dim l_Form As Form = Show(l_Host, "TwoPointCalibrateCurrentOutForService")

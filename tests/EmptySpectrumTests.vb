@@ -122,6 +122,32 @@ Public Class EmptySpectrumTests
         Return l_Screen
     End Function
 
+    ''' <summary>Without private dialogs the recording is accepted without asking, the function ends and the interlock is free.</summary>
+    <Theory>
+    <InlineData("RecordEmptySpectrum")>
+    <InlineData("RecordEmptySpectrumV2")>
+    Public Sub WithoutPrivateDialogs_TheRecordingIsAcceptedAndEnds(ByVal a_Job As String)
+        Dim h As Host = NewRecordingHost()
+        h.Environment.DialogsEnabled = False
+        Dim f As Form = Nothing
+        Dim l_Screen As Control
+        If a_Job = "RecordEmptySpectrumV2" Then
+            l_Screen = ShowV2(h, f)
+        Else
+            l_Screen = CType(h.Start(a_Job), Control)
+            f = h.CreateForm(CType(l_Screen, DTMLib.Interfaces.IExternGUIControl), a_Job)
+            f.Show()
+        End If
+        Using f
+            Field(Of Button)(l_Screen, "Button_StartRecording").PerformClick()
+            Assert.True(WaitFor(Function() Field(Of Label)(l_Screen, "LabelComDone").Visible, 10000), String.Join(" | ", h.Device.WriteLog))
+            Assert.Equal({"7/1", "7/2", "7/3", "251/251"}, FunctionSteps(h.Device))
+            Assert.Equal("1", h.Device.Item("ESR_EmptySpectrumEnabled"))
+            Assert.Equal("0", h.Parameter(ID_INTERLOCK).Value)
+            f.Close()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub RecordEmptySpectrumV2_Type2_PreviewsOnPort132AndRejects()
         Dim h As Host = NewRecordingHost(DialogResult.Yes, DialogResult.No)

@@ -291,6 +291,31 @@ Public Class ImportExportTests
     End Sub
 
     <Fact>
+    Public Sub RecordingFile_AnAnalysisBlockWithoutSpectrumLines_ComesBackWithItsTimeSignal()
+        ' The echo lies beyond the last line, so no line is above the noise: the device sends only
+        ' the 128-byte header of its analysis data.
+        Dim l_Host As Host = NewHost(True)
+        l_Host.Device.Item("Distance") = "100"
+        Dim l_Device As Byte() = Behaviour(l_Host).PortData(&H87)
+        Assert.Equal(128, l_Device.Length)
+        Dim l_Signal As UShort() = Enumerable.Range(0, 2048).Select(Function(i) CUShort(i)).ToArray()
+        Dim l_Folder As String = NewTempFolder()
+        Try
+            Dim l_Path As String = Path.Combine(l_Folder, "a.dat")
+            Dim l_Written As New COW7400RecordingFileTrend()
+            l_Written.HeaderBlock.Identification = "RAD 80G DAT2.00"
+            l_Written.AddAnalysisBlock(New CRecordingFileAnalysisData(l_Device, 1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12, 13, 14, New Byte(5) {}, l_Signal, New Integer(31) {}))
+            l_Written.Save(l_Path)
+            Dim l_Read As CRecordingFileAnalysisData = New COW7400RecordingFileTrend(l_Path).AnalysisDataBlocks(0)
+            Assert.Equal(2.0F, l_Read.DeviceLevel)
+            Assert.Equal(l_Signal, l_Read.TimeSignal)
+            Assert.Equal(l_Device, l_Read.GetByteArrayToWriteToDevice())
+        Finally
+            Directory.Delete(l_Folder, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ImportOfADatFile_FollowsItsLinksInsideItsFolderOnce_AndMergesTheBlocksByDate()
         Dim l_Root As String = NewTempFolder()
         Try

@@ -201,6 +201,33 @@ Public Class SimulationTests
         End Using
     End Sub
 
+    ''' <summary>The host's language change while idle leaves Stop usable.</summary>
+    <Fact>
+    Public Sub SimulationOverview_LanguageChangeLeavesStopUsable()
+        Using l_Screen As New Screen("SimulationOverview", Sub(h) h.Device.Item("SimVariableStatus_0") = "128")
+            Dim l_Stop As Button = l_Screen.Find(Of Button)("ButtonStop")
+            Assert.True(WaitFor(Function() l_Stop.Enabled))
+            CType(l_Screen.Control, DTMLib.Interfaces.IExternGUIControl).SetLanguage(l_Screen.Host.Environment.Language)
+            l_Stop.PerformClick()
+            Assert.True(WaitFor(Function() Not IsSimulated(l_Screen.Host, 0)))
+        End Using
+    End Sub
+
+    ''' <summary>A value that Set rejects leaves the slider working: its next move shows its value.</summary>
+    <Fact>
+    Public Sub RejectedValueLeavesTheSliderWorking()
+        For Each l_Job As String In {"ReflectionSimulation", "VolumeFlowSimulation", "DistanceSimulation", "LevelSimulation", "SensorValueSimulation", "VolumeMassLengthSimulation", "UllageVolumeMassLengthSimulation"}
+            Using l_Screen As New Screen(l_Job)
+                l_Screen.WaitReady()
+                Dim l_Before As String = l_Screen.ValueText
+                l_Screen.SetValue("x")
+                Assert.Equal(l_Before, l_Screen.ValueText)
+                l_Screen.Find(Of TrackBar)("tbr_SimulationValue").Value = 50
+                Assert.NotEqual(l_Before, l_Screen.ValueText)
+            End Using
+        Next
+    End Sub
+
     ''' <summary>Distance and Level add the virtual offset to both limits; a value outside reverts.</summary>
     <Fact>
     Public Sub SimulatedValueLimits_DistanceAndLevelAddTheVirtualOffset()

@@ -177,6 +177,53 @@ Public Class TrendTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Job "trend of a process value" while browsing: after a record of another length unit was
+    ''' selected, the curve stays in one unit when recording goes on in that unit.
+    ''' </summary>
+    <Fact>
+    Public Sub SensorTrends_SelectingARecordOfAnotherLengthUnit_KeepsTheCurveInOneUnit()
+        Using l_Trend As TrendHost = NewTrend(Sub(h) SetTable(h, 4, 45))
+            Record(l_Trend, 2)
+            l_Trend.Host.Device.Item("LengthUnitCode") = "17712"
+            Record(l_Trend, Sets(l_Trend).Length + 1)
+            l_Trend.MoveTo(0)
+            l_Trend.Host.Device.Item("LengthUnitCode") = "17709"
+            Record(l_Trend, Sets(l_Trend).Length + 1)
+            Dim l_Values As CMeasurementData() = Sets(l_Trend).Select(Function(s) s.MeasurementValues).ToArray()
+            Dim l_InM = Function(v As CMeasurementData, a_Value As Double) UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(v.DistanceUnitCode, 17709, a_Value)
+            AssertClose(l_Values.Select(Function(v) l_InM(v, v.SensorValue)), Trend(l_Trend, "CSensorTrend"), "sensor value")
+            AssertClose(l_Values.Select(Function(v) l_InM(v, v.DistanceValue)), Trend(l_Trend, "CDistanceValue"), "distance")
+            AssertClose(l_Values.Select(Function(v) l_InM(v, v.LevelValue)), Trend(l_Trend, "CLevel"), "level")
+            AssertClose(l_Values.Select(Function(v) l_InM(v, v.LevelLinValue)), Trend(l_Trend, "CLevelLinValue"), "linearized level")
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Job "trend of a process value" and "save and load a recording": recording goes on after a
+    ''' recording in another mass unit (t) was loaded; every point is then shown in the newest unit (kg).
+    ''' </summary>
+    <Fact>
+    Public Sub UllageMassTrend_RecordingAfterLoadingARecordingInAnotherUnit_ShowsEveryPointInTheNewestUnit()
+        Dim l_File As String = Path.Combine(Path.GetTempPath(), "TrendTests_" & Guid.NewGuid().ToString("N") & ".dat")
+        Try
+            Using l_Trend As TrendHost = NewTrend(Sub(h) SetTable(h, 6, 62))
+                Record(l_Trend, 2)
+                l_Trend.Save(l_File)
+                SetTable(l_Trend.Host, 6, 61)
+                Record(l_Trend, 4)
+                l_Trend.Load(l_File)
+                Record(l_Trend, 3)
+                Dim l_Values As CMeasurementData() = Sets(l_Trend).Select(Function(s) s.MeasurementValues).ToArray()
+                Dim l_Kg As Integer = l_Values(2).UllageMassUnitCode
+                Assert.NotEqual(l_Values(0).UllageMassUnitCode, l_Kg)
+                AssertClose(l_Values.Select(Function(v) UnitConversionForTrendControls.ConvertMassUnitToTargetUnit(v.UllageMassUnitCode, l_Kg, v.UllageMassValue)), Trend(l_Trend, "CUllageMassValue"), "ullage mass")
+            End Using
+        Finally
+            File.Delete(l_File)
+        End Try
+    End Sub
+
     ''' <summary>Job "loop current, peak amplitude and temperature trends".</summary>
     <Fact>
     Public Sub LoopCurrentPeakAmplitudeTemperature_ShowTheCurrentTheEchoAmplitudeAndBothTemperatures()
@@ -237,6 +284,23 @@ Public Class TrendTests
         End Using
     End Sub
 
+    ''' <summary>Job "error tracking": a data set missing in the recorder's storage adds no point, and a later jump adds none twice.</summary>
+    <Fact>
+    Public Sub ErrorTracking_AMissingDataSetAddsNoPoint_AndAJumpAddsNoneTwice()
+        Using l_Trend As TrendHost = NewTrend()
+            Record(l_Trend, 2)
+            l_Trend.DataSets.Insert(1, Nothing)
+            Dim l_Control As ProcessValueContainer.Interfaces.ITrendControl = l_Trend.TrendControls("ErrorTracking")
+            l_Control.UpdateAllDataBegin()
+            For i As Integer = 0 To l_Trend.DataSets.Count - 1
+                l_Control.UpdateAllData(i)
+            Next
+            l_Control.UpdateAllDataEnd()
+            l_Control.UpdateToSpecialData()
+            Assert.Equal(l_Trend.DataSets.Count - 1, CType(Member(Member(l_Control, "m_TrendControl"), "m_Flags"), List(Of Boolean())).Count)
+        End Using
+    End Sub
+
     ''' <summary>Job "spectrum displays": the measured, the empty and the corrected spectrum, each with its echo.</summary>
     <Fact>
     Public Sub SpectrumDisplays_DrawTheMeasuredTheEmptyAndTheCorrectedSpectrum()
@@ -257,6 +321,20 @@ Public Class TrendTests
             Assert.Equal(250, Array.IndexOf(l_Corrected, l_Corrected.Max()))
             ' Empty spectrum correction on: the empty tank's echo is taken out.
             Assert.True(l_Corrected(550) < l_Corrected(250) / 100, "corrected at the empty echo: " & l_Corrected(550))
+        End Using
+    End Sub
+
+    ''' <summary>Before any data set, the mouse over a spectrum display's empty chart raises no exception.</summary>
+    <Fact>
+    Public Sub SpectrumDisplays_MouseOverTheEmptyChartBeforeAnyData()
+        Using l_Trend As TrendHost = NewTrend()
+            For Each l_Class As String In {"CSpectrumDisplay", "CEmptySpectrumDisplay", "CCorrectedSpectrumDisplay"}
+                l_Trend.ShowControl(l_Class)
+                Dim l_Chart As C1.Win.C1Chart.C1Chart = CType(Member(l_Trend.TrendControls(l_Class), "Chart1"), C1.Win.C1Chart.C1Chart)
+                Dim l_Plot As Rectangle = CType(l_Chart.GetType().GetMethod("PlotRectangle", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(l_Chart, Nothing), Rectangle)
+                ' On a placeholder point of the spectrum series (value 0, at the bottom of the plot).
+                GetType(Control).GetMethod("OnMouseMove", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(l_Chart, {New MouseEventArgs(MouseButtons.None, 0, l_Plot.Left + l_Plot.Width \ 2, l_Plot.Bottom - 2, 0)})
+            Next
         End Using
     End Sub
 
