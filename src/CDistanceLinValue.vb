@@ -125,6 +125,7 @@ Public Class CDistanceLinValue
             l_LatestUnitCode = CType(m_StorageManager.GetLatestData(), CTrendData).MeasurementValues.DistanceLinUnitCode
 
             Dim TrendData As CTrendData = CType(m_StorageManager.GetDataByIndex(index), CTrendData)
+            If TrendData Is Nothing Then Return
             m_TrendCtrl.AddValues(TrendData.TimeStamp, New Double() {UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(TrendData.MeasurementValues.DistanceLinUnitCode, l_LatestUnitCode, TrendData.MeasurementValues.DistanceLinValue)})
         End If
     End Sub
@@ -151,6 +152,7 @@ Public Class CDistanceLinValue
             m_TrendCtrl.AutoScale()
             m_TrendCtrl.UnitText = GetUnitText(l_LatestUnitCode)
             m_TrendCtrl.YAxisText = "[UNIT]"
+            m_LastLengthUnit = l_LatestUnitCode
         End If
     End Sub
 
@@ -213,10 +215,14 @@ Public Class CDistanceLinValue
                 ' In history mode the target unit is that of the selected record, not of the
                 ' latest one.
                 LatestUnitCode = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex()), CTrendData).MeasurementValues.DistanceLinUnitCode
+                If m_LastLengthUnit <> LatestUnitCode Then
+                    m_TrendCtrl.Clear()
+                End If
                 If m_StorageManager.GetLatestDataIndex() + 1 > m_TrendCtrl.Count Then ' Protection for framework lag
-                    ' Appends only the records beyond those already plotted. With Count 5 and a
-                    ' latest index of 8, indexes 5 to 8 are added.
-                    For i As Integer = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex()
+                    ' Adds all records again from index 0, so a missing record is not followed
+                    ' by records plotted twice.
+                    m_TrendCtrl.Clear()
+                    For i As Integer = 0 To m_StorageManager.GetLatestDataIndex()
                         If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                             Dim LatestData As CTrendData
                             LatestData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
@@ -224,7 +230,9 @@ Public Class CDistanceLinValue
                                 m_TrendCtrl.AddValues(LatestData.TimeStamp, New Double() {UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(LatestData.MeasurementValues.DistanceLinUnitCode, LatestUnitCode, LatestData.MeasurementValues.DistanceLinValue)})
                                 ' Lets queued UI messages run between records during a long
                                 ' catch-up.
+                                Dim plottedCount As Integer = m_TrendCtrl.Count
                                 Application.DoEvents()
+                                If m_TrendCtrl.Count <> plottedCount Then Exit Sub
                             End If
                         End If
                     Next

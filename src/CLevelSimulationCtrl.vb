@@ -92,7 +92,12 @@ Friend Class CLevelSimulationCtrl
             ' The limit boxes show the parent's limits, not this control's own properties.
             tbx_LowerTransducerLimit.Text = m_Parent.LowerTransducerLimit.ToString(m_NumberFormat)
             tbx_UpperTransducerLimit.Text = m_Parent.UpperTransducerLimit.ToString(m_NumberFormat)
-            m_SimulationValue = l_InitialValue
+            ' A typed value on the bar's step stays; else the value and its text follow the bar.
+            If Math.Abs(m_SimulationValue - l_InitialValue) > (UpperTransducerLimit - LowerTransducerLimit) / 200 Then
+                m_SimulationValue = l_InitialValue
+                tbx_SimulationValue.Text = l_InitialValue.ToString(m_NumberFormat)
+                m_OldSimulationValueInTextBox = tbx_SimulationValue.Text
+            End If
 
             ' The tank graphic is redrawn only when an environment exists and a unit code has been
             ' set.
@@ -220,9 +225,17 @@ Friend Class CLevelSimulationCtrl
     End Sub
 
     Private Sub tbr_SimulationValue_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbr_SimulationValue.MouseUp
-        ' Only a mouse release on the bar notifies the parent. Keyboard or wheel moves update the
-        ' display but raise no event.
+        ' A mouse release on the bar notifies the parent; keyboard and wheel moves do so in Scroll.
         RaiseEvent NewSimulationValueAvailable(Me, New System.EventArgs)
+    End Sub
+
+    Private Sub tbr_SimulationValue_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbr_SimulationValue.Scroll
+        ' Keyboard and wheel moves are told here, a drag on release. Scroll comes before
+        ' ValueChanged, so the value is taken from the slider first.
+        If Control.MouseButtons = System.Windows.Forms.MouseButtons.None Then
+            tbr_SimulationValue_ValueChanged(sender, e)
+            RaiseEvent NewSimulationValueAvailable(Me, New System.EventArgs)
+        End If
     End Sub
 
     'The user changed the value of the actual trackbar.
@@ -263,9 +276,6 @@ Friend Class CLevelSimulationCtrl
         Dim l_Result As Boolean
         Dim l_ValueInPercent As Double
 
-        'Set flag to prevent restoring the old value in tbr_SimulationValue_ValueChanged
-        m_TextChanged = True
-
         'Try to parse the number
         l_Result = Double.TryParse(PrepareStringForParsing(tbx_SimulationValue.Text), l_EnteredValue)
 
@@ -285,7 +295,10 @@ Friend Class CLevelSimulationCtrl
                     ' an entry of 101, the percentage is 50.5 and the bar moves to 50. Setting the
                     ' bar raises ValueChanged, and m_TextChanged makes that handler keep the typed
                     ' value rather than recompute it from the rounded position.
+                    'Set flag to prevent restoring the old value in tbr_SimulationValue_ValueChanged
+                    m_TextChanged = True
                     tbr_SimulationValue.Value = l_ValueInPercent
+                    m_TextChanged = False
                     If Not m_env Is Nothing And m_UnitCode <> 0 Then
                         m_TankVisualization.UpdateTankGraphicLevelOrDistance(tbr_SimulationValue.Value, m_SimulationValue - VirtualOffset, VirtualOffset, DALNOTEC.HART.DTMFunctions.HART7.CSimulationUnits.GetUnitText(m_UnitClass, m_UnitCode, m_env), "%1.3lf")
                     End If
@@ -331,9 +344,10 @@ Friend Class CLevelSimulationCtrl
         ' untouched.
         m_SupressUpdateControlForXTimes = 6 '(2. cycle)
 
-        ' With both flags set, the first ValueChanged from this call clears only the suppression
-        ' flag. m_TextChanged stays set and swallows the next ValueChanged as well.
+        ' With both flags set, the ValueChanged from this call clears only the suppression flag;
+        ' it is cleared below also when the bar did not move.
         UpdateSimulationValue()
+        m_SupressSimulationValueChanged = False
 
     End Sub
 

@@ -351,11 +351,12 @@ Public Class CLoopCurrent
             m_TrendCtrl.Clear()
             Return
         End If
-        ' The chart's point count is used as the next storage index to load. With 5 points and
-        ' latest index 7, indices 5 to 7 are appended.
+        ' All records are loaded again from index 0, so a missing record is not followed by
+        ' records plotted twice.
         If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
             Dim TD As CTrendData
-            For i = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+            m_TrendCtrl.Clear()
+            For i = 0 To m_StorageManager.GetLatestDataIndex
                 If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                     TD = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
                     If Not TD Is Nothing Then
@@ -363,7 +364,9 @@ Public Class CLoopCurrent
                                               New Double() {TD.MeasurementValues.Current})
                         ' Lets the window repaint during a long catch-up. Events handled here can
                         ' run while the loop is still appending.
+                        Dim plottedCount As Integer = m_TrendCtrl.Count
                         Application.DoEvents()
+                        If m_TrendCtrl.Count <> plottedCount Then Exit Sub
                     End If
                 End If
             Next
@@ -442,8 +445,10 @@ End Class
             Dim TD As CTrendData = CType(m_StorageManager.GetDataByIndex(index), CTrendData)
             ' Plotted value is the square root of the raw amplitude times the record's scaling
             ' factor. A raw 400 with factor 2.5 gives 20 × 2.5 = 50 %.
-            m_TrendCtrl.AddValues(TD.TimeStamp, _
-                                  New Double() {System.Math.Sqrt(TD.AnalysisData.MaximumPeakAmplitude) * TD.FullConfiguration.AmplitudeScalingFactor})
+            If Not TD Is Nothing Then
+                m_TrendCtrl.AddValues(TD.TimeStamp, _
+                                      New Double() {System.Math.Sqrt(TD.AnalysisData.MaximumPeakAmplitude) * TD.FullConfiguration.AmplitudeScalingFactor})
+            End If
         End Sub
 
         Public Overrides Sub UpdateAllDataBegin()
@@ -478,13 +483,16 @@ End Class
             End If
             If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
                 Dim TD As CTrendData
-                For i = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+                m_TrendCtrl.Clear()
+                For i = 0 To m_StorageManager.GetLatestDataIndex
                     If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                         TD = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
                         If Not TD Is Nothing Then
                             m_TrendCtrl.AddValues(TD.TimeStamp, _
                                                   New Double() {System.Math.Sqrt(TD.AnalysisData.MaximumPeakAmplitude) * TD.FullConfiguration.AmplitudeScalingFactor})
+                            Dim plottedCount As Integer = m_TrendCtrl.Count
                             Application.DoEvents()
+                            If m_TrendCtrl.Count <> plottedCount Then Exit Sub
                         End If
                     End If
                 Next
@@ -523,6 +531,7 @@ End Class
         Inherits CLoopCurrent
 
         Private Const LOOP_CURRENT As String = "Trend.Temperature"
+        Private Const NAME_GROUP As String = "Trend.GroupNameTrendGraphs"
         Private Const CONVERTER_TEMPERATURE As String = "Trends.ConverterTemperature"
         Private Const SENSOR_TEMPERATURE As String = "Trends.SensorTemperature"
 
@@ -585,8 +594,9 @@ End Class
         End Property
 
         Public Overrides Sub SetLanguage(ByVal a_Translator As JALDETO.GUI.CJaldetoPrivateGUITranslator)
-            ' Does not call the base, so the group name, configuration name and panel language are
-            ' not set here.
+            ' Does not call the base, so the configuration name and panel language are not set
+            ' here.
+            m_GroupName = a_Translator.GetEntry(NAME_GROUP)
             m_ControlName = a_Translator.GetEntry(LOOP_CURRENT)
             m_ConverterTemperature = a_Translator.GetEntry(CONVERTER_TEMPERATURE)
             m_SensorTemperature = a_Translator.GetEntry(SENSOR_TEMPERATURE)
@@ -599,9 +609,11 @@ End Class
             ' own recorded unit into it, so a unit change in the history still plots on one scale.
             Dim currunit As String = UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(CType(m_StorageManager.GetLatestData, CTrendData).FullConfiguration.LengthUnitCodeAndClass)
             Dim TD As CTrendData = CType(m_StorageManager.GetDataByIndex(index), CTrendData)
-            m_TrendCtrl.AddValues(TD.TimeStamp, _
-                                  New Double() {UnitConversionForTrendControls.ConvertTemperatureUnitDerrivedFromImperialAndMetricLength(UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(TD.FullConfiguration.LengthUnitCodeAndClass), currunit, TD.MeasurementValues.ConverterTemperature),
-                                   UnitConversionForTrendControls.ConvertTemperatureUnitDerrivedFromImperialAndMetricLength(UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(TD.FullConfiguration.LengthUnitCodeAndClass), currunit, TD.MeasurementValues.SensorTemperature)})
+            If Not TD Is Nothing Then
+                m_TrendCtrl.AddValues(TD.TimeStamp, _
+                                      New Double() {UnitConversionForTrendControls.ConvertTemperatureUnitDerrivedFromImperialAndMetricLength(UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(TD.FullConfiguration.LengthUnitCodeAndClass), currunit, TD.MeasurementValues.ConverterTemperature),
+                                       UnitConversionForTrendControls.ConvertTemperatureUnitDerrivedFromImperialAndMetricLength(UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(TD.FullConfiguration.LengthUnitCodeAndClass), currunit, TD.MeasurementValues.SensorTemperature)})
+            End If
         End Sub
 
         Public Overrides Sub UpdateAllDataBegin()
@@ -615,6 +627,7 @@ End Class
                 m_TrendCtrl.AutoScale()
                 m_TrendCtrl.UnitText = UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(latestdata.FullConfiguration.LengthUnitCodeAndClass)
                 m_TrendCtrl.YAxisText = "[UNIT]"
+                m_LastTemperatureUnit = m_TrendCtrl.UnitText
             End If
         End Sub
 
@@ -676,11 +689,15 @@ End Class
                 currunit = UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex), CTrendData).FullConfiguration.LengthUnitCodeAndClass)
 
 
+                If m_LastTemperatureUnit <> currunit Then
+                    m_TrendCtrl.Clear()
+                End If
                 If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
                     Dim TD As CTrendData
-                    ' Only points appended here are converted. Points already in the chart keep
-                    ' the unit they were drawn in.
-                    For i = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+                    ' All points are added again from index 0 in the selected record's unit, so
+                    ' none keeps another unit and none is plotted twice.
+                    m_TrendCtrl.Clear()
+                    For i = 0 To m_StorageManager.GetLatestDataIndex
 
                         If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                             TD = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
@@ -688,12 +705,14 @@ End Class
                                 m_TrendCtrl.AddValues(TD.TimeStamp, _
                                   New Double() {UnitConversionForTrendControls.ConvertTemperatureUnitDerrivedFromImperialAndMetricLength(UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(TD.FullConfiguration.LengthUnitCodeAndClass), currunit, TD.MeasurementValues.ConverterTemperature), _
                                                 UnitConversionForTrendControls.ConvertTemperatureUnitDerrivedFromImperialAndMetricLength(UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(TD.FullConfiguration.LengthUnitCodeAndClass), currunit, TD.MeasurementValues.SensorTemperature)})
-                                ' Scale and unit text are updated after each appended point, so
-                                ' the last record appended decides the unit text.
+                                ' Scale and unit text are updated after each appended point, and
+                                ' the unit text is the unit the values were converted into.
                                 m_TrendCtrl.AutoScale()
-                                m_TrendCtrl.UnitText = UnitConversionForTrendControls.GetTemperatureUnitTextFromLengthUnit(TD.FullConfiguration.LengthUnitCodeAndClass)
+                                m_TrendCtrl.UnitText = currunit
                                 m_TrendCtrl.YAxisText = "[UNIT]"
+                                Dim plottedCount As Integer = m_TrendCtrl.Count
                                 Application.DoEvents()
+                                If m_TrendCtrl.Count <> plottedCount Then Exit Sub
                             End If
                         End If
                     Next

@@ -308,13 +308,14 @@ Partial Public Class CSensorTrend
 
         Dim LastUnitCode As Integer
 
-        ' Callers must only use this while storage holds data, because the latest sample and the
-        ' indexed sample are used without a Nothing check.
+        ' Callers must only use this while storage holds data, because the latest sample is used
+        ' without a Nothing check.
         Dim latestData As CTrendData = CType(m_StorageManager.GetLatestData, CTrendData)
         ' Every replayed sample is converted to the newest sample's unit. UpdateAllDataEnd labels
         ' the axis with that same unit.
         LastUnitCode = latestData.MeasurementValues.SensorValueUnitCode
         MyTrendDataType = CType(m_StorageManager.GetDataByIndex(index), CTrendData)
+        If MyTrendDataType Is Nothing Then Return
         ' set all data only if we expect the Storage Manager supplies new values
         m_TrendCtrl.AddValues(MyTrendDataType.TimeStamp, _
             UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(MyTrendDataType.MeasurementValues.SensorValueUnitCode, LastUnitCode, MyTrendDataType.MeasurementValues.SensorValue))
@@ -344,6 +345,7 @@ Partial Public Class CSensorTrend
             m_TrendCtrl.AutoScale()
             m_TrendCtrl.UnitText = GetUnitText(lastUnitCode)
             m_TrendCtrl.YAxisText = "[UNIT]"
+            m_LastLengthUnit = lastUnitCode
         End If
 
     End Sub
@@ -418,8 +420,13 @@ Partial Public Class CSensorTrend
         End If
         If Not m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex) Is Nothing Then
             LastUnitCode = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex), CTrendData).MeasurementValues.SensorValueUnitCode
-            ' Points already on the chart are kept. Only indices from Count up to the latest index
-            ' are added, converted to the unit of the selected sample.
+            ' Points already on the chart are kept while their unit matches; otherwise the chart is
+            ' cleared. Only indices from Count up to the latest index are added, converted to the
+            ' unit of the selected sample.
+            If m_LastLengthUnit <> LastUnitCode Then
+                m_TrendCtrl.Clear()
+                If Not m_Translator Is Nothing Then SetLanguage(m_Translator)
+            End If
             If (m_StorageManager.GetLatestDataIndex + 1) > (m_TrendCtrl.Count) Then
                 'If the length unit changed reinitialize the trend control with the old data's and the current length unit
                 Dim i As Integer
@@ -430,8 +437,11 @@ Partial Public Class CSensorTrend
                             m_TrendCtrl.AddValues(MyTrendDataType.TimeStamp, _
                             UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(MyTrendDataType.MeasurementValues.SensorValueUnitCode, LastUnitCode, MyTrendDataType.MeasurementValues.SensorValue))
                             ' DoEvents lets other UI events, including further update calls, run
-                            ' inside this loop.
+                            ' inside this loop. A call that changed the chart meanwhile has left
+                            ' it in its own state, which is kept.
+                            Dim plottedCount As Integer = m_TrendCtrl.Count
                             Application.DoEvents()
+                            If m_TrendCtrl.Count <> plottedCount Then Exit Sub
                         End If
                     End If
                 Next

@@ -75,9 +75,14 @@ Partial Friend Class CSensorValueSimulationCtrl
         ' limits.
         tbx_LowerTransducerLimit.Text = m_Parent.LowerTransducerLimit.ToString(m_NumberFormat)
         tbx_UpperTransducerLimit.Text = m_Parent.UpperTransducerLimit.ToString(m_NumberFormat)
-        ' A limit or unit change replaces any typed value with the value taken from the slider
-        ' position.
-        m_SimulationValue = value
+        ' A limit or unit change replaces a typed value with the value taken from the slider
+        ' position, unless the typed value lies on the slider's step.
+        If Math.Abs(m_SimulationValue - value) > (UpperTransducerLimit - LowerTransducerLimit) / 200.0 Then
+            m_SimulationValue = value
+            tbx_SimulationValue.Text = value.ToString(m_NumberFormat)
+            m_OldSimulationValueInTextBox = tbx_SimulationValue.Text
+        End If
+        m_TankVisualization.UpdateTankGraphicLevelOrDistance(GetInvertTrackBarValue(), m_SimulationValue - 0.0, 0.0, CSimulationUnits.GetUnitText(m_UnitClass, m_UnitCode, m_env), "%1.3lf")
     End Sub
 
     Private Sub CenterControl()
@@ -182,11 +187,20 @@ Partial Friend Class CSensorValueSimulationCtrl
 #End Region
 
     ''' <summary>
-    ''' Dragging is announced only on mouse release. Moving the slider with the keyboard updates the
-    ''' value but raises nothing.
+    ''' Dragging is announced only on mouse release. Keyboard and wheel moves are announced in
+    ''' Scroll.
     ''' </summary>
     Private Sub tbr_SimulationValue_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbr_SimulationValue.MouseUp
         RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
+    End Sub
+
+    Private Sub tbr_SimulationValue_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbr_SimulationValue.Scroll
+        ' Keyboard and wheel moves are told here, a drag on release. Scroll comes before
+        ' ValueChanged, so the value is taken from the slider first.
+        If Control.MouseButtons = System.Windows.Forms.MouseButtons.None Then
+            tbr_SimulationValue_ValueChanged(sender, e)
+            RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
+        End If
     End Sub
 
     Private Function GetInvertTrackBarValue() As Integer
@@ -249,6 +263,7 @@ Partial Friend Class CSensorValueSimulationCtrl
                 tbx_SimulationValue.Text = m_OldSimulationValueInTextBox
             End If
         End If
+        m_TextChanged = False
     End Sub
 
     Private Sub tbx_SimulationValue_TextChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbx_SimulationValue.KeyDown

@@ -18,8 +18,8 @@ Public Class CTrendCurveTwoYAxis
     Private Const UNIT_REPLACE_STRING As String = "UNIT"
 
     'Members
-    Private m_TrendsGroup0() As TrendInfo = Nothing
-    Private m_TrendsGroup1() As TrendInfo = Nothing
+    Private m_TrendsGroup0() As TrendInfo = New TrendInfo() {}
+    Private m_TrendsGroup1() As TrendInfo = New TrendInfo() {}
 
     Private m_ChartSeriesForGroup0(-1) As ChartDataSeries
     Private m_ChartSeriesForGroup1(-1) As ChartDataSeries
@@ -126,14 +126,14 @@ Public Class CTrendCurveTwoYAxis
 
         Chart1.ChartArea.AxisY.VerticalText = True
         Chart1.ChartArea.AxisY.Alignment = StringAlignment.Far
-        Chart1.ChartArea.AxisY.Text = "[UNIT]"
+        YAxisTextGroup0 = m_YAxisTextGroup0
         Chart1.ChartArea.AxisY.Min = Y_AXIS_MIN_DEFAULT
         Chart1.ChartArea.AxisY.Max = Y_AXIS_MAX_DEFAULT
 
         Chart1.ChartArea.AxisY2.Visible = True
         Chart1.ChartArea.AxisY2.VerticalText = True
         Chart1.ChartArea.AxisY2.Alignment = StringAlignment.Far
-        Chart1.ChartArea.AxisY2.Text = "[UNIT]Test"
+        Chart1.ChartArea.AxisY2.Text = IIf(String.IsNullOrEmpty(UnitTextGroup1), m_YAxisTextGroup1.Replace("[UNIT]", ""), m_YAxisTextGroup1.Replace(UNIT_REPLACE_STRING, UnitTextGroup1))
         Chart1.ChartArea.AxisY2.Min = Y_AXIS_MIN_DEFAULT
         Chart1.ChartArea.AxisY2.Max = Y_AXIS_MAX_DEFAULT
 
@@ -157,7 +157,7 @@ Public Class CTrendCurveTwoYAxis
             m_ChartSeriesForGroup0(i).X.Add(CountGroup0)
             ' The first AddValuesGroup0 call overwrites this Y at index 0 instead of appending, so
             ' every series starts with exactly one point at X 0. Until that call, the auto-scale
-            ' minimum getters also see this value.
+            ' minimum getters skip this value and return 0.
             m_ChartSeriesForGroup0(i).Y.Add(-1000000)
 
         Next
@@ -378,11 +378,11 @@ Public Class CTrendCurveTwoYAxis
     Public Sub ManuallyScaleY(ByVal a_MinYGroup0 As Double, ByVal a_MaxYGroup0 As Double, ByVal a_MinYGroup1 As Double, ByVal a_MaxYGroup1 As Double)
 
         Chart1.ChartArea.AxisY.Min = a_MinYGroup0
-        ' Adds 10 percent of the maximum as headroom, so 50 gives 55. A maximum of 0 gets no
-        ' headroom, and a negative one drops the top below it, with -10 giving -11.
-        Chart1.ChartArea.AxisY.Max = a_MaxYGroup0 + a_MaxYGroup0 * 0.1   'Avoid, that the highest point of the curves is exactly at the curve top (perhaps this point will not be shown)
+        ' Adds 10 percent of the maximum's size as headroom, so 50 gives 55. A maximum of 0 gets no
+        ' headroom, and a negative one raises the top above it, with -10 giving -9.
+        Chart1.ChartArea.AxisY.Max = a_MaxYGroup0 + Math.Abs(a_MaxYGroup0) * 0.1   'Avoid, that the highest point of the curves is exactly at the curve top (perhaps this point will not be shown)
         Chart1.ChartArea.AxisY2.Min = a_MinYGroup1
-        Chart1.ChartArea.AxisY2.Max = a_MaxYGroup1 + a_MaxYGroup1 * 0.1
+        Chart1.ChartArea.AxisY2.Max = a_MaxYGroup1 + Math.Abs(a_MaxYGroup1) * 0.1
 
     End Sub
 
@@ -391,6 +391,7 @@ Public Class CTrendCurveTwoYAxis
         ' Starting at 0 keeps zero inside the range: the minimum is never above 0, and an empty
         ' group returns 0. Series hidden with Exclude are still included.
         Dim MinYGroup0 As Double = 0
+        If CountGroup0 = 0 Then Return MinYGroup0
         For Each SingleSeries As ChartDataSeries In m_ChartSeriesForGroup0
             For YValueCount As Integer = 0 To SingleSeries.Y.Length - 1
                 If CDbl(SingleSeries.Y(YValueCount)) < MinYGroup0 Then
@@ -422,6 +423,7 @@ Public Class CTrendCurveTwoYAxis
     Public Function GetMinYGroup1ForAutoScaleY() As Double
 
         Dim MinYGroup1 As Double = 0
+        If CountGroup1 = 0 Then Return MinYGroup1
         For Each SingleSeries As ChartDataSeries In m_ChartSeriesForGroup1
             For YValueCount As Integer = 0 To SingleSeries.Y.Length - 1
                 If CDbl(SingleSeries.Y(YValueCount)) < MinYGroup1 Then

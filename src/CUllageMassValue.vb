@@ -207,6 +207,7 @@ Public Class CUllageMassValue
             ' get the unit code of our mass value
             Dim unitcode As Integer = CType(m_StorageManager.GetLatestData, CTrendData).MeasurementValues.UllageMassUnitCode
 
+            If m_StorageManager.GetDataByIndex(index) Is Nothing Then Return
             'add values to trendcontrol.
             With CType(m_StorageManager.GetDataByIndex(index), CTrendData)
                 ' Each record is converted from its own unit code to the unit of the latest
@@ -265,6 +266,9 @@ Public Class CUllageMassValue
         m_TrendCtrl.UnitText = GetUnitText(unitcode)
 
         m_TrendCtrl.YAxisText = "[UNIT]"
+
+        ' keep track on last mass unit
+        m_LastMassUnit = unitcode
     End Sub
 
     ''<summary>
@@ -369,15 +373,19 @@ Public Class CUllageMassValue
                 ' add everything up to the actual position
                 ' get unit code
                 Dim unitcode As Integer = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex), CTrendData).MeasurementValues.UllageMassUnitCode
+                ' Points already charted in another unit are removed, so all records are added again in this unit.
+                If m_LastMassUnit <> unitcode Then
+                    m_TrendCtrl.Clear()
+                End If
 
                 ' Here the target unit comes from the record at the current position, not from the
-                ' latest one. Only records from Count onward are added, so charted points are not
-                ' converted again; for example, Count 10 and latest index 14 adds records 10 to
-                ' 14.
+                ' latest one. All records are added again from index 0, so a missing record is
+                ' not followed by records plotted twice.
                 If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
                     Dim i As Integer
                     ' restore all values
-                    For i = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+                    m_TrendCtrl.Clear()
+                    For i = 0 To m_StorageManager.GetLatestDataIndex
 
                         If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                             ' get next data
@@ -388,7 +396,9 @@ Public Class CUllageMassValue
                                     New Double() {UnitConversionForTrendControls.ConvertMassUnitToTargetUnit(nextdata.MeasurementValues.UllageMassUnitCode, unitcode, nextdata.MeasurementValues.UllageMassValue)})
                                 ' This lets the window keep handling messages while a long history
                                 ' is added point by point.
+                                Dim plottedCount As Integer = m_TrendCtrl.Count
                                 Application.DoEvents()
+                                If m_TrendCtrl.Count <> plottedCount Then Exit Sub
                             End If
                         End If
                     Next

@@ -78,8 +78,13 @@ Friend Class CUllageVolumeMassLengthSimulationCtrl
         Me.tbx_LowerTransducerLimit.Text = m_Parent.LowerTransducerLimit.ToString(m_NumberFormat)
         Me.tbx_UpperTransducerLimit.Text = m_Parent.UpperTransducerLimit.ToString(m_NumberFormat)
         ' Changing a limit, unit or device type resets the value to the slider position on the new
-        ' range, so any typed value between slider steps is lost.
-        m_SimulationValue = TransducerValue
+        ' range, unless the typed value lies on the slider's step.
+        If Math.Abs(m_SimulationValue - TransducerValue) > (UpperTransducerLimit - LowerTransducerLimit) / 200 Then
+            m_SimulationValue = TransducerValue
+            tbx_SimulationValue.Text = TransducerValue.ToString(m_NumberFormat)
+            m_OldSimulationValueInTextBox = Me.tbx_SimulationValue.Text
+        End If
+        m_TankVisualization.UpdateTankGraphicLevelOrDistance(GetInvertTrackBarValue(), m_SimulationValue - FIX_VIRTUEL_OFFSET_ZERO, 0, HART7.CSimulationUnits.GetUnitText(m_UnitClass, m_UnitCode, m_env), "%1.3lf")
     End Sub
     ''' <summary>
     ''' Sets the left position of the control to make it central in the parent container
@@ -182,12 +187,20 @@ Public Property DeviceType() As Int32
         CenterControl()
     End Sub
     ''' <summary>
-    ''' Only releasing the mouse, the Set button or Enter notifies the host. Dragging or keyboard
-    ''' moves on the slider raise nothing.
+    ''' Releasing the mouse, the Set button, Enter, and keyboard or wheel moves (in Scroll) notify the
+    ''' host. Dragging raises nothing until the release.
     ''' </summary>
     Private Sub tbr_SimulationValue_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbr_SimulationValue.MouseUp
         'Simulation value changed on the slider
         RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
+    End Sub
+    Private Sub tbr_SimulationValue_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbr_SimulationValue.Scroll
+        ' Keyboard and wheel moves are told here, a drag on release. Scroll comes before
+        ' ValueChanged, so the value is taken from the slider first.
+        If Control.MouseButtons = System.Windows.Forms.MouseButtons.None Then
+            tbr_SimulationValue_ValueChanged(sender, e)
+            RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
+        End If
     End Sub
     ''' <summary>
     ''' Returns a value that is inverted to the actual value of the trackbar
@@ -258,6 +271,7 @@ Public Property DeviceType() As Int32
                 Me.tbx_SimulationValue.Text = m_OldSimulationValueInTextBox
             End If
         End If
+        m_TextChanged = False
 
     End Sub
 

@@ -197,6 +197,7 @@ Public Class CUllageVolumeValue
             ' get the unit code of our volume value
             Dim unitcode As Integer = CType(m_StorageManager.GetLatestData, CTrendData).MeasurementValues.UllageVolumeUnitCode
 
+            If m_StorageManager.GetDataByIndex(index) Is Nothing Then Return
             'add values to trendcontrol.
             With CType(m_StorageManager.GetDataByIndex(index), CTrendData)
                 ' Each record is converted from its own unit code into the unit of the latest
@@ -255,6 +256,9 @@ Public Class CUllageVolumeValue
         m_TrendCtrl.UnitText = GetUnitText(unitcode)
 
         m_TrendCtrl.YAxisText = "[UNIT]"
+
+        ' keep track on last volume unit
+        m_LastVolumeUnit = unitcode
     End Sub
 
     ''<summary>
@@ -355,15 +359,16 @@ Public Class CUllageVolumeValue
             ElseIf Not m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex) Is Nothing Then
                 ' add everything up to the actual position
                 ' get unit code
-                Dim unitcode As Integer = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex), CTrendData).MeasurementValues.UllageVolumeUnitCode
+                Dim unitcode As Integer = CType(m_StorageManager.GetLatestData, CTrendData).MeasurementValues.UllageVolumeUnitCode
 
-                ' The target unit is that of the record at the current position, not of the latest
-                ' one. Only records from Count onward are appended; for example, Count 10 and
-                ' latest index 14 adds records 10 to 14.
+                ' The target unit is that of the latest record, as for the points already charted.
+                ' All records are added again from index 0, so a missing record is not
+                ' followed by records plotted twice.
                 If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
                     Dim i As Integer
                     ' restore all values
-                    For i = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+                    m_TrendCtrl.Clear()
+                    For i = 0 To m_StorageManager.GetLatestDataIndex
 
                         If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                             ' get next data
@@ -374,7 +379,9 @@ Public Class CUllageVolumeValue
                                     New Double() {UnitConversionForTrendControls.ConvertVolumeUnitToTargetUnit(nextdata.MeasurementValues.UllageVolumeUnitCode, unitcode, nextdata.MeasurementValues.UllageVolumeValue)})
                                 ' The window keeps processing messages while a long history is
                                 ' added point by point.
+                                Dim plottedCount As Integer = m_TrendCtrl.Count
                                 Application.DoEvents()
+                                If m_TrendCtrl.Count <> plottedCount Then Exit Sub
                             End If
                         End If
                     Next

@@ -75,9 +75,13 @@ Friend Class CVolumeFlowSimulationCtrl
         ' The limit boxes show the parent's limits, not this control's own fields.
         tbx_LowerTransducerLimit.Text = m_Parent.LowerTransducerLimit.ToString(m_NumberFormat) ' Nicht alles auf konstante umrechnen !
         tbx_UpperTransducerLimit.Text = m_Parent.UpperTransducerLimit.ToString(m_NumberFormat)
-        ' Each limit or unit change re-derives the value from the slider position, replacing any
-        ' typed value that lies between slider steps.
-        m_SimulationValue = SimulationValue ' Nicht alles auf konstante umrechnen !
+        ' Each limit or unit change re-derives the value from the slider position, unless the
+        ' typed value lies on the slider's step.
+        If Math.Abs(m_SimulationValue - SimulationValue) > (UpperTransducerLimit - LowerTransducerLimit) / 200.0 Then
+            m_SimulationValue = SimulationValue ' Nicht alles auf konstante umrechnen !
+            tbx_SimulationValue.Text = SimulationValue.ToString(m_NumberFormat)
+            m_OldSimulationValueInTextBox = tbx_SimulationValue.Text
+        End If
 
     End Sub
 
@@ -178,11 +182,20 @@ Friend Class CVolumeFlowSimulationCtrl
     End Sub
 
     ''' <summary>
-    ''' Only a mouse release on the slider signals a new value. Keyboard moves only update the text.
+    ''' A mouse release on the slider signals a new value; keyboard and wheel moves do so in Scroll.
     ''' </summary>
     Private Sub tbr_SimulationValue_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbr_SimulationValue.MouseUp
         RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
 
+    End Sub
+
+    Private Sub tbr_SimulationValue_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbr_SimulationValue.Scroll
+        ' Keyboard and wheel moves are told here, a drag on release. Scroll comes before
+        ' ValueChanged, so the value is taken from the slider first.
+        If Control.MouseButtons = System.Windows.Forms.MouseButtons.None Then
+            tbr_SimulationValue_ValueChanged(sender, e)
+            RaiseEvent NewSimulationValueAvailable(Me, New EventArgs)
+        End If
     End Sub
 
     Private Sub tbr_SimulationValue_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbr_SimulationValue.ValueChanged
@@ -230,6 +243,7 @@ Friend Class CVolumeFlowSimulationCtrl
         Else
             If Not tbx_SimulationValue.Text = "" Then tbx_SimulationValue.Text = m_OldSimulationValueInTextBox
         End If
+        m_TextChanged = False
     End Sub
 
     ''' <summary>

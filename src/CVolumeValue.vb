@@ -198,6 +198,7 @@ Public Class CVolumeValue
             ' get the unit code of our volume value
             Dim unitcode As Integer = CType(m_StorageManager.GetLatestData, CTrendData).MeasurementValues.VolumeUnitCode
 
+            If m_StorageManager.GetDataByIndex(index) Is Nothing Then Return
             'add values to trendcontrol.
             With CType(m_StorageManager.GetDataByIndex(index), CTrendData)
                 ' Every record is converted from its own unit code into the latest record's unit,
@@ -256,6 +257,9 @@ Public Class CVolumeValue
         m_TrendCtrl.UnitText = GetUnitText(unitcode)
 
         m_TrendCtrl.YAxisText = "[UNIT]"
+
+        ' keep track on last volume unit
+        m_LastVolumeUnit = unitcode
     End Sub
 
     ''<summary>
@@ -310,7 +314,9 @@ Public Class CVolumeValue
                                                               New Double() {UnitConversionForTrendControls.ConvertVolumeUnitToTargetUnit(.MeasurementValues.VolumeUnitCode, unitcode, .MeasurementValues.VolumeValue)})
                                         ' This keeps the window responsive while the whole history
                                         ' is converted and added.
+                                        Dim plottedCount As Integer = m_TrendCtrl.Count
                                         Application.DoEvents()
+                                        If m_TrendCtrl.Count <> plottedCount Then Exit Sub
                                     End With
                                 End If
                             Next
@@ -360,15 +366,16 @@ Public Class CVolumeValue
             ElseIf Not m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex) Is Nothing Then
                 ' add everything up to the actual position
                 ' get unit code
-                Dim unitcode As Integer = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex), CTrendData).MeasurementValues.VolumeUnitCode
+                Dim unitcode As Integer = CType(m_StorageManager.GetLatestData, CTrendData).MeasurementValues.VolumeUnitCode
 
-                ' The target unit is taken from the record at the current position, not from the
-                ' latest one. Only records from Count onward are added; for example, Count 10 and
-                ' latest index 14 adds records 10 to 14.
+                ' The target unit is taken from the latest record, matching the points already
+                ' charted. All records are added again from index 0, so a missing record is
+                ' not followed by records plotted twice.
                 If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
                     Dim i As Integer
                     ' restore all values
-                    For i = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex
+                    m_TrendCtrl.Clear()
+                    For i = 0 To m_StorageManager.GetLatestDataIndex
 
                         If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                             ' get next data

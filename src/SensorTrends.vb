@@ -122,6 +122,7 @@ Public Class CDistanceValue
 
         targetUnit = CType(m_StorageManager.GetLatestData, CTrendData).MeasurementValues.DistanceUnitCode
         trendData = CType(m_StorageManager.GetDataByIndex(index), CTrendData)
+        If trendData Is Nothing Then Return
 
         m_TrendCtrl.AddValues(trendData.TimeStamp, _
                               New Double() _
@@ -149,6 +150,7 @@ Public Class CDistanceValue
             m_TrendCtrl.AutoScale()
             m_TrendCtrl.UnitText = GetUnitText(targetUnit)
             m_TrendCtrl.YAxisText = "[UNIT]"
+            m_LastLengthUnit = targetUnit
         End If
     End Sub
 #End Region
@@ -226,20 +228,31 @@ Public Class CDistanceValue
                 ' The target unit here comes from the selected record, not from the latest
                 ' record as in UpdateAllData.
                 targetUnit = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex), CTrendData).MeasurementValues.DistanceUnitCode
+                ' Points plotted in another unit are removed, so all records are added again in this unit.
+                If m_LastLengthUnit <> targetUnit Then
+                    m_TrendCtrl.Clear()
+                End If
                 If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
                     ' Only records beyond those already on the curve are appended, which
                     ' assumes curve point i belongs to storage index i. Points already plotted
-                    ' are not converted again, so they keep the unit they were drawn in.
+                    ' are in the selected record's unit, so they are not converted again.
+                    Dim plottedCount As Integer = m_TrendCtrl.Count
                     For i As Integer = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex()
                         If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                             trendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
                             If Not trendData Is Nothing Then
                                 m_TrendCtrl.AddValues(trendData.TimeStamp, New Double() {UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(trendData.MeasurementValues.DistanceUnitCode, targetUnit, trendData.MeasurementValues.DistanceValue)})
+                                plottedCount += 1
                                 ' Processes pending window messages after each point so the
                                 ' window stays responsive during long loads. Other event
                                 ' handlers can therefore run in the middle of this loop,
                                 ' including ones that touch this curve.
                                 Application.DoEvents()
+                                ' A handler that changed the curve meanwhile has left it in
+                                ' its own state, which is kept.
+                                If m_TrendCtrl.Count <> plottedCount Then
+                                    Exit Sub
+                                End If
                             End If
                         End If
                     Next
@@ -461,6 +474,7 @@ Public Class CLevelLinValue
 
             targetUnit = CType(m_StorageManager.GetLatestData, CTrendData).MeasurementValues.LevelLinUnitCode
             trendData = CType(m_StorageManager.GetDataByIndex(index), CTrendData)
+            If trendData Is Nothing Then Return
 
             Me.m_TrendCtrl.AddValues(trendData.TimeStamp, _
                                   New Double() _
@@ -496,6 +510,7 @@ Public Class CLevelLinValue
             Me.m_TrendCtrl.AutoScale()
             Me.m_TrendCtrl.UnitText = Me.GetUnitText(targetUnit)
             Me.m_TrendCtrl.YAxisText = "[UNIT]"
+            If Me.IsMeasuredValueValid(trendStartData) Then m_LastLengthUnit = targetUnit
         End If
     End Sub
 #End Region
@@ -572,17 +587,28 @@ Public Class CLevelLinValue
                 If Not m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex) Is Nothing Then
                     ' The unit comes from the selected record, as in CDistanceValue.
                     targetUnit = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex), CTrendData).MeasurementValues.LevelLinUnitCode
+                    ' Points plotted in another unit are removed, so all records are added again in this unit.
+                    If m_LastLengthUnit <> targetUnit Then
+                        m_TrendCtrl.Clear()
+                    End If
                     If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
-                        ' Appends only the records not yet plotted; earlier points keep their
-                        ' unit.
+                        ' Appends only the records not yet plotted; earlier points are already in
+                        ' this unit.
+                        Dim plottedCount As Integer = m_TrendCtrl.Count
                         For i As Integer = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex()
                             If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                                 trendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
                                 If Not trendData Is Nothing Then
                                     m_TrendCtrl.AddValues(trendData.TimeStamp, New Double() {UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(trendData.MeasurementValues.LevelLinUnitCode, targetUnit, trendData.MeasurementValues.LevelLinValue)})
+                                    plottedCount += 1
                                     ' Handlers for pending window messages can run between
                                     ' points.
                                     Application.DoEvents()
+                                    ' A handler that changed the curve meanwhile has left it in
+                                    ' its own state, which is kept.
+                                    If m_TrendCtrl.Count <> plottedCount Then
+                                        Exit Sub
+                                    End If
                                 End If
                             End If
                         Next
@@ -758,10 +784,11 @@ Public Class CLevel
         Dim targetUnit As Integer
         Dim trendData As CTrendData
 
-        ' Converts every point to the latest record's unit. The latest record and the record
-        ' at index must both exist.
+        ' Converts every point to the latest record's unit. The latest record must exist; a
+        ' missing record at index is skipped.
         targetUnit = CType(m_StorageManager.GetLatestData, CTrendData).MeasurementValues.LevelUnitCode
         trendData = CType(m_StorageManager.GetDataByIndex(index), CTrendData)
+        If trendData Is Nothing Then Return
 
         Me.m_TrendCtrl.AddValues(trendData.TimeStamp, _
                               New Double() _
@@ -788,6 +815,7 @@ Public Class CLevel
             Me.m_TrendCtrl.AutoScale()
             Me.m_TrendCtrl.UnitText = Me.GetUnitText(targetUnit)
             Me.m_TrendCtrl.YAxisText = "[UNIT]"
+            m_LastLengthUnit = targetUnit
         End If
     End Sub
 #End Region
@@ -854,16 +882,27 @@ Public Class CLevel
         Else
             If Not m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex) Is Nothing Then
                 targetUnit = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex), CTrendData).MeasurementValues.LevelUnitCode
+                ' Points plotted in another unit are removed, so all records are added again in this unit.
+                If m_LastLengthUnit <> targetUnit Then
+                    m_TrendCtrl.Clear()
+                End If
                 If m_StorageManager.GetLatestDataIndex + 1 > m_TrendCtrl.Count Then
                     ' Appends only records past the current point count, and points already on
-                    ' the curve are not converted again.
+                    ' the curve are already in this unit.
+                    Dim plottedCount As Integer = m_TrendCtrl.Count
                     For i As Integer = m_TrendCtrl.Count To m_StorageManager.GetLatestDataIndex()
                         If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                             trendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
                             m_TrendCtrl.AddValues(trendData.TimeStamp, New Double() {UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(trendData.MeasurementValues.LevelUnitCode, targetUnit, trendData.MeasurementValues.LevelValue)})
+                            plottedCount += 1
                             ' Pending window messages are processed after each point, so other
                             ' handlers can run mid-loop.
                             Application.DoEvents()
+                            ' A handler that changed the curve meanwhile has left it in its own
+                            ' state, which is kept.
+                            If m_TrendCtrl.Count <> plottedCount Then
+                                Exit Sub
+                            End If
                         End If
                     Next
 

@@ -365,6 +365,7 @@ Private Sub CreateCommunication_CheckIfFunctionRunning()
                 CreateCommunication_AbortRunningFunction()
             End If
             If (result = Windows.Forms.DialogResult.No) Then
+                Me.m_PreviousState = 0
                 ResetStateMashineWithError()
                 Exit Sub
             End If
@@ -432,6 +433,7 @@ Private Sub CreateCommunication_WaitForFunctionTerminating()
         Me.m_StepsWaitedForFunctionTermination = Me.m_StepsWaitedForFunctionTermination + 1
         If (Me.m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
             Me.ResetStateMashineWithError()
+            Exit Sub
         End If
         CreateCommunication_CheckIfFunctionTerminatingRunning()
     ElseIf (Me.m_Arguments.functionState.IntValue = 0) Then
@@ -540,6 +542,7 @@ Private Sub AbortCommunication_WaitingForFunctionTermination()
         Me.m_StepsWaitedForFunctionTermination = Me.m_StepsWaitedForFunctionTermination + 1
         If (Me.m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
             Me.ResetStateMashineWithError()
+            Exit Sub
         End If
         AbortCommunication_CheckIfFunctionIsRunning()
     Else
@@ -581,6 +584,7 @@ Private Sub AbortCommunication_WaitingForResetFunctionStep()
         Me.m_StepsWaitedForFunctionTermination = Me.m_StepsWaitedForFunctionTermination + 1
         If (Me.m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
             Me.ResetStateMashineWithError()
+            Exit Sub
         End If
         AbortCommunication_CheckFunctionResetState()
     Else
@@ -602,7 +606,7 @@ Private Sub AbortCommunication_CheckFunctionResetState()
     args(0) = Me.m_Arguments.functionScope
     args(1) = Me.m_Arguments.functionChannel
     args(2) = Me.m_Arguments.functionCode
-    args(3) = Me.m_Arguments.functionTime
+    args(3) = Me.m_Arguments.functionStep
     args(4) = Me.m_Arguments.functionState
     args(5) = Me.m_Arguments.functionTime
     Me.m_MyState = MyStateMachine.AbortCommunication_WaitingForResetFunctionStep
