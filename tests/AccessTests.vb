@@ -1,4 +1,4 @@
-' The access, locking and protection screens (issue 9) through their entry points, as the host
+' The access, locking and protection screens through their entry points, as the host
 ' stand-in shows them, against the device stand-in's access behaviour (DeviceAccess): the access
 ' code is 0x1A2B, the unlock codes have no key.
 Imports DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900

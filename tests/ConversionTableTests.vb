@@ -1,4 +1,4 @@
-' The conversion table jobs (issue 8): ConversionEditTable, ConversionInputTable and
+' The conversion table jobs: ConversionEditTable, ConversionInputTable and
 ' ConversionInputTableWet, each started as the host starts it and driven through its screen against
 ' the device stand-in's conversion table (DeviceConversionTable). The device starts with the table
 ' 0/0, 5/500 (type 5 volume, m and m³).

@@ -1,4 +1,4 @@
-' The device functions, the two-point calibrations and the wizard pages (issue 10), each through its
+' The device functions, the two-point calibrations and the wizard pages, each through its
 ' entry point as the host stand-in calls it, against the device stand-in's function protocol; and
 ' the rules of the translator and the communication base these jobs rest on, through the screens.
 Imports System.Reflection

@@ -1,4 +1,4 @@
-' The trend recorder's jobs (issue 13) as the trend host stand-in (TrendHost) joins the project's
+' The trend recorder's jobs as the trend host stand-in (TrendHost) joins the project's
 ' classes: CPVCCommunicator reads data sets from the device stand-in, the trend controls made by class
 ' name show them, CPVCLoadSave saves and loads them.
 Imports System.IO
