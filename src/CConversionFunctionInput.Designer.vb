@@ -119,7 +119,7 @@ Partial Class CConversionFunctionInput
         '
         'LabelPage_1_Info
         '
-        Me.LabelPage_1_Info.Location = New System.Drawing.Point(PAGE4_BUTTON_EXPORT_INDEX, PAGE6_INFO_LABEL_TEXT_INDEX)
+        Me.LabelPage_1_Info.Location = New System.Drawing.Point(22, 20)
         Me.LabelPage_1_Info.Name = "LabelPage_1_Info"
         Me.LabelPage_1_Info.Size = New System.Drawing.Size(460, 213)
         Me.LabelPage_1_Info.TabIndex = 0
@@ -146,7 +146,7 @@ Partial Class CConversionFunctionInput
         Me.ComboBoxPage_2_ConversionUnit.FormattingEnabled = True
         Me.ComboBoxPage_2_ConversionUnit.Location = New System.Drawing.Point(328, 142)
         Me.ComboBoxPage_2_ConversionUnit.Name = "ComboBoxPage_2_ConversionUnit"
-        Me.ComboBoxPage_2_ConversionUnit.Size = New System.Drawing.Size(121, PAGE6_INFO_LABEL_COMMUNICATION_PROGRESS_TEXT_INDEX)
+        Me.ComboBoxPage_2_ConversionUnit.Size = New System.Drawing.Size(121, 21)
         Me.ComboBoxPage_2_ConversionUnit.TabIndex = 5
         '
         'ComboBoxPage_2_Conversion
@@ -155,7 +155,7 @@ Partial Class CConversionFunctionInput
         Me.ComboBoxPage_2_Conversion.FormattingEnabled = True
         Me.ComboBoxPage_2_Conversion.Location = New System.Drawing.Point(328, 113)
         Me.ComboBoxPage_2_Conversion.Name = "ComboBoxPage_2_Conversion"
-        Me.ComboBoxPage_2_Conversion.Size = New System.Drawing.Size(121, PAGE6_INFO_LABEL_COMMUNICATION_PROGRESS_TEXT_INDEX)
+        Me.ComboBoxPage_2_Conversion.Size = New System.Drawing.Size(121, 21)
         Me.ComboBoxPage_2_Conversion.TabIndex = 4
         '
         'ComboBoxPage_2_LengthUnit
@@ -165,7 +165,7 @@ Partial Class CConversionFunctionInput
         Me.ComboBoxPage_2_LengthUnit.FormattingEnabled = True
         Me.ComboBoxPage_2_LengthUnit.Location = New System.Drawing.Point(328, 85)
         Me.ComboBoxPage_2_LengthUnit.Name = "ComboBoxPage_2_LengthUnit"
-        Me.ComboBoxPage_2_LengthUnit.Size = New System.Drawing.Size(121, PAGE6_INFO_LABEL_COMMUNICATION_PROGRESS_TEXT_INDEX)
+        Me.ComboBoxPage_2_LengthUnit.Size = New System.Drawing.Size(121, 21)
         Me.ComboBoxPage_2_LengthUnit.TabIndex = 3
         '
         'LabelPage_2_ConversionUnit
@@ -188,7 +188,7 @@ Partial Class CConversionFunctionInput
         '
         Me.LabelPage_2_LengthUnit.Location = New System.Drawing.Point(43, 88)
         Me.LabelPage_2_LengthUnit.Name = "LabelPage_2_LengthUnit"
-        Me.LabelPage_2_LengthUnit.Size = New System.Drawing.Size(279, PAGE4_FLEX_GRID_HEADLINE_NUMBER_TEXT_INDEX)
+        Me.LabelPage_2_LengthUnit.Size = New System.Drawing.Size(279, 18)
         Me.LabelPage_2_LengthUnit.TabIndex = 0
         Me.LabelPage_2_LengthUnit.Text = "Label1"
         '
@@ -272,7 +272,7 @@ Partial Class CConversionFunctionInput
         '
         Me.LabelPage3_H.Location = New System.Drawing.Point(62, 117)
         Me.LabelPage3_H.Name = "LabelPage3_H"
-        Me.LabelPage3_H.Size = New System.Drawing.Size(138, PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX)
+        Me.LabelPage3_H.Size = New System.Drawing.Size(138, 17)
         Me.LabelPage3_H.TabIndex = 37
         Me.LabelPage3_H.Text = "h"
         '
@@ -282,7 +282,7 @@ Partial Class CConversionFunctionInput
         Me.Panel2.Location = New System.Drawing.Point(445, 90)
         Me.Panel2.Name = "Panel2"
         Me.Panel2.Size = New System.Drawing.Size(216, 265)
-        Me.Panel2.TabIndex = PAGE6_INFO_LABEL_TEXT_INDEX
+        Me.Panel2.TabIndex = 20
         '
         'PictureBoxPage3_TankForms
         '
@@ -300,14 +300,14 @@ Partial Class CConversionFunctionInput
         Me.ComboBoxPage3_DensityUnitSelector.FormattingEnabled = True
         Me.ComboBoxPage3_DensityUnitSelector.Location = New System.Drawing.Point(206, 307)
         Me.ComboBoxPage3_DensityUnitSelector.Name = "ComboBoxPage3_DensityUnitSelector"
-        Me.ComboBoxPage3_DensityUnitSelector.Size = New System.Drawing.Size(183, PAGE6_INFO_LABEL_COMMUNICATION_PROGRESS_TEXT_INDEX)
+        Me.ComboBoxPage3_DensityUnitSelector.Size = New System.Drawing.Size(183, 21)
         Me.ComboBoxPage3_DensityUnitSelector.TabIndex = 33
         '
         'LabelPage3_Density_UnitSelector
         '
         Me.LabelPage3_Density_UnitSelector.Location = New System.Drawing.Point(62, 316)
         Me.LabelPage3_Density_UnitSelector.Name = "LabelPage3_Density_UnitSelector"
-        Me.LabelPage3_Density_UnitSelector.Size = New System.Drawing.Size(100, PAGE4_BUTTON_EXPORT_INDEX)
+        Me.LabelPage3_Density_UnitSelector.Size = New System.Drawing.Size(100, 22)
         Me.LabelPage3_Density_UnitSelector.TabIndex = 32
         Me.LabelPage3_Density_UnitSelector.Text = "Density Unit"
         '
@@ -315,14 +315,14 @@ Partial Class CConversionFunctionInput
         '
         Me.LabelPage3_DensityUnit.Location = New System.Drawing.Point(396, 338)
         Me.LabelPage3_DensityUnit.Name = "LabelPage3_DensityUnit"
-        Me.LabelPage3_DensityUnit.Size = New System.Drawing.Size(43, PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX)
+        Me.LabelPage3_DensityUnit.Size = New System.Drawing.Size(43, 17)
         Me.LabelPage3_DensityUnit.TabIndex = 31
         '
         'LabelPage3_Density
         '
         Me.LabelPage3_Density.Location = New System.Drawing.Point(62, 338)
         Me.LabelPage3_Density.Name = "LabelPage3_Density"
-        Me.LabelPage3_Density.Size = New System.Drawing.Size(100, TANKHEIGHT_HMAX_WARNING_INDEX)
+        Me.LabelPage3_Density.Size = New System.Drawing.Size(100, 26)
         Me.LabelPage3_Density.TabIndex = 30
         Me.LabelPage3_Density.Text = "Density"
         '
@@ -331,42 +331,42 @@ Partial Class CConversionFunctionInput
         Me.LabelPage3_R2_or_M_Unit.Location = New System.Drawing.Point(396, 277)
         Me.LabelPage3_R2_or_M_Unit.Name = "LabelPage3_R2_or_M_Unit"
         Me.LabelPage3_R2_or_M_Unit.Size = New System.Drawing.Size(39, 13)
-        Me.LabelPage3_R2_or_M_Unit.TabIndex = LAST_VALUE_WARNING_INDEX
+        Me.LabelPage3_R2_or_M_Unit.TabIndex = 28
         '
         'LabelPage3_R1_or_m_Unit
         '
         Me.LabelPage3_R1_or_m_Unit.Location = New System.Drawing.Point(396, 254)
         Me.LabelPage3_R1_or_m_Unit.Name = "LabelPage3_R1_or_m_Unit"
         Me.LabelPage3_R1_or_m_Unit.Size = New System.Drawing.Size(39, 13)
-        Me.LabelPage3_R1_or_m_Unit.TabIndex = TANKHEIGHT_VOLUMEANDMASS_WARNING_INDEX
+        Me.LabelPage3_R1_or_m_Unit.TabIndex = 27
         '
         'LabelPage3_F_or_L_Unit
         '
         Me.LabelPage3_F_or_L_Unit.Location = New System.Drawing.Point(396, 231)
         Me.LabelPage3_F_or_L_Unit.Name = "LabelPage3_F_or_L_Unit"
         Me.LabelPage3_F_or_L_Unit.Size = New System.Drawing.Size(39, 13)
-        Me.LabelPage3_F_or_L_Unit.TabIndex = TANKHEIGHT_HMAX_WARNING_INDEX
+        Me.LabelPage3_F_or_L_Unit.TabIndex = 26
         '
         'LabelPage3_E_or_B_Unit
         '
         Me.LabelPage3_E_or_B_Unit.Location = New System.Drawing.Point(396, 208)
         Me.LabelPage3_E_or_B_Unit.Name = "LabelPage3_E_or_B_Unit"
         Me.LabelPage3_E_or_B_Unit.Size = New System.Drawing.Size(39, 13)
-        Me.LabelPage3_E_or_B_Unit.TabIndex = PAGE4_DELETE_ROW_INDEX
+        Me.LabelPage3_E_or_B_Unit.TabIndex = 25
         '
         'LabelPage3_D_or_P_Unit
         '
         Me.LabelPage3_D_or_P_Unit.Location = New System.Drawing.Point(396, 185)
         Me.LabelPage3_D_or_P_Unit.Name = "LabelPage3_D_or_P_Unit"
         Me.LabelPage3_D_or_P_Unit.Size = New System.Drawing.Size(39, 13)
-        Me.LabelPage3_D_or_P_Unit.TabIndex = PAGE4_INSERT_ROW_INDEX
+        Me.LabelPage3_D_or_P_Unit.TabIndex = 24
         '
         'LabelPage3_C_or_A_Unit
         '
         Me.LabelPage3_C_or_A_Unit.Location = New System.Drawing.Point(396, 162)
         Me.LabelPage3_C_or_A_Unit.Name = "LabelPage3_C_or_A_Unit"
         Me.LabelPage3_C_or_A_Unit.Size = New System.Drawing.Size(39, 13)
-        Me.LabelPage3_C_or_A_Unit.TabIndex = PAGE4_BUTTON_IMPORT_INDEX
+        Me.LabelPage3_C_or_A_Unit.TabIndex = 23
         Me.LabelPage3_C_or_A_Unit.Text = "c_or_a"
         '
         'LabelPage3_B_or_b_Unit
@@ -374,68 +374,68 @@ Partial Class CConversionFunctionInput
         Me.LabelPage3_B_or_b_Unit.Location = New System.Drawing.Point(396, 140)
         Me.LabelPage3_B_or_b_Unit.Name = "LabelPage3_B_or_b_Unit"
         Me.LabelPage3_B_or_b_Unit.Size = New System.Drawing.Size(39, 13)
-        Me.LabelPage3_B_or_b_Unit.TabIndex = PAGE4_BUTTON_EXPORT_INDEX
+        Me.LabelPage3_B_or_b_Unit.TabIndex = 22
         '
         'LabelPage3_A_or_hMax_Unit
         '
         Me.LabelPage3_A_or_hMax_Unit.Location = New System.Drawing.Point(396, 93)
         Me.LabelPage3_A_or_hMax_Unit.Name = "LabelPage3_A_or_hMax_Unit"
         Me.LabelPage3_A_or_hMax_Unit.Size = New System.Drawing.Size(39, 13)
-        Me.LabelPage3_A_or_hMax_Unit.TabIndex = PAGE6_INFO_LABEL_COMMUNICATION_PROGRESS_TEXT_INDEX
+        Me.LabelPage3_A_or_hMax_Unit.TabIndex = 21
         '
         'LabelPage3_R2_or_M
         '
         Me.LabelPage3_R2_or_M.Location = New System.Drawing.Point(62, 277)
         Me.LabelPage3_R2_or_M.Name = "LabelPage3_R2_or_M"
-        Me.LabelPage3_R2_or_M.Size = New System.Drawing.Size(100, PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX)
-        Me.LabelPage3_R2_or_M.TabIndex = PAGE5_INFO_LABEL_TEXT_INDEX
+        Me.LabelPage3_R2_or_M.Size = New System.Drawing.Size(100, 17)
+        Me.LabelPage3_R2_or_M.TabIndex = 19
         Me.LabelPage3_R2_or_M.Text = "R2"
         '
         'LabelPage3_R1_or_m
         '
         Me.LabelPage3_R1_or_m.Location = New System.Drawing.Point(62, 254)
         Me.LabelPage3_R1_or_m.Name = "LabelPage3_R1_or_m"
-        Me.LabelPage3_R1_or_m.Size = New System.Drawing.Size(100, PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX)
-        Me.LabelPage3_R1_or_m.TabIndex = PAGE4_FLEX_GRID_HEADLINE_NUMBER_TEXT_INDEX
+        Me.LabelPage3_R1_or_m.Size = New System.Drawing.Size(100, 17)
+        Me.LabelPage3_R1_or_m.TabIndex = 18
         Me.LabelPage3_R1_or_m.Text = "R1"
         '
         'LabelPage3_F_or_L
         '
         Me.LabelPage3_F_or_L.Location = New System.Drawing.Point(62, 231)
         Me.LabelPage3_F_or_L.Name = "LabelPage3_F_or_L"
-        Me.LabelPage3_F_or_L.Size = New System.Drawing.Size(100, PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX)
-        Me.LabelPage3_F_or_L.TabIndex = PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX
+        Me.LabelPage3_F_or_L.Size = New System.Drawing.Size(100, 17)
+        Me.LabelPage3_F_or_L.TabIndex = 17
         Me.LabelPage3_F_or_L.Text = "F"
         '
         'LabelPage3_E_or_B
         '
         Me.LabelPage3_E_or_B.Location = New System.Drawing.Point(62, 208)
         Me.LabelPage3_E_or_B.Name = "LabelPage3_E_or_B"
-        Me.LabelPage3_E_or_B.Size = New System.Drawing.Size(100, PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX)
-        Me.LabelPage3_E_or_B.TabIndex = PAGE_3_DENSITY_UNIT_TEXT_INDEX
+        Me.LabelPage3_E_or_B.Size = New System.Drawing.Size(100, 17)
+        Me.LabelPage3_E_or_B.TabIndex = 16
         Me.LabelPage3_E_or_B.Text = "E"
         '
         'LabelPage3_D_or_P
         '
         Me.LabelPage3_D_or_P.Location = New System.Drawing.Point(62, 185)
         Me.LabelPage3_D_or_P.Name = "LabelPage3_D_or_P"
-        Me.LabelPage3_D_or_P.Size = New System.Drawing.Size(100, PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX)
-        Me.LabelPage3_D_or_P.TabIndex = PAGE_3_DENSITY_TEXT_INDEX
+        Me.LabelPage3_D_or_P.Size = New System.Drawing.Size(100, 17)
+        Me.LabelPage3_D_or_P.TabIndex = 15
         Me.LabelPage3_D_or_P.Text = "D"
         '
         'LabelPage3_C_or_A
         '
         Me.LabelPage3_C_or_A.Location = New System.Drawing.Point(62, 162)
         Me.LabelPage3_C_or_A.Name = "LabelPage3_C_or_A"
-        Me.LabelPage3_C_or_A.Size = New System.Drawing.Size(100, PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX)
-        Me.LabelPage3_C_or_A.TabIndex = PAGE_2_NEW_CONVERSION_COMBOBOX_ELEMENT_LINEARIZATION_TEXT_INDEX
+        Me.LabelPage3_C_or_A.Size = New System.Drawing.Size(100, 17)
+        Me.LabelPage3_C_or_A.TabIndex = 9
         Me.LabelPage3_C_or_A.Text = "C"
         '
         'LabelPage3_B_or_b
         '
         Me.LabelPage3_B_or_b.Location = New System.Drawing.Point(62, 140)
         Me.LabelPage3_B_or_b.Name = "LabelPage3_B_or_b"
-        Me.LabelPage3_B_or_b.Size = New System.Drawing.Size(100, PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX)
+        Me.LabelPage3_B_or_b.Size = New System.Drawing.Size(100, 17)
         Me.LabelPage3_B_or_b.TabIndex = 13
         Me.LabelPage3_B_or_b.Text = "B"
         '
@@ -443,7 +443,7 @@ Partial Class CConversionFunctionInput
         '
         Me.LabelPage3_A_or_hMax.Location = New System.Drawing.Point(62, 94)
         Me.LabelPage3_A_or_hMax.Name = "LabelPage3_A_or_hMax"
-        Me.LabelPage3_A_or_hMax.Size = New System.Drawing.Size(138, PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX)
+        Me.LabelPage3_A_or_hMax.Size = New System.Drawing.Size(138, 17)
         Me.LabelPage3_A_or_hMax.TabIndex = 12
         Me.LabelPage3_A_or_hMax.Text = "A"
         '
@@ -451,16 +451,16 @@ Partial Class CConversionFunctionInput
         '
         Me.ButtonPage3_Next.Location = New System.Drawing.Point(586, 13)
         Me.ButtonPage3_Next.Name = "ButtonPage3_Next"
-        Me.ButtonPage3_Next.Size = New System.Drawing.Size(75, PAGE4_BUTTON_IMPORT_INDEX)
+        Me.ButtonPage3_Next.Size = New System.Drawing.Size(75, 23)
         Me.ButtonPage3_Next.TabIndex = 2
         Me.ButtonPage3_Next.Text = ">>"
         Me.ButtonPage3_Next.UseVisualStyleBackColor = True
         '
         'ButtonPage3_Previous
         '
-        Me.ButtonPage3_Previous.Location = New System.Drawing.Point(445, PAGE_3_DENSITY_TEXT_INDEX)
+        Me.ButtonPage3_Previous.Location = New System.Drawing.Point(445, 15)
         Me.ButtonPage3_Previous.Name = "ButtonPage3_Previous"
-        Me.ButtonPage3_Previous.Size = New System.Drawing.Size(75, PAGE4_BUTTON_IMPORT_INDEX)
+        Me.ButtonPage3_Previous.Size = New System.Drawing.Size(75, 23)
         Me.ButtonPage3_Previous.TabIndex = 1
         Me.ButtonPage3_Previous.Text = "<<"
         Me.ButtonPage3_Previous.UseVisualStyleBackColor = True
@@ -469,9 +469,9 @@ Partial Class CConversionFunctionInput
         '
         Me.ComboBox_Page_3_Forms.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.ComboBox_Page_3_Forms.FormattingEnabled = True
-        Me.ComboBox_Page_3_Forms.Location = New System.Drawing.Point(58, PAGE_3_DENSITY_TEXT_INDEX)
+        Me.ComboBox_Page_3_Forms.Location = New System.Drawing.Point(58, 15)
         Me.ComboBox_Page_3_Forms.Name = "ComboBox_Page_3_Forms"
-        Me.ComboBox_Page_3_Forms.Size = New System.Drawing.Size(331, PAGE6_INFO_LABEL_COMMUNICATION_PROGRESS_TEXT_INDEX)
+        Me.ComboBox_Page_3_Forms.Size = New System.Drawing.Size(331, 21)
         Me.ComboBox_Page_3_Forms.TabIndex = 0
         '
         'LabelPage3_DegreeUnit
@@ -484,65 +484,65 @@ Partial Class CConversionFunctionInput
         '
         'LabelPage_3_R2
         '
-        Me.LabelPage_3_R2.Location = New System.Drawing.Point(PAGE4_BUTTON_IMPORT_INDEX, 249)
+        Me.LabelPage_3_R2.Location = New System.Drawing.Point(23, 249)
         Me.LabelPage_3_R2.Name = "LabelPage_3_R2"
-        Me.LabelPage_3_R2.Size = New System.Drawing.Size(146, PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX)
+        Me.LabelPage_3_R2.Size = New System.Drawing.Size(146, 17)
         Me.LabelPage_3_R2.TabIndex = 10
         Me.LabelPage_3_R2.Text = "R2"
         '
         'LabelPage_3_R1
         '
-        Me.LabelPage_3_R1.Location = New System.Drawing.Point(PAGE4_BUTTON_IMPORT_INDEX, 227)
+        Me.LabelPage_3_R1.Location = New System.Drawing.Point(23, 227)
         Me.LabelPage_3_R1.Name = "LabelPage_3_R1"
-        Me.LabelPage_3_R1.Size = New System.Drawing.Size(146, PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX)
+        Me.LabelPage_3_R1.Size = New System.Drawing.Size(146, 17)
         Me.LabelPage_3_R1.TabIndex = 9
         Me.LabelPage_3_R1.Text = "R1"
         '
         'LabelPage_3_F
         '
-        Me.LabelPage_3_F.Location = New System.Drawing.Point(PAGE4_BUTTON_IMPORT_INDEX, 204)
+        Me.LabelPage_3_F.Location = New System.Drawing.Point(23, 204)
         Me.LabelPage_3_F.Name = "LabelPage_3_F"
-        Me.LabelPage_3_F.Size = New System.Drawing.Size(146, PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX)
+        Me.LabelPage_3_F.Size = New System.Drawing.Size(146, 17)
         Me.LabelPage_3_F.TabIndex = 8
         Me.LabelPage_3_F.Text = "F"
         '
         'LabelPage_3_E
         '
-        Me.LabelPage_3_E.Location = New System.Drawing.Point(PAGE4_BUTTON_IMPORT_INDEX, 181)
+        Me.LabelPage_3_E.Location = New System.Drawing.Point(23, 181)
         Me.LabelPage_3_E.Name = "LabelPage_3_E"
-        Me.LabelPage_3_E.Size = New System.Drawing.Size(146, PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX)
+        Me.LabelPage_3_E.Size = New System.Drawing.Size(146, 17)
         Me.LabelPage_3_E.TabIndex = 7
         Me.LabelPage_3_E.Text = "E"
         '
         'LabelPage_3_D
         '
-        Me.LabelPage_3_D.Location = New System.Drawing.Point(PAGE4_BUTTON_IMPORT_INDEX, 159)
+        Me.LabelPage_3_D.Location = New System.Drawing.Point(23, 159)
         Me.LabelPage_3_D.Name = "LabelPage_3_D"
-        Me.LabelPage_3_D.Size = New System.Drawing.Size(146, PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX)
+        Me.LabelPage_3_D.Size = New System.Drawing.Size(146, 17)
         Me.LabelPage_3_D.TabIndex = 6
         Me.LabelPage_3_D.Text = "D"
         '
         'LabelPage_3_C
         '
-        Me.LabelPage_3_C.Location = New System.Drawing.Point(PAGE4_BUTTON_IMPORT_INDEX, 137)
+        Me.LabelPage_3_C.Location = New System.Drawing.Point(23, 137)
         Me.LabelPage_3_C.Name = "LabelPage_3_C"
-        Me.LabelPage_3_C.Size = New System.Drawing.Size(146, PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX)
+        Me.LabelPage_3_C.Size = New System.Drawing.Size(146, 17)
         Me.LabelPage_3_C.TabIndex = 5
         Me.LabelPage_3_C.Text = "C"
         '
         'LabelPage_3_B
         '
-        Me.LabelPage_3_B.Location = New System.Drawing.Point(PAGE4_BUTTON_IMPORT_INDEX, 115)
+        Me.LabelPage_3_B.Location = New System.Drawing.Point(23, 115)
         Me.LabelPage_3_B.Name = "LabelPage_3_B"
-        Me.LabelPage_3_B.Size = New System.Drawing.Size(146, PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX)
+        Me.LabelPage_3_B.Size = New System.Drawing.Size(146, 17)
         Me.LabelPage_3_B.TabIndex = 4
         Me.LabelPage_3_B.Text = "B"
         '
         'LabelPage_3_A
         '
-        Me.LabelPage_3_A.Location = New System.Drawing.Point(PAGE4_BUTTON_IMPORT_INDEX, 93)
+        Me.LabelPage_3_A.Location = New System.Drawing.Point(23, 93)
         Me.LabelPage_3_A.Name = "LabelPage_3_A"
-        Me.LabelPage_3_A.Size = New System.Drawing.Size(146, PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX)
+        Me.LabelPage_3_A.Size = New System.Drawing.Size(146, 17)
         Me.LabelPage_3_A.TabIndex = 3
         Me.LabelPage_3_A.Text = "A"
         '
@@ -550,7 +550,7 @@ Partial Class CConversionFunctionInput
         '
         Me.ButtonPage_3_Next.Location = New System.Drawing.Point(378, 37)
         Me.ButtonPage_3_Next.Name = "ButtonPage_3_Next"
-        Me.ButtonPage_3_Next.Size = New System.Drawing.Size(75, PAGE4_BUTTON_IMPORT_INDEX)
+        Me.ButtonPage_3_Next.Size = New System.Drawing.Size(75, 23)
         Me.ButtonPage_3_Next.TabIndex = 2
         Me.ButtonPage_3_Next.Text = ">>"
         Me.ButtonPage_3_Next.UseVisualStyleBackColor = True
@@ -559,7 +559,7 @@ Partial Class CConversionFunctionInput
         '
         Me.ButtonPage_3_Previous.Location = New System.Drawing.Point(297, 37)
         Me.ButtonPage_3_Previous.Name = "ButtonPage_3_Previous"
-        Me.ButtonPage_3_Previous.Size = New System.Drawing.Size(75, PAGE4_BUTTON_IMPORT_INDEX)
+        Me.ButtonPage_3_Previous.Size = New System.Drawing.Size(75, 23)
         Me.ButtonPage_3_Previous.TabIndex = 1
         Me.ButtonPage_3_Previous.Text = "<<"
         Me.ButtonPage_3_Previous.UseVisualStyleBackColor = True
@@ -594,7 +594,7 @@ Partial Class CConversionFunctionInput
         '
         Me.ButtonPage4_Import.Location = New System.Drawing.Point(4, 143)
         Me.ButtonPage4_Import.Name = "ButtonPage4_Import"
-        Me.ButtonPage4_Import.Size = New System.Drawing.Size(116, PAGE4_BUTTON_IMPORT_INDEX)
+        Me.ButtonPage4_Import.Size = New System.Drawing.Size(116, 23)
         Me.ButtonPage4_Import.TabIndex = 1
         Me.ButtonPage4_Import.Text = "Button1"
         Me.ButtonPage4_Import.UseVisualStyleBackColor = True
@@ -603,7 +603,7 @@ Partial Class CConversionFunctionInput
         '
         Me.ButtonPage4_Export.Location = New System.Drawing.Point(4, 107)
         Me.ButtonPage4_Export.Name = "ButtonPage4_Export"
-        Me.ButtonPage4_Export.Size = New System.Drawing.Size(116, PAGE4_BUTTON_IMPORT_INDEX)
+        Me.ButtonPage4_Export.Size = New System.Drawing.Size(116, 23)
         Me.ButtonPage4_Export.TabIndex = 0
         Me.ButtonPage4_Export.Text = "Button1"
         Me.ButtonPage4_Export.UseVisualStyleBackColor = True
@@ -636,7 +636,7 @@ Partial Class CConversionFunctionInput
         Me.PanelPage4ForDataGrid.Controls.Add(Me.conversion_table_warning_label)
         Me.PanelPage4ForDataGrid.Controls.Add(Me.conversion_table_warning_img)
         Me.PanelPage4ForDataGrid.Controls.Add(Me.C1FlexGridPage4)
-        Me.PanelPage4ForDataGrid.Location = New System.Drawing.Point(PAGE4_DELETE_ROW_INDEX, 0)
+        Me.PanelPage4ForDataGrid.Location = New System.Drawing.Point(25, 0)
         Me.PanelPage4ForDataGrid.Name = "PanelPage4ForDataGrid"
         Me.PanelPage4ForDataGrid.Size = New System.Drawing.Size(315, 308)
         Me.PanelPage4ForDataGrid.TabIndex = 0
@@ -655,18 +655,18 @@ Partial Class CConversionFunctionInput
         '
         'ButtonPage4_DeleteRow
         '
-        Me.ButtonPage4_DeleteRow.Location = New System.Drawing.Point(192, PAGE_3_DENSITY_UNIT_TEXT_INDEX)
+        Me.ButtonPage4_DeleteRow.Location = New System.Drawing.Point(192, 16)
         Me.ButtonPage4_DeleteRow.Name = "ButtonPage4_DeleteRow"
-        Me.ButtonPage4_DeleteRow.Size = New System.Drawing.Size(148, PAGE4_BUTTON_IMPORT_INDEX)
+        Me.ButtonPage4_DeleteRow.Size = New System.Drawing.Size(148, 23)
         Me.ButtonPage4_DeleteRow.TabIndex = 1
         Me.ButtonPage4_DeleteRow.Text = "Delete"
         Me.ButtonPage4_DeleteRow.UseVisualStyleBackColor = True
         '
         'ButtonPage4_InsertRow
         '
-        Me.ButtonPage4_InsertRow.Location = New System.Drawing.Point(PAGE4_DELETE_ROW_INDEX, PAGE_3_DENSITY_UNIT_TEXT_INDEX)
+        Me.ButtonPage4_InsertRow.Location = New System.Drawing.Point(25, 16)
         Me.ButtonPage4_InsertRow.Name = "ButtonPage4_InsertRow"
-        Me.ButtonPage4_InsertRow.Size = New System.Drawing.Size(148, PAGE4_BUTTON_IMPORT_INDEX)
+        Me.ButtonPage4_InsertRow.Size = New System.Drawing.Size(148, 23)
         Me.ButtonPage4_InsertRow.TabIndex = 0
         Me.ButtonPage4_InsertRow.Text = "Insert"
         Me.ButtonPage4_InsertRow.UseVisualStyleBackColor = True
@@ -683,7 +683,7 @@ Partial Class CConversionFunctionInput
         '
         'LabelPage5_1_Info
         '
-        Me.LabelPage5_1_Info.Location = New System.Drawing.Point(PAGE4_BUTTON_EXPORT_INDEX, PAGE6_INFO_LABEL_TEXT_INDEX)
+        Me.LabelPage5_1_Info.Location = New System.Drawing.Point(22, 20)
         Me.LabelPage5_1_Info.Name = "LabelPage5_1_Info"
         Me.LabelPage5_1_Info.Size = New System.Drawing.Size(460, 213)
         Me.LabelPage5_1_Info.TabIndex = 0
@@ -703,24 +703,24 @@ Partial Class CConversionFunctionInput
         '
         'LabelPage6_1_CommunicationProgress
         '
-        Me.LabelPage6_1_CommunicationProgress.Location = New System.Drawing.Point(PAGE4_BUTTON_EXPORT_INDEX, 37)
+        Me.LabelPage6_1_CommunicationProgress.Location = New System.Drawing.Point(22, 37)
         Me.LabelPage6_1_CommunicationProgress.Name = "LabelPage6_1_CommunicationProgress"
-        Me.LabelPage6_1_CommunicationProgress.Size = New System.Drawing.Size(669, PAGE4_BUTTON_EXPORT_INDEX)
+        Me.LabelPage6_1_CommunicationProgress.Size = New System.Drawing.Size(669, 22)
         Me.LabelPage6_1_CommunicationProgress.TabIndex = 3
         Me.LabelPage6_1_CommunicationProgress.Text = "Label1"
         Me.LabelPage6_1_CommunicationProgress.Visible = False
         '
         'ProgressBarPage6_1
         '
-        Me.ProgressBarPage6_1.Location = New System.Drawing.Point(PAGE4_DELETE_ROW_INDEX, 62)
+        Me.ProgressBarPage6_1.Location = New System.Drawing.Point(25, 62)
         Me.ProgressBarPage6_1.Name = "ProgressBarPage6_1"
-        Me.ProgressBarPage6_1.Size = New System.Drawing.Size(666, PAGE4_BUTTON_IMPORT_INDEX)
+        Me.ProgressBarPage6_1.Size = New System.Drawing.Size(666, 23)
         Me.ProgressBarPage6_1.TabIndex = 2
         Me.ProgressBarPage6_1.Visible = False
         '
         'LabelPage6_1_Info
         '
-        Me.LabelPage6_1_Info.Location = New System.Drawing.Point(PAGE4_BUTTON_EXPORT_INDEX, PAGE6_INFO_LABEL_TEXT_INDEX)
+        Me.LabelPage6_1_Info.Location = New System.Drawing.Point(22, 20)
         Me.LabelPage6_1_Info.Name = "LabelPage6_1_Info"
         Me.LabelPage6_1_Info.Size = New System.Drawing.Size(669, 33)
         Me.LabelPage6_1_Info.TabIndex = 0
@@ -735,7 +735,7 @@ Partial Class CConversionFunctionInput
         '
         Me.TextBoxDoublePage3_H.Location = New System.Drawing.Point(206, 114)
         Me.TextBoxDoublePage3_H.Name = "TextBoxDoublePage3_H"
-        Me.TextBoxDoublePage3_H.Size = New System.Drawing.Size(183, PAGE6_INFO_LABEL_TEXT_INDEX)
+        Me.TextBoxDoublePage3_H.Size = New System.Drawing.Size(183, 20)
         Me.TextBoxDoublePage3_H.TabIndex = 35
         Me.TextBoxDoublePage3_H.Text = "0.0"
         '
@@ -743,7 +743,7 @@ Partial Class CConversionFunctionInput
         '
         Me.TextBoxDoublePage3_Density.Location = New System.Drawing.Point(206, 335)
         Me.TextBoxDoublePage3_Density.Name = "TextBoxDoublePage3_Density"
-        Me.TextBoxDoublePage3_Density.Size = New System.Drawing.Size(183, PAGE6_INFO_LABEL_TEXT_INDEX)
+        Me.TextBoxDoublePage3_Density.Size = New System.Drawing.Size(183, 20)
         Me.TextBoxDoublePage3_Density.TabIndex = 29
         Me.TextBoxDoublePage3_Density.Text = "0.0"
         '
@@ -751,7 +751,7 @@ Partial Class CConversionFunctionInput
         '
         Me.TextBoxDoublePage3_R2_or_M.Location = New System.Drawing.Point(206, 274)
         Me.TextBoxDoublePage3_R2_or_M.Name = "TextBoxDoublePage3_R2_or_M"
-        Me.TextBoxDoublePage3_R2_or_M.Size = New System.Drawing.Size(183, PAGE6_INFO_LABEL_TEXT_INDEX)
+        Me.TextBoxDoublePage3_R2_or_M.Size = New System.Drawing.Size(183, 20)
         Me.TextBoxDoublePage3_R2_or_M.TabIndex = 11
         Me.TextBoxDoublePage3_R2_or_M.Text = "0.0"
         '
@@ -759,7 +759,7 @@ Partial Class CConversionFunctionInput
         '
         Me.TextBoxDoublePage3_R1_or_m.Location = New System.Drawing.Point(206, 251)
         Me.TextBoxDoublePage3_R1_or_m.Name = "TextBoxDoublePage3_R1_or_m"
-        Me.TextBoxDoublePage3_R1_or_m.Size = New System.Drawing.Size(183, PAGE6_INFO_LABEL_TEXT_INDEX)
+        Me.TextBoxDoublePage3_R1_or_m.Size = New System.Drawing.Size(183, 20)
         Me.TextBoxDoublePage3_R1_or_m.TabIndex = 10
         Me.TextBoxDoublePage3_R1_or_m.Text = "0.0"
         '
@@ -767,7 +767,7 @@ Partial Class CConversionFunctionInput
         '
         Me.TextBoxDoublePage3_F_or_L.Location = New System.Drawing.Point(206, 228)
         Me.TextBoxDoublePage3_F_or_L.Name = "TextBoxDoublePage3_F_or_L"
-        Me.TextBoxDoublePage3_F_or_L.Size = New System.Drawing.Size(183, PAGE6_INFO_LABEL_TEXT_INDEX)
+        Me.TextBoxDoublePage3_F_or_L.Size = New System.Drawing.Size(183, 20)
         Me.TextBoxDoublePage3_F_or_L.TabIndex = 8
         Me.TextBoxDoublePage3_F_or_L.Text = "0.0"
         '
@@ -775,7 +775,7 @@ Partial Class CConversionFunctionInput
         '
         Me.TextBoxDoublePage3_E_or_B.Location = New System.Drawing.Point(206, 205)
         Me.TextBoxDoublePage3_E_or_B.Name = "TextBoxDoublePage3_E_or_B"
-        Me.TextBoxDoublePage3_E_or_B.Size = New System.Drawing.Size(183, PAGE6_INFO_LABEL_TEXT_INDEX)
+        Me.TextBoxDoublePage3_E_or_B.Size = New System.Drawing.Size(183, 20)
         Me.TextBoxDoublePage3_E_or_B.TabIndex = 7
         Me.TextBoxDoublePage3_E_or_B.Text = "0.0"
         '
@@ -783,7 +783,7 @@ Partial Class CConversionFunctionInput
         '
         Me.TextBoxDoublePage3_D_or_P.Location = New System.Drawing.Point(206, 182)
         Me.TextBoxDoublePage3_D_or_P.Name = "TextBoxDoublePage3_D_or_P"
-        Me.TextBoxDoublePage3_D_or_P.Size = New System.Drawing.Size(183, PAGE6_INFO_LABEL_TEXT_INDEX)
+        Me.TextBoxDoublePage3_D_or_P.Size = New System.Drawing.Size(183, 20)
         Me.TextBoxDoublePage3_D_or_P.TabIndex = 6
         Me.TextBoxDoublePage3_D_or_P.Text = "0.0"
         '
@@ -791,7 +791,7 @@ Partial Class CConversionFunctionInput
         '
         Me.TextBoxDoublePage3_C_or_A.Location = New System.Drawing.Point(206, 160)
         Me.TextBoxDoublePage3_C_or_A.Name = "TextBoxDoublePage3_C_or_A"
-        Me.TextBoxDoublePage3_C_or_A.Size = New System.Drawing.Size(183, PAGE6_INFO_LABEL_TEXT_INDEX)
+        Me.TextBoxDoublePage3_C_or_A.Size = New System.Drawing.Size(183, 20)
         Me.TextBoxDoublePage3_C_or_A.TabIndex = 5
         Me.TextBoxDoublePage3_C_or_A.Text = "0.0"
         '
@@ -799,7 +799,7 @@ Partial Class CConversionFunctionInput
         '
         Me.TextBoxDoublePage3_B_or_b.Location = New System.Drawing.Point(206, 137)
         Me.TextBoxDoublePage3_B_or_b.Name = "TextBoxDoublePage3_B_or_b"
-        Me.TextBoxDoublePage3_B_or_b.Size = New System.Drawing.Size(183, PAGE6_INFO_LABEL_TEXT_INDEX)
+        Me.TextBoxDoublePage3_B_or_b.Size = New System.Drawing.Size(183, 20)
         Me.TextBoxDoublePage3_B_or_b.TabIndex = 4
         Me.TextBoxDoublePage3_B_or_b.Text = "0.0"
         '
@@ -807,7 +807,7 @@ Partial Class CConversionFunctionInput
         '
         Me.TextBoxDoublePage3_A_or_hMax.Location = New System.Drawing.Point(206, 91)
         Me.TextBoxDoublePage3_A_or_hMax.Name = "TextBoxDoublePage3_A_or_hMax"
-        Me.TextBoxDoublePage3_A_or_hMax.Size = New System.Drawing.Size(183, PAGE6_INFO_LABEL_TEXT_INDEX)
+        Me.TextBoxDoublePage3_A_or_hMax.Size = New System.Drawing.Size(183, 20)
         Me.TextBoxDoublePage3_A_or_hMax.TabIndex = 3
         Me.TextBoxDoublePage3_A_or_hMax.Text = "0.0"
         '
@@ -822,7 +822,7 @@ Partial Class CConversionFunctionInput
         Me.C1FlexGridPage4.Location = New System.Drawing.Point(0, 65)
         Me.C1FlexGridPage4.Name = "C1FlexGridPage4"
         Me.C1FlexGridPage4.Rows.Count = 51
-        Me.C1FlexGridPage4.Rows.DefaultSize = PAGE4_FLEX_GRID_HEADLINE_LEVEL_TEXT_INDEX
+        Me.C1FlexGridPage4.Rows.DefaultSize = 17
         Me.C1FlexGridPage4.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
         Me.C1FlexGridPage4.Size = New System.Drawing.Size(315, 240)
         Me.C1FlexGridPage4.StyleInfo = resources.GetString("C1FlexGridPage4.StyleInfo")
@@ -834,7 +834,7 @@ Partial Class CConversionFunctionInput
         Me.conversion_table_warning_label.Location = New System.Drawing.Point(41, 9)
         Me.conversion_table_warning_label.Margin = New System.Windows.Forms.Padding(3)
         Me.conversion_table_warning_label.Name = "conversion_table_warning_label"
-        Me.conversion_table_warning_label.Size = New System.Drawing.Size(271, MAX_CONVERSION_TABLE_SIZE)
+        Me.conversion_table_warning_label.Size = New System.Drawing.Size(271, 50)
         Me.conversion_table_warning_label.TabIndex = 45
         Me.conversion_table_warning_label.Text = "warning message"
         Me.conversion_table_warning_label.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
@@ -842,7 +842,7 @@ Partial Class CConversionFunctionInput
         'conversion_table_warning_img
         '
         Me.conversion_table_warning_img.Image = Global.DALNOTEC.HART.DTMFunctions.PrFunc_ha45B900.My.Resources.Resources.warning_32
-        Me.conversion_table_warning_img.Location = New System.Drawing.Point(3, PAGE4_FLEX_GRID_HEADLINE_NUMBER_TEXT_INDEX)
+        Me.conversion_table_warning_img.Location = New System.Drawing.Point(3, 18)
         Me.conversion_table_warning_img.Name = "conversion_table_warning_img"
         Me.conversion_table_warning_img.Size = New System.Drawing.Size(32, 32)
         Me.conversion_table_warning_img.TabIndex = 44
