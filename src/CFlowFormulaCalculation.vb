@@ -333,7 +333,7 @@ Public Class CFlowFormulaCalculation
             Case enumHART_Linearization_Type.fcVENTURI_FLUME
 
                 ' variable values in meters.
-                Dim ye739 As Double
+                Dim flowArea As Double
                 ' coefficient without units used as MAIN formula
                 Dim Xx As Double
 
@@ -359,7 +359,7 @@ Public Class CFlowFormulaCalculation
                         reductionCoefficient = (1 - 0.006 * L_Uppercase / b_LowerCase) * ((1 - 0.003 * L_Uppercase / hUnscaled) ^ (3 / 2))
 
                         ' flow cross-section
-                        ye739 = B_UpperCase * (P_Uppercase + hUnscaled)
+                        flowArea = B_UpperCase * (P_Uppercase + hUnscaled)
 
                         ' iterate recurrence formula
                         Try
@@ -372,9 +372,9 @@ Public Class CFlowFormulaCalculation
                             ' arbitrary value to verify if convergence exists in endless loops. Usually it is about 1200
                             Const cnPrecision As Double = 0.0001
 
-                            ' The search runs only while h * b * reductionCoefficient / ye739
+                            ' The search runs only while h * b * reductionCoefficient / flowArea
                             ' is below 0.93. Otherwise Xx stays 1.
-                            If (hUnscaled * b_LowerCase * reductionCoefficient / ye739) < 0.93 Then
+                            If (hUnscaled * b_LowerCase * reductionCoefficient / flowArea) < 0.93 Then
                                 Dim denominator As Double
                                 Dim numerator As Double
 
@@ -389,7 +389,7 @@ Public Class CFlowFormulaCalculation
                                     ' below about 1.1.
                                     numerator = (Xx ^ (2 / 3) - 1) ^ (1 / 2)
 
-                                    denominator = 2 * b_LowerCase * hUnscaled * Xx * reductionCoefficient / (3 ^ (3 / 2) * ye739)
+                                    denominator = 2 * b_LowerCase * hUnscaled * Xx * reductionCoefficient / (3 ^ (3 / 2) * flowArea)
 
                                     ' absolute difference between numerator and denominator
                                     If (numerator > denominator) Then
@@ -439,7 +439,7 @@ Public Class CFlowFormulaCalculation
 
                 Dim reductionCoefficient As Double
 
-                Dim ye739 As Double
+                Dim flowArea As Double
 
                 Dim Ix As Double
                 Dim bExitLoop As Boolean
@@ -471,9 +471,9 @@ Public Class CFlowFormulaCalculation
                         reductionCoefficient = (1 - 0.006 * deltah * L_Uppercase / b_LowerCase) * ((1 - 0.003 * L_Uppercase / hUnscaled) ^ (3 / 2))
 
                         ' flow cross-section
-                        ye739 = (P_Uppercase + hUnscaled) * (B_UpperCase + M_Uppercase * (P_Uppercase + hUnscaled))
+                        flowArea = (P_Uppercase + hUnscaled) * (B_UpperCase + M_Uppercase * (P_Uppercase + hUnscaled))
 
-                        ' ye739 above is the trapezoidal cross-section (P + h) * (B + M * (P +
+                        ' flowArea above is the trapezoidal cross-section (P + h) * (B + M * (P +
                         ' h)). Ix restarts at 1 for every row.
                         Ix = 1.0            'first approximation has value 1
 
@@ -501,7 +501,7 @@ Public Class CFlowFormulaCalculation
                             '========= iterate recurrence formula
                             Try
 
-                                If (hUnscaled * b_LowerCase * COR_X4 / ye739) < 0.93 Then
+                                If (hUnscaled * b_LowerCase * COR_X4 / flowArea) < 0.93 Then
                                     Dim denominator As Double
                                     bExitLoop = True
                                     ' Verify if exit condition
@@ -511,7 +511,7 @@ Public Class CFlowFormulaCalculation
                                     'loop Ix
                                     While bExitLoop
                                         numerator = (Ix ^ (2 / 3) - 1) ^ (1 / 2)
-                                        denominator = 2 * b_LowerCase * hUnscaled * Ix * COR_X4 / (3 ^ (3 / 2) * ye739)
+                                        denominator = 2 * b_LowerCase * hUnscaled * Ix * COR_X4 / (3 ^ (3 / 2) * flowArea)
 
                                         ' absolute difference between numerator and denominator
                                         If (numerator > denominator) Then
@@ -563,7 +563,7 @@ Public Class CFlowFormulaCalculation
                 Dim step_Unscale As Double
 
                 Dim teta As Double
-                Dim ye739 As Double
+                Dim flowArea As Double
 
                 Dim reductionCoefficient As Double
 
@@ -599,9 +599,9 @@ Public Class CFlowFormulaCalculation
                             ' up, it is a half circle plus a rectangle of width B. At depth
                             ' B/2 both give PI * B^2 / 8, so the area is continuous.
                             teta = Acos((B_UpperCase - 2 * (P_Uppercase + hUnscaled)) / B_UpperCase)
-                            ye739 = B_UpperCase ^ 2 / 4 * (teta - Sin(teta) * Cos(teta))
+                            flowArea = B_UpperCase ^ 2 / 4 * (teta - Sin(teta) * Cos(teta))
                         Else
-                            ye739 = PI * B_UpperCase ^ 2 / 8 + B_UpperCase * (P_Uppercase + hUnscaled - B_UpperCase / 2)
+                            flowArea = PI * B_UpperCase ^ 2 / 8 + B_UpperCase * (P_Uppercase + hUnscaled - B_UpperCase / 2)
                         End If
 
                         Ix = 1.0
@@ -625,7 +625,7 @@ Public Class CFlowFormulaCalculation
                             '========= iterate recurrence formula
 
                             Try
-                                If (hUnscaled * b_LowerCase * COR_X4 / ye739) < 0.93 Then
+                                If (hUnscaled * b_LowerCase * COR_X4 / flowArea) < 0.93 Then
                                     Dim denominator As Double
                                     bExitLoop = True
                                     ' Verify if exit condition
@@ -633,7 +633,7 @@ Public Class CFlowFormulaCalculation
                                     ' When nIter reach a MAX VALUE I will stop
                                     While bExitLoop
                                         numerator = (Ix ^ (2 / 3) - 1) ^ (1 / 2)
-                                        denominator = (2 * b_LowerCase * hUnscaled * Ix * COR_X4 / (3 ^ (3 / 2) * ye739))
+                                        denominator = (2 * b_LowerCase * hUnscaled * Ix * COR_X4 / (3 ^ (3 / 2) * flowArea))
                                         ' absolute difference between numerator and denominator
                                         If (numerator > denominator) Then
                                             numerator = numerator - denominator
