@@ -68,7 +68,6 @@ Public Class CFlowFormulaCalculation
         Dim e As Double
 
         Dim Q As Double
-        Dim hAct As Double
 
         Dim UnitStart As Double
 
@@ -196,9 +195,8 @@ Public Class CFlowFormulaCalculation
                     ' Power law Q = K * h^E in basic units. Example: K = 0.679, E = 1.521 and
                     ' h = 0.2 m give Q of about 0.0587.
                     Q = Flomeko_K * (hUnscaled ^ Flomeko_E)
-                    hAct = hUnscaled
                     Dim conversionParam As New CConversionParameter( _
-                        UnitConversion.ConvertBasicValueInUserUnitValue(a_Env, a_LengthUnitTableName, hAct, a_LengthUnit), _
+                        UnitConversion.ConvertBasicValueInUserUnitValue(a_Env, a_LengthUnitTableName, hUnscaled, a_LengthUnit), _
                         UnitConversion.ConvertBasicValueInUserUnitValue(a_Env, a_FlowUnitTableName, Q, a_ConversionUnit) _
                         )
                     FCT(countPointCalculation) = conversionParam
