@@ -89,8 +89,7 @@ Public Class CColorPicker
         Get
             ' The collection belongs to a separate ComboBox, so adding to it never changes
             ' this control's list.
-            Dim newObjectCollection = New ComboBox.ObjectCollection(New ComboBox)
-            Return (newObjectCollection)
+            Return New ComboBox.ObjectCollection(New ComboBox)
         End Get
     End Property
 End Class
