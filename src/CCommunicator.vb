@@ -528,8 +528,8 @@ Public Class CCommunicator
             Dim sItems(1) As String
             ' The first two items after the section key, mapping and group status, are always
             ' requested. Detailed status items are added only for set bits.
-            sItems(0) = Me.m_args(iKeyOfSectionStart + 1).CommunicationItem
-            sItems(1) = Me.m_args(iKeyOfSectionStart + 2).CommunicationItem
+            sItems(0) = Me.m_args(iKeyOfSectionStart + MAPPING_INDEX).CommunicationItem
+            sItems(1) = Me.m_args(iKeyOfSectionStart + GROUP_STATUS_CMD48_INDEX).CommunicationItem
 
             ' BitArray takes the four bytes least significant bit first, so bit i is bit (i Mod 8)
             ' of byte (i \ 8). For example, byte 0 = &H05 sets bits 0 and 2, which adds the
@@ -539,7 +539,7 @@ Public Class CCommunicator
             For i As Integer = 0 To 31
                 If (oBits.Get(i)) Then
                     ReDim Preserve sItems(sItems.Length)
-                    sItems(sItems.Length - 1) = Me.m_args(iKeyOfSectionStart + 3 + i).CommunicationItem
+                    sItems(sItems.Length - 1) = Me.m_args(iKeyOfSectionStart + DETAILED_STATUS_0_INDEX + i).CommunicationItem
                 End If
             Next
             Me.m_CurrentState = CommState.ReadExtendedDeviceStatus
@@ -648,13 +648,13 @@ Public Class CCommunicator
                     ' This counter decides whether configuration, conversion table and empty
                     ' spectrum are read again in this cycle. It is compared with the count stored
                     ' when the last cycle completed.
-                    Me.m_CurrentCofigurationChangeCount = CLng(m_args(iKeyOfSectionStart + 1).Value)
+                    Me.m_CurrentCofigurationChangeCount = CLng(m_args(iKeyOfSectionStart + PARAM_CONFIGURATION_CHANGE_COUNTER_INDEX).Value)
 
-                    Dim byte_0 As Integer = m_args(iKeyOfSectionStart + 2).IntValue
-                    Dim byte_1 As Integer = m_args(iKeyOfSectionStart + 3).IntValue
-                    Dim byte_2 As Integer = m_args(iKeyOfSectionStart + 4).IntValue
-                    Dim byte_3 As Integer = m_args(iKeyOfSectionStart + 5).IntValue
-                    Dim byte_4 As Integer = m_args(iKeyOfSectionStart + 6).IntValue
+                    Dim byte_0 As Integer = m_args(iKeyOfSectionStart + PARAM_CMD_48_BYTE_0).IntValue
+                    Dim byte_1 As Integer = m_args(iKeyOfSectionStart + PARAM_CMD_48_BYTE_1).IntValue
+                    Dim byte_2 As Integer = m_args(iKeyOfSectionStart + PARAM_CMD_48_BYTE_2).IntValue
+                    Dim byte_3 As Integer = m_args(iKeyOfSectionStart + PARAM_CMD_48_BYTE_3).IntValue
+                    Dim byte_4 As Integer = m_args(iKeyOfSectionStart + PARAM_CMD_48_BYTE_4).IntValue
                     Dim byte_5 As Integer = m_args(iKeyOfSectionStart + PARAM_CMD_48_BYTE_5).IntValue
                     ' The conversion to Byte needs values from 0 to 255. Outside that range it
                     ' throws an OverflowException under default integer overflow checking.
@@ -696,7 +696,7 @@ Public Class CCommunicator
                     ' entry i aligned with bit i no matter which items were actually read.
                     For i As Integer = 0 To 31
                         If (oBits.Get(i)) Then
-                            m_ErrorData.addDetailedStatus(Me.m_args(iKeyOfSectionStart + 3 + i).IntValue)
+                            m_ErrorData.addDetailedStatus(Me.m_args(iKeyOfSectionStart + DETAILED_STATUS_0_INDEX + i).IntValue)
                         Else
                             m_ErrorData.addDetailedStatus(0)
                         End If
