@@ -974,8 +974,8 @@ Public Class CCommunicator
                         ' are stored: measured distance and linearized distance. For pair i = 2
                         ' these are the key index + 10 and + 12. The first and third are read but
                         ' not kept here.
-                        Me.m_ConversionTableMeasuredDistance(i) = m_args(iKeyOfSectionStart + 2 + 4 * i).DoubleValue
-                        Me.m_ConversionTableLinearizedDistance(i) = m_args(iKeyOfSectionStart + 4 + 4 * i).DoubleValue
+                        Me.m_ConversionTableMeasuredDistance(i) = m_args(iKeyOfSectionStart + 2 + SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK * i).DoubleValue
+                        Me.m_ConversionTableLinearizedDistance(i) = m_args(iKeyOfSectionStart + 4 + SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK * i).DoubleValue
                     Next
 
 
@@ -1120,10 +1120,10 @@ Public Class CCommunicator
         Dim sItems(m_ConversionTableNumberDataPairs * SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK - 1) As String
 
         For i As Integer = 0 To Me.m_ConversionTableNumberDataPairs - 1
-            sItems(i * 4 + 0) = m_args(iKeyOfSectionStart + 1 + 4 * i).CommunicationItem
-            sItems(i * 4 + 1) = m_args(iKeyOfSectionStart + 2 + 4 * i).CommunicationItem
-            sItems(i * 4 + 2) = m_args(iKeyOfSectionStart + 3 + 4 * i).CommunicationItem
-            sItems(i * 4 + 3) = m_args(iKeyOfSectionStart + 4 + 4 * i).CommunicationItem
+            sItems(i * SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK + 0) = m_args(iKeyOfSectionStart + 1 + SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK * i).CommunicationItem
+            sItems(i * SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK + 1) = m_args(iKeyOfSectionStart + 2 + SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK * i).CommunicationItem
+            sItems(i * SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK + 2) = m_args(iKeyOfSectionStart + 3 + SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK * i).CommunicationItem
+            sItems(i * SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK + 3) = m_args(iKeyOfSectionStart + 4 + SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK * i).CommunicationItem
         Next
 
         'no enterprise and long range device 
