@@ -79,9 +79,6 @@ Partial Public Class CConversionFunctionEdit
 
     Private Const KEY_COMMUNICATIONINFORMATION_AND_WRITE_START As String = "COM_INFORMATION_AND_WRITE_START"
     Private Const CONVERSION_TABLE_DEVICE_VARIABLE_CODE_INDEX As Integer = 1
-    ''' <summary>
-    ''' Under the text key, this offset also names the number column caption.
-    ''' </summary>
     Private Const NUMBER_OF_CONVERSION_TABLE_VALUES_IN_USE_INDEX As Integer = 2
 
     ''' <summary>
@@ -335,9 +332,7 @@ Partial Public Class CConversionFunctionEdit
 
         Dim startindex As Integer = ArgIndex(FunctionArguments, KEY_TEXT_START)
 
-        ' The number column caption uses offset 2 under the text key. This is the same value as
-        ' FLEX_GRID_HEADLINE_NUMBER_TEXT_INDEX.
-        Me.C1FlexGrid.Cols(0).Caption = Translator.GetEntry(FunctionArguments(startindex + NUMBER_OF_CONVERSION_TABLE_VALUES_IN_USE_INDEX).Value)
+        Me.C1FlexGrid.Cols(0).Caption = Translator.GetEntry(FunctionArguments(startindex + FLEX_GRID_HEADLINE_NUMBER_TEXT_INDEX).Value)
         Me.Label_CommunicationProgress.Text = Translator.GetEntry(FunctionArguments(startindex + INFO_LABEL_COMMUNICATION_PROGRESS_TEXT_INDEX).Value)
 
         SetLanguage_LengthUnit(a_strLanguage)
@@ -1115,7 +1110,7 @@ Partial Public Class CConversionFunctionEdit
 
         Dim startindex As Integer = ArgIndex(FunctionArguments, KEY_TEXT_START)
 
-        Me.C1FlexGrid.Cols(0).Caption = Translator.GetEntry(FunctionArguments(startindex + NUMBER_OF_CONVERSION_TABLE_VALUES_IN_USE_INDEX).Value)
+        Me.C1FlexGrid.Cols(0).Caption = Translator.GetEntry(FunctionArguments(startindex + FLEX_GRID_HEADLINE_NUMBER_TEXT_INDEX).Value)
 
         Dim result As DialogResult = AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(startindex + REMOVE_TABLE_QUESTION).Value), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
 
