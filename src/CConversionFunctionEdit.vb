@@ -167,10 +167,10 @@ Partial Public Class CConversionFunctionEdit
 
 
         Me.C1FlexGrid.Rows.Count = MAX_CONVERSION_TABLE_SIZE + C1FlexGrid.Rows.Fixed
-        Me.C1FlexGrid.Cols(0).StyleDisplay.BackColor = Color.LightGray
+        Me.C1FlexGrid.Cols(FLEXGRID_NUMBER_COLUMN_INDEX).StyleDisplay.BackColor = Color.LightGray
 
         For i As Integer = 1 To MAX_CONVERSION_TABLE_SIZE
-            Me.C1FlexGrid.Item(i, 0) = i
+            Me.C1FlexGrid.Item(i, FLEXGRID_NUMBER_COLUMN_INDEX) = i
         Next i
 
         Me.ButtonInsertRow.Enabled = False
@@ -294,9 +294,9 @@ Partial Public Class CConversionFunctionEdit
         Dim strConversion As String = ""
 
         If m_Length_Unit_Collection.getUnitTextByUnitCode(m_Length_Unit) <> "" Then
-            Me.C1FlexGrid.Cols(1).Caption = (strLevel + " [" + m_Length_Unit_Collection.getUnitTextByUnitCode(m_Length_Unit) + "]")
+            Me.C1FlexGrid.Cols(FLEXGRID_LEVEL_COLUMN_INDEX).Caption = (strLevel + " [" + m_Length_Unit_Collection.getUnitTextByUnitCode(m_Length_Unit) + "]")
         Else
-            Me.C1FlexGrid.Cols(1).Caption = strLevel
+            Me.C1FlexGrid.Cols(FLEXGRID_LEVEL_COLUMN_INDEX).Caption = strLevel
         End If
 
         Select Case (m_ConversionTableType)
@@ -313,11 +313,11 @@ Partial Public Class CConversionFunctionEdit
 
         If strConversion <> "" Then
 
-            Me.C1FlexGrid.Cols(2).Caption = (strConversion + " [" + m_Conversion_Unit_Collection.getUnitTextByUnitCode(m_Conversion_Unit) + "]")
+            Me.C1FlexGrid.Cols(FLEXGRID_CONVERSION_COLUMN_INDEX).Caption = (strConversion + " [" + m_Conversion_Unit_Collection.getUnitTextByUnitCode(m_Conversion_Unit) + "]")
 
         Else
 
-            Me.C1FlexGrid.Cols(2).Caption() = Translator.GetEntry(FunctionArguments(startindex + CONVERSION_TEXT_INDEX).Value)
+            Me.C1FlexGrid.Cols(FLEXGRID_CONVERSION_COLUMN_INDEX).Caption() = Translator.GetEntry(FunctionArguments(startindex + CONVERSION_TEXT_INDEX).Value)
 
         End If
 
@@ -332,7 +332,7 @@ Partial Public Class CConversionFunctionEdit
 
         Dim startindex As Integer = ArgIndex(FunctionArguments, KEY_TEXT_START)
 
-        Me.C1FlexGrid.Cols(0).Caption = Translator.GetEntry(FunctionArguments(startindex + FLEX_GRID_HEADLINE_NUMBER_TEXT_INDEX).Value)
+        Me.C1FlexGrid.Cols(FLEXGRID_NUMBER_COLUMN_INDEX).Caption = Translator.GetEntry(FunctionArguments(startindex + FLEX_GRID_HEADLINE_NUMBER_TEXT_INDEX).Value)
         Me.Label_CommunicationProgress.Text = Translator.GetEntry(FunctionArguments(startindex + INFO_LABEL_COMMUNICATION_PROGRESS_TEXT_INDEX).Value)
 
         SetLanguage_LengthUnit(a_strLanguage)
@@ -373,7 +373,7 @@ Partial Public Class CConversionFunctionEdit
         For i As Integer = 1 To MAX_CONVERSION_TABLE_SIZE
 
             Me.C1FlexGrid.Rows.Add()
-            Me.C1FlexGrid.Item(i, 0) = i
+            Me.C1FlexGrid.Item(i, FLEXGRID_NUMBER_COLUMN_INDEX) = i
 
         Next i
 
@@ -394,8 +394,8 @@ Partial Public Class CConversionFunctionEdit
 
         For i = 0 To Me.C1FlexGrid.Rows.Count - 2
 
-            If Not IsNothing(Me.C1FlexGrid.Item(i + 1, 1)) Then
-                DataTable(i) = Me.C1FlexGrid.Item(i + 1, 1)
+            If Not IsNothing(Me.C1FlexGrid.Item(i + 1, FLEXGRID_LEVEL_COLUMN_INDEX)) Then
+                DataTable(i) = Me.C1FlexGrid.Item(i + 1, FLEXGRID_LEVEL_COLUMN_INDEX)
             Else
                 DataTable(i) = Double.NaN
             End If
@@ -406,9 +406,9 @@ Partial Public Class CConversionFunctionEdit
 
         For i = 0 To Me.C1FlexGrid.Rows.Count - 2
 
-            If Not IsNothing(Me.C1FlexGrid.Item(i + 1, 2)) Then
+            If Not IsNothing(Me.C1FlexGrid.Item(i + 1, FLEXGRID_CONVERSION_COLUMN_INDEX)) Then
 
-                DataTable(i) = Me.C1FlexGrid.Item(i + 1, 2)
+                DataTable(i) = Me.C1FlexGrid.Item(i + 1, FLEXGRID_CONVERSION_COLUMN_INDEX)
 
             Else
 
@@ -527,25 +527,25 @@ Partial Public Class CConversionFunctionEdit
                         If Not IsNothing(conversionTableStrings(0)) Then
                             ' Values are stored as text rounded to three decimals before they are
                             ' compared. 0.12345, for example, is stored and compared as 0.123.
-                            Me.C1FlexGrid.Item(currRow, 1) = String.Format(FLEX_GRID_FORMAT, CDbl(conversionTableStrings(0)))
+                            Me.C1FlexGrid.Item(currRow, FLEXGRID_LEVEL_COLUMN_INDEX) = String.Format(FLEX_GRID_FORMAT, CDbl(conversionTableStrings(0)))
                         End If
 
                         If Not IsNothing(conversionTableStrings(1)) Then
-                            Me.C1FlexGrid.Item(currRow, 2) = String.Format(FLEX_GRID_FORMAT, CDbl(conversionTableStrings(1)))
+                            Me.C1FlexGrid.Item(currRow, FLEXGRID_CONVERSION_COLUMN_INDEX) = String.Format(FLEX_GRID_FORMAT, CDbl(conversionTableStrings(1)))
                         End If
 
                         ' The first data row has no neighbour to compare with. Here equal
                         ' neighbours pass, while the grid edit and write checks refuse them.
                         If ImportIndex > 1 Then
-                            If ((CDbl(Me.C1FlexGrid.Item(currRow, 1)) < CDbl(Me.C1FlexGrid.Item(currRow - 1, 1))) Or (CDbl(Me.C1FlexGrid.Item(currRow, 1)) < 0)) Then
+                            If ((CDbl(Me.C1FlexGrid.Item(currRow, FLEXGRID_LEVEL_COLUMN_INDEX)) < CDbl(Me.C1FlexGrid.Item(currRow - 1, FLEXGRID_LEVEL_COLUMN_INDEX))) Or (CDbl(Me.C1FlexGrid.Item(currRow, FLEXGRID_LEVEL_COLUMN_INDEX)) < 0)) Then
                                 ' The offending row is cleared and the import ends. Earlier rows
                                 ' stay, and later lines are not read.
-                                Me.C1FlexGrid.Item(ImportIndex, 1) = Nothing
-                                Me.C1FlexGrid.Item(ImportIndex, 2) = Nothing
+                                Me.C1FlexGrid.Item(ImportIndex, FLEXGRID_LEVEL_COLUMN_INDEX) = Nothing
+                                Me.C1FlexGrid.Item(ImportIndex, FLEXGRID_CONVERSION_COLUMN_INDEX) = Nothing
                                 Return
-                            ElseIf ((CDbl(Me.C1FlexGrid.Item(currRow, 2)) < CDbl(Me.C1FlexGrid.Item(currRow - 1, 2))) Or (CDbl(Me.C1FlexGrid.Item(currRow, 2)) < 0)) Then
-                                Me.C1FlexGrid.Item(ImportIndex, 1) = Nothing
-                                Me.C1FlexGrid.Item(ImportIndex, 2) = Nothing
+                            ElseIf ((CDbl(Me.C1FlexGrid.Item(currRow, FLEXGRID_CONVERSION_COLUMN_INDEX)) < CDbl(Me.C1FlexGrid.Item(currRow - 1, FLEXGRID_CONVERSION_COLUMN_INDEX))) Or (CDbl(Me.C1FlexGrid.Item(currRow, FLEXGRID_CONVERSION_COLUMN_INDEX)) < 0)) Then
+                                Me.C1FlexGrid.Item(ImportIndex, FLEXGRID_LEVEL_COLUMN_INDEX) = Nothing
+                                Me.C1FlexGrid.Item(ImportIndex, FLEXGRID_CONVERSION_COLUMN_INDEX) = Nothing
                                 Return
                             End If
                         End If
@@ -652,9 +652,9 @@ Partial Public Class CConversionFunctionEdit
 
                 ' Only rows with both cells filled are exported. Rows with one cell filled are
                 ' skipped.
-                If Not IsNothing(Me.C1FlexGrid.Item(Index + 1, 1)) And Not IsNothing(Me.C1FlexGrid.Item(Index + 1, 2)) Then
-                    Dim strLevel As String = CDbl(Me.C1FlexGrid.Item(Index + 1, 1)).ToString
-                    Dim strConversion As String = CDbl(Me.C1FlexGrid.Item(Index + 1, 2)).ToString
+                If Not IsNothing(Me.C1FlexGrid.Item(Index + 1, FLEXGRID_LEVEL_COLUMN_INDEX)) And Not IsNothing(Me.C1FlexGrid.Item(Index + 1, FLEXGRID_CONVERSION_COLUMN_INDEX)) Then
+                    Dim strLevel As String = CDbl(Me.C1FlexGrid.Item(Index + 1, FLEXGRID_LEVEL_COLUMN_INDEX)).ToString
+                    Dim strConversion As String = CDbl(Me.C1FlexGrid.Item(Index + 1, FLEXGRID_CONVERSION_COLUMN_INDEX)).ToString
 
                     strArr(strArr.Length - 1) = (strLevel + ";" + strConversion)
                     ReDim Preserve strArr(strArr.Length)
@@ -691,13 +691,13 @@ Partial Public Class CConversionFunctionEdit
 
         For row As Integer = Me.C1FlexGrid.Rows.Count - 2 To a_RowIndex Step -1
 
-            Me.C1FlexGrid.Item(row + 1, 1) = Me.C1FlexGrid.Item(row, 1)
-            Me.C1FlexGrid.Item(row + 1, 2) = Me.C1FlexGrid.Item(row, 2)
+            Me.C1FlexGrid.Item(row + 1, FLEXGRID_LEVEL_COLUMN_INDEX) = Me.C1FlexGrid.Item(row, FLEXGRID_LEVEL_COLUMN_INDEX)
+            Me.C1FlexGrid.Item(row + 1, FLEXGRID_CONVERSION_COLUMN_INDEX) = Me.C1FlexGrid.Item(row, FLEXGRID_CONVERSION_COLUMN_INDEX)
 
         Next row
 
-        Me.C1FlexGrid.Item(a_RowIndex, 1) = Nothing
-        Me.C1FlexGrid.Item(a_RowIndex, 2) = Nothing
+        Me.C1FlexGrid.Item(a_RowIndex, FLEXGRID_LEVEL_COLUMN_INDEX) = Nothing
+        Me.C1FlexGrid.Item(a_RowIndex, FLEXGRID_CONVERSION_COLUMN_INDEX) = Nothing
 
     End Sub
 
@@ -709,13 +709,13 @@ Partial Public Class CConversionFunctionEdit
 
         For row As Integer = a_RowIndex To Me.C1FlexGrid.Rows.Count - 2
 
-            Me.C1FlexGrid.Item(row, 1) = Me.C1FlexGrid.Item(row + 1, 1)
-            Me.C1FlexGrid.Item(row, 2) = Me.C1FlexGrid.Item(row + 1, 2)
+            Me.C1FlexGrid.Item(row, FLEXGRID_LEVEL_COLUMN_INDEX) = Me.C1FlexGrid.Item(row + 1, FLEXGRID_LEVEL_COLUMN_INDEX)
+            Me.C1FlexGrid.Item(row, FLEXGRID_CONVERSION_COLUMN_INDEX) = Me.C1FlexGrid.Item(row + 1, FLEXGRID_CONVERSION_COLUMN_INDEX)
 
         Next row
 
-        Me.C1FlexGrid.Item(Me.C1FlexGrid.Rows.Count() - 1, 1) = Nothing
-        Me.C1FlexGrid.Item(Me.C1FlexGrid.Rows.Count() - 1, 2) = Nothing
+        Me.C1FlexGrid.Item(Me.C1FlexGrid.Rows.Count() - 1, FLEXGRID_LEVEL_COLUMN_INDEX) = Nothing
+        Me.C1FlexGrid.Item(Me.C1FlexGrid.Rows.Count() - 1, FLEXGRID_CONVERSION_COLUMN_INDEX) = Nothing
 
     End Sub
 
@@ -1029,8 +1029,8 @@ Partial Public Class CConversionFunctionEdit
 
                 For index As Integer = 0 To m_MaximumValuePairsToRead - 1
 
-                    Me.C1FlexGrid.Item(index + 1, 1) = m_ImportFile.LinearizationTables((0)).MeasuredDistance(index)
-                    Me.C1FlexGrid.Item(index + 1, 2) = m_ImportFile.LinearizationTables((0)).LinearizedDistance(index)
+                    Me.C1FlexGrid.Item(index + 1, FLEXGRID_LEVEL_COLUMN_INDEX) = m_ImportFile.LinearizationTables((0)).MeasuredDistance(index)
+                    Me.C1FlexGrid.Item(index + 1, FLEXGRID_CONVERSION_COLUMN_INDEX) = m_ImportFile.LinearizationTables((0)).LinearizedDistance(index)
 
                 Next index
 
@@ -1081,11 +1081,11 @@ Partial Public Class CConversionFunctionEdit
 
 
                 If (m_ImportFile.LinearizationTables((i)) IsNot Nothing) Then
-                    Me.C1FlexGrid.Item(Index + 1, 1) = m_ImportFile.LinearizationTables((i)).MeasuredDistance(Index)
+                    Me.C1FlexGrid.Item(Index + 1, FLEXGRID_LEVEL_COLUMN_INDEX) = m_ImportFile.LinearizationTables((i)).MeasuredDistance(Index)
                 End If
 
                 If (m_ImportFile.LinearizationTables((i)) IsNot Nothing) Then
-                    Me.C1FlexGrid.Item(Index + 1, 2) = m_ImportFile.LinearizationTables((i)).LinearizedDistance(Index)
+                    Me.C1FlexGrid.Item(Index + 1, FLEXGRID_CONVERSION_COLUMN_INDEX) = m_ImportFile.LinearizationTables((i)).LinearizedDistance(Index)
                 End If
 
                 Call Me.UploadFlexGridToChart()
@@ -1110,7 +1110,7 @@ Partial Public Class CConversionFunctionEdit
 
         Dim startindex As Integer = ArgIndex(FunctionArguments, KEY_TEXT_START)
 
-        Me.C1FlexGrid.Cols(0).Caption = Translator.GetEntry(FunctionArguments(startindex + FLEX_GRID_HEADLINE_NUMBER_TEXT_INDEX).Value)
+        Me.C1FlexGrid.Cols(FLEXGRID_NUMBER_COLUMN_INDEX).Caption = Translator.GetEntry(FunctionArguments(startindex + FLEX_GRID_HEADLINE_NUMBER_TEXT_INDEX).Value)
 
         Dim result As DialogResult = AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(startindex + REMOVE_TABLE_QUESTION).Value), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
 
@@ -1426,7 +1426,7 @@ Partial Public Class CConversionFunctionEdit
 
         For count As Integer = 1 To Me.C1FlexGrid.Rows.Count - 1
 
-            If (Not IsNothing(Me.C1FlexGrid.Item(count, 1)) And Not IsNothing(Me.C1FlexGrid.Item(count, 2))) Then
+            If (Not IsNothing(Me.C1FlexGrid.Item(count, FLEXGRID_LEVEL_COLUMN_INDEX)) And Not IsNothing(Me.C1FlexGrid.Item(count, FLEXGRID_CONVERSION_COLUMN_INDEX))) Then
                 number = number + 1
             End If
 
@@ -1453,8 +1453,8 @@ Partial Public Class CConversionFunctionEdit
 
         For count As Integer = 1 To Me.C1FlexGrid.Rows.Count - 1
 
-            Dim isLevelEmpty As Boolean = IsNothing(Me.C1FlexGrid.Item(count, 1))
-            Dim isConversionEmpty As Boolean = IsNothing(Me.C1FlexGrid.Item(count, 2))
+            Dim isLevelEmpty As Boolean = IsNothing(Me.C1FlexGrid.Item(count, FLEXGRID_LEVEL_COLUMN_INDEX))
+            Dim isConversionEmpty As Boolean = IsNothing(Me.C1FlexGrid.Item(count, FLEXGRID_CONVERSION_COLUMN_INDEX))
 
             If isLevelEmpty <> isConversionEmpty Then
 
@@ -1464,7 +1464,7 @@ Partial Public Class CConversionFunctionEdit
 
             End If
 
-            If Not isLevelEmpty AndAlso CDbl(Me.C1FlexGrid.Item(count, 1)) < 0 Then
+            If Not isLevelEmpty AndAlso CDbl(Me.C1FlexGrid.Item(count, FLEXGRID_LEVEL_COLUMN_INDEX)) < 0 Then
 
                 isValid = False
                 Dim startindex As Integer = ArgIndex(FunctionArguments, KEY_ERROR_TEXT_START)
@@ -1472,7 +1472,7 @@ Partial Public Class CConversionFunctionEdit
 
             End If
 
-            If Not isConversionEmpty AndAlso CDbl(Me.C1FlexGrid.Item(count, 2)) < 0 Then
+            If Not isConversionEmpty AndAlso CDbl(Me.C1FlexGrid.Item(count, FLEXGRID_CONVERSION_COLUMN_INDEX)) < 0 Then
 
                 isValid = False
                 Dim startindex As Integer = ArgIndex(FunctionArguments, KEY_ERROR_TEXT_START)
@@ -1499,9 +1499,9 @@ Partial Public Class CConversionFunctionEdit
 
         For row As Integer = 2 To Me.C1FlexGrid.Rows.Count - 1
 
-            If Not IsNothing(Me.C1FlexGrid.Item(row - 1, 1)) Then
+            If Not IsNothing(Me.C1FlexGrid.Item(row - 1, FLEXGRID_LEVEL_COLUMN_INDEX)) Then
 
-                Dim PreviousLevel As Double = CDbl(Me.C1FlexGrid.Item(row - 1, 1))
+                Dim PreviousLevel As Double = CDbl(Me.C1FlexGrid.Item(row - 1, FLEXGRID_LEVEL_COLUMN_INDEX))
 
                 If PreviousLevel > MaxLevelValue Then
                     MaxLevelValue = PreviousLevel
@@ -1509,7 +1509,7 @@ Partial Public Class CConversionFunctionEdit
 
             End If
 
-            If Not IsNothing(Me.C1FlexGrid.Item(row, 1)) AndAlso CDbl(Me.C1FlexGrid.Item(row, 1)) <= MaxLevelValue Then
+            If Not IsNothing(Me.C1FlexGrid.Item(row, FLEXGRID_LEVEL_COLUMN_INDEX)) AndAlso CDbl(Me.C1FlexGrid.Item(row, FLEXGRID_LEVEL_COLUMN_INDEX)) <= MaxLevelValue Then
 
                 Dim startindex As Integer = ArgIndex(FunctionArguments, KEY_ERROR_TEXT_START)
                 AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(startindex + ENTER_VALUE_GREATER_INDEX).Value) + " " + MaxLevelValue.ToString + "     " + Translator.GetEntry(FunctionArguments(startindex + ROW_NUMBER_INDEX).Value) + ": " + row.ToString, "Conversion Table", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
@@ -1520,9 +1520,9 @@ Partial Public Class CConversionFunctionEdit
             ' The conversion maximum and check are tied to the level cell being filled.
             ' ArePairsEachValid separately requires both cells of a row to be filled or both
             ' empty.
-            If Not IsNothing(Me.C1FlexGrid.Item(row - 1, 1)) Then
+            If Not IsNothing(Me.C1FlexGrid.Item(row - 1, FLEXGRID_LEVEL_COLUMN_INDEX)) Then
 
-                Dim PreviousConversion As Double = CDbl(Me.C1FlexGrid.Item(row - 1, 2))
+                Dim PreviousConversion As Double = CDbl(Me.C1FlexGrid.Item(row - 1, FLEXGRID_CONVERSION_COLUMN_INDEX))
 
                 If PreviousConversion > MaxConversionValue Then
                     MaxConversionValue = PreviousConversion
@@ -1530,7 +1530,7 @@ Partial Public Class CConversionFunctionEdit
 
             End If
 
-            If Not IsNothing(Me.C1FlexGrid.Item(row, 1)) AndAlso CDbl(Me.C1FlexGrid.Item(row, 2)) <= MaxConversionValue Then
+            If Not IsNothing(Me.C1FlexGrid.Item(row, FLEXGRID_LEVEL_COLUMN_INDEX)) AndAlso CDbl(Me.C1FlexGrid.Item(row, FLEXGRID_CONVERSION_COLUMN_INDEX)) <= MaxConversionValue Then
 
                 Dim startindex As Integer = ArgIndex(FunctionArguments, KEY_ERROR_TEXT_START)
                 AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(startindex + ENTER_VALUE_GREATER_INDEX).Value) + " " + MaxConversionValue.ToString + "     " + Translator.GetEntry(FunctionArguments(startindex + ROW_NUMBER_INDEX).Value) + ": " + row.ToString, "Conversion Table", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
@@ -1553,7 +1553,7 @@ Partial Public Class CConversionFunctionEdit
 
         For count As Integer = 1 To Me.C1FlexGrid.Rows.Count - 1
 
-            If (Not IsNothing(Me.C1FlexGrid.Item(count, 1)) And Not IsNothing(Me.C1FlexGrid.Item(count, 2))) Then
+            If (Not IsNothing(Me.C1FlexGrid.Item(count, FLEXGRID_LEVEL_COLUMN_INDEX)) And Not IsNothing(Me.C1FlexGrid.Item(count, FLEXGRID_CONVERSION_COLUMN_INDEX))) Then
                 number = number + 1
             End If
 
@@ -1749,8 +1749,8 @@ Partial Public Class CConversionFunctionEdit
             Return
         End If
 
-        Dim Value1 As Object = Me.C1FlexGrid.Item(m_ComWriteStep, 1)
-        Dim Value2 As Object = Me.C1FlexGrid.Item(m_ComWriteStep, 2)
+        Dim Value1 As Object = Me.C1FlexGrid.Item(m_ComWriteStep, FLEXGRID_LEVEL_COLUMN_INDEX)
+        Dim Value2 As Object = Me.C1FlexGrid.Item(m_ComWriteStep, FLEXGRID_CONVERSION_COLUMN_INDEX)
 
         ' Sending ends at the first row where either cell is empty, so only the leading run of
         ' filled rows is written.
@@ -1766,11 +1766,11 @@ Partial Public Class CConversionFunctionEdit
                 ' values are stored into those arguments before the same arguments are passed to
                 ' WriteToDevice.
                 Me.FunctionArguments(startindex + LENGTH_UNIT_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComWriteStep - 1)).IntValue = m_Length_Unit
-                Me.FunctionArguments(startindex + LENGTH_VALUE_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComWriteStep - 1)).DoubleValue = Me.C1FlexGrid.Item(m_ComWriteStep, 1)
+                Me.FunctionArguments(startindex + LENGTH_VALUE_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComWriteStep - 1)).DoubleValue = Me.C1FlexGrid.Item(m_ComWriteStep, FLEXGRID_LEVEL_COLUMN_INDEX)
                 ' Every pair carries the same length and conversion units. These come from the
                 ' first pair read from the device or from the imported file.
                 Me.FunctionArguments(startindex + CONVERSION_UNIT_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComWriteStep - 1)).IntValue = m_Conversion_Unit
-                Me.FunctionArguments(startindex + CONVERSION_VALUE_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComWriteStep - 1)).DoubleValue = Me.C1FlexGrid.Item(m_ComWriteStep, 2)
+                Me.FunctionArguments(startindex + CONVERSION_VALUE_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComWriteStep - 1)).DoubleValue = Me.C1FlexGrid.Item(m_ComWriteStep, FLEXGRID_CONVERSION_COLUMN_INDEX)
 
                 Dim Args(3) As IFunctionArgument
                 Args(0) = FunctionArguments(startindex + LENGTH_UNIT_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComWriteStep - 1))
