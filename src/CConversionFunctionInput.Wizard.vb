@@ -125,7 +125,7 @@ Partial Public Class CConversionFunctionInput
     Translator.AddDictionaryFile("DTMFunctions")
     Translator.AddDictionaryFile("DTMDataModel")
 
-    m_conversionTableHelper = New ConversionTableHelper(FunctionArguments, CType(Me, IComunicationControl))
+    m_conversionTableHelper = New ConversionTableHelper(FunctionArguments, Me)
     ' The device's units preselect the unit lists.
     If SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_DEVICE_UNITS_START) >= 0 Then
       m_DeviceUnits.LoadUnits(FunctionArguments)
