@@ -215,8 +215,8 @@ Partial Public Class CConversionFunctionInput
     If m_ConversionTableCommunicationStep > Me.C1FlexGridPage4.Rows.Count - 1 Then
       SendDataPairsEnds()
     Else
-      Dim x1 As Object = Me.C1FlexGridPage4.Item(m_ConversionTableCommunicationStep, 1)
-      Dim y1 As Object = Me.C1FlexGridPage4.Item(m_ConversionTableCommunicationStep, 2)
+      Dim x1 As Object = Me.C1FlexGridPage4.Item(m_ConversionTableCommunicationStep, FLEXGRID_LEVEL_COLUMN_INDEX)
+      Dim y1 As Object = Me.C1FlexGridPage4.Item(m_ConversionTableCommunicationStep, FLEXGRID_CONVERSION_COLUMN_INDEX)
 
       ' The first row with an empty x or y ends the table; rows after it are never sent.
       If Not (x1 Is Nothing) And Not (y1 Is Nothing) Then
@@ -229,9 +229,9 @@ Partial Public Class CConversionFunctionInput
           ' (length unit, x, conversion unit, y). Grid row 1 uses indexStart+1 to +4, and row 3
           ' uses indexStart+9 to +12.
           Me.FunctionArguments(indexStart + 1 + 4 * (m_ConversionTableCommunicationStep - 1)).IntValue = DirectCast(Me.ComboBoxPage_2_LengthUnit.SelectedItem, ComboBoxItem).value
-          Me.FunctionArguments(indexStart + 2 + 4 * (m_ConversionTableCommunicationStep - 1)).DoubleValue = CType(Me.C1FlexGridPage4.Item(m_ConversionTableCommunicationStep, 1), Double)
+          Me.FunctionArguments(indexStart + 2 + 4 * (m_ConversionTableCommunicationStep - 1)).DoubleValue = CType(Me.C1FlexGridPage4.Item(m_ConversionTableCommunicationStep, FLEXGRID_LEVEL_COLUMN_INDEX), Double)
           Me.FunctionArguments(indexStart + 3 + 4 * (m_ConversionTableCommunicationStep - 1)).IntValue = DirectCast(Me.ComboBoxPage_2_ConversionUnit.SelectedItem, ComboBoxItem).value
-          Me.FunctionArguments(indexStart + 4 + 4 * (m_ConversionTableCommunicationStep - 1)).DoubleValue = CType(Me.C1FlexGridPage4.Item(m_ConversionTableCommunicationStep, 2), Double)
+          Me.FunctionArguments(indexStart + 4 + 4 * (m_ConversionTableCommunicationStep - 1)).DoubleValue = CType(Me.C1FlexGridPage4.Item(m_ConversionTableCommunicationStep, FLEXGRID_CONVERSION_COLUMN_INDEX), Double)
 
           Dim args(3) As IKS.DTM.PrivateFunctions.IFunctionArgument
           args(0) = Me.FunctionArguments(indexStart + 1 + 4 * (m_ConversionTableCommunicationStep - 1))
