@@ -199,7 +199,7 @@ Public Class CConversionFunctionInputWet
 
         ' The helper is used by StateChanged and the transaction handlers. The parameterless
         ' constructor leaves it and m_args unset.
-        m_conversionTableHelper = New ConversionTableHelper(FunctionArguments, CType(Me, IComunicationControl))
+        m_conversionTableHelper = New ConversionTableHelper(FunctionArguments, Me)
 
         If ICommunication Is Nothing Then
             Me.Enabled = False
