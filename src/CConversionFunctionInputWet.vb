@@ -266,7 +266,7 @@ Public Class CConversionFunctionInputWet
         Dim i As Integer
         For i = 1 To MAX_CONVERSION_TABLE_SIZE Step 1
             C1FlexGridPage4.Rows.Add()
-            C1FlexGridPage4(i, 0) = i
+            C1FlexGridPage4(i, FLEXGRID_NUMBER_COLUMN_INDEX) = i
         Next i
 
     End Sub
@@ -900,9 +900,8 @@ Public Class CConversionFunctionInputWet
         If m_ComState = MyStateMachine.ReadingInitialValues Then
             Dim myParameterStartIndex As Integer = ArgIndex(FunctionArguments, KEY_COMMUNICATION_SPECIAL_PARAMETER)
             Dim arg(0) As IFunctionArgument
-            ' Offset 1 equals LENGTH_UINIT_INDEX; the result is handled in the
-            ' ReadingInitialValues branch.
-            arg(0) = FunctionArguments(myParameterStartIndex + 1)
+            ' The result is handled in the ReadingInitialValues branch.
+            arg(0) = FunctionArguments(myParameterStartIndex + LENGTH_UINIT_INDEX)
             ReadFromDevice(arg)
         Else
             'no an error
@@ -997,10 +996,10 @@ Public Class CConversionFunctionInputWet
             ' Each data pair owns a block of four arguments after COM_READ_START: length unit,
             ' length value, conversion unit, conversion value. Pair n starts at key + 1 + 4 * (n -
             ' 1); for n = 3 that is key + 9 to key + 12.
-            arg(0) = FunctionArguments(myParameterStartIndex + 1 + 4 * (m_ComReadStep - 1))
-            arg(1) = FunctionArguments(myParameterStartIndex + 2 + 4 * (m_ComReadStep - 1))
-            arg(2) = FunctionArguments(myParameterStartIndex + 3 + 4 * (m_ComReadStep - 1))
-            arg(3) = FunctionArguments(myParameterStartIndex + 4 + 4 * (m_ComReadStep - 1))
+            arg(0) = FunctionArguments(myParameterStartIndex + LENGTH_UNIT_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1))
+            arg(1) = FunctionArguments(myParameterStartIndex + LENGTH_VALUE_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1))
+            arg(2) = FunctionArguments(myParameterStartIndex + CONVERSION_UNIT_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1))
+            arg(3) = FunctionArguments(myParameterStartIndex + CONVERSION_VALUE_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1))
 
             ReadFromDevice(arg)
 
