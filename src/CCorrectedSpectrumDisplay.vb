@@ -194,7 +194,7 @@ Public Class CCorrectedSpectrumDisplay
             For MyIndex As Integer = 0 To a_AnalysisData.SpectrumLong.Length - 1
                 ' Each spectrum line gets the same square-root and scaling conversion as the
                 ' thresholds, so the curve and the threshold lines share one amplitude scale.
-                MyArray(MyIndex) = CDbl(CDbl(Math.Sqrt(CDbl(a_CorrectedSpectrum.getSpectrumLines()(MyIndex)))) * a_FullConfiguration.AmplitudeScalingFactor)
+                MyArray(MyIndex) = Math.Sqrt(CDbl(a_CorrectedSpectrum.getSpectrumLines()(MyIndex))) * a_FullConfiguration.AmplitudeScalingFactor
             Next
             ldata.SpectrumData = MyArray
         End If
