@@ -143,14 +143,14 @@ Public Class CCorrectedSpectrumDisplay
         ldata.spcSearchRangeEndIndex = a_AnalysisData.SearchRangeEndIndex
         ldata.MinPeakRequired = a_FullConfiguration.MinimumPeakRequired
 
-        'MIDETRA060: Plausibility Window (Measuring mode Direct)
+        'Plausibility Window (Measuring mode Direct)
         If (a_FullConfiguration.MeasuringMode = MEASURING_MODE_DIRECT) Then
             ldata.spcPlausibilityRangeStartIndex = a_AnalysisData.PlausibilityRangeStartIndex
             ldata.spcPlausibilityRangeEndIndex = a_AnalysisData.PlausibilityRangeEndIndex
-            'MIDETRA060: End of Plausibility Window
+            'End of Plausibility Window
         End If
 
-        'MIDETRA060: Plausibility Window (Measuring Mode TBF Auto, TBF Full)
+        'Plausibility Window (Measuring Mode TBF Auto, TBF Full)
         If (a_FullConfiguration.MeasuringMode = MEASURING_MODE_TBF_AUTO Or _
            a_FullConfiguration.MeasuringMode = MEASURING_MODE_TBF_FULL) Then
             ldata.spcPlausibilityRangeStartIndex = a_AnalysisData.TBF_PlausibilityRangeStartIndex
@@ -160,14 +160,14 @@ Public Class CCorrectedSpectrumDisplay
         ldata.spcTankBottomRangeEndIndex = a_AnalysisData.TankBottomRangeEndIndex
         ldata.spcBlockDistanceIndex = a_AnalysisData.BlockDistanceIndex
 
-        'MIDETRA060: Last Evaluated Peak Index
+        'Last Evaluated Peak Index
         If (a_FullConfiguration.MeasuringMode = MEASURING_MODE_DIRECT) Then
             ldata.spcMaximumPeakIndex = a_AnalysisData.MaximumPeakIndex
             ldata.spcMaximumPeakAmplitude = a_AnalysisData.MaximumPeakAmplitude
             ldata.spcLastEvaluatedPeakIndex = a_AnalysisData.LastEvaluatedPeakIndex
-            'MIDETRA060:End of Last Evaluated peak index
+            'End of Last Evaluated peak index
         End If
-        'MIDETRA060: Tracking backup and manual mode (TBF Auto and TBF Full)
+        'Tracking backup and manual mode (TBF Auto and TBF Full)
         If (a_FullConfiguration.MeasuringMode = MEASURING_MODE_TBF_AUTO Or _
            a_FullConfiguration.MeasuringMode = MEASURING_MODE_TBF_FULL) Then
             ldata.spcMaximumPeakIndex = a_AnalysisData.TBF_MaximumPeakIndex
