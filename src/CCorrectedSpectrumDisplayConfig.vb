@@ -61,7 +61,7 @@ Public Class CCorrectedSpectrumDisplayConfig
         cbx_XAxisSelection.Items.Add(m_CbxVal2.Replace("[m]", "[" + m_UnitText + "]"))
         ' -1 only occurs on the first build, where the length axis is the default.
         If lSelectedIndex = -1 Then
-            lSelectedIndex = 1
+            lSelectedIndex = VALUE_IN_METERS
         End If
         cbx_XAxisSelection.SelectedIndex = lSelectedIndex
     End Sub
