@@ -180,8 +180,8 @@ Public Class CDistanceLinValue
                     If m_StorageManager.GetLatestDataIndex() + 1 > m_TrendCtrl.Count Then ' Protection for framework lag
                         For i As Integer = 0 To m_StorageManager.GetLatestDataIndex()
                             If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
-                                Dim LatestData As CTrendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
-                                m_TrendCtrl.AddValues(LatestData.TimeStamp, New Double() {UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(LatestData.MeasurementValues.DistanceLinUnitCode, LatestUnitCode, LatestData.MeasurementValues.DistanceLinValue)})
+                                Dim TrendData As CTrendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
+                                m_TrendCtrl.AddValues(TrendData.TimeStamp, New Double() {UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(TrendData.MeasurementValues.DistanceLinUnitCode, LatestUnitCode, TrendData.MeasurementValues.DistanceLinValue)})
                             End If
                         Next
                         m_TrendCtrl.SetScale()
@@ -224,10 +224,10 @@ Public Class CDistanceLinValue
                     m_TrendCtrl.Clear()
                     For i As Integer = 0 To m_StorageManager.GetLatestDataIndex()
                         If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
-                            Dim LatestData As CTrendData
-                            LatestData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
-                            If Not LatestData Is Nothing Then
-                                m_TrendCtrl.AddValues(LatestData.TimeStamp, New Double() {UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(LatestData.MeasurementValues.DistanceLinUnitCode, LatestUnitCode, LatestData.MeasurementValues.DistanceLinValue)})
+                            Dim TrendData As CTrendData
+                            TrendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
+                            If Not TrendData Is Nothing Then
+                                m_TrendCtrl.AddValues(TrendData.TimeStamp, New Double() {UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(TrendData.MeasurementValues.DistanceLinUnitCode, LatestUnitCode, TrendData.MeasurementValues.DistanceLinValue)})
                                 ' Lets queued UI messages run between records during a long
                                 ' catch-up.
                                 Dim plottedCount As Integer = m_TrendCtrl.Count
