@@ -47,7 +47,7 @@ Friend Class CDistanceSimulation
     Private Sub CTempSimulation_SimulationStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStart
 
         'show confirmation message
-        If AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(18).Value), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
+        If AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(WARNING_TEXT).Value), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
             ' The value is written only after the user answers Yes. The prompt's text key comes
             ' from argument 18.
             SetSimulationValue(m_SimCtrl.SimulationValue)

@@ -54,7 +54,7 @@ Friend Class CLevelSimulation
 
 
         ' The question text is the translated entry named by function argument 18.
-        l_Answer = AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(18).Value), "", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question, System.Windows.Forms.MessageBoxDefaultButton.Button1)
+        l_Answer = AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(WARNING_TEXT).Value), "", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question, System.Windows.Forms.MessageBoxDefaultButton.Button1)
 
         ' Only Yes sends a value; any other answer leaves the device output untouched.
         If l_Answer = Windows.Forms.DialogResult.Yes Then
