@@ -210,9 +210,9 @@ Public Class CEmptySpectrumDisplay
 	''' Draws the newest record, not the selected one, after a bulk load.
 	''' </summary>
 	Public Sub UpdateAllDataEnd() Implements ITrendControl.UpdateAllDataEnd
-		Dim mySame As Object = m_DataManager.GetDataByIndex(m_DataManager.GetLatestDataIndex)
-		If Not (mySame Is Nothing) Then
-			Dim myData As CTrendData = CType(mySame, CTrendData)
+		Dim myLatestObject As Object = m_DataManager.GetDataByIndex(m_DataManager.GetLatestDataIndex)
+		If Not (myLatestObject Is Nothing) Then
+			Dim myData As CTrendData = CType(myLatestObject, CTrendData)
 			If Not (myData.EmptySpectrumData Is Nothing) Then
 				SetValidState(True)
 				lbl_TimeStamp.Text = myData.TimeStamp.ToString
