@@ -361,14 +361,12 @@ Public Class CFunctionCalls
     ''' <remarks></remarks>
     Public Shared Function ConversionEditTable(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment) As IExternGUIControl
         'created by MetaDTM
-        Dim _gui As IExternGUIControl
 
-        ' This entry point keeps the control in a local before returning it and falls through to
-        ' the Return after the Try block. The outcome is the same as in the other entry points:
-        ' the control on success, Nothing after a reported exception.
+        ' This entry point falls through to the Return after the Try block. The outcome is the
+        ' same as in the other entry points: the control on success, Nothing after a reported
+        ' exception.
         Try
-            _gui = New CConversionFunctionEdit(a_args, a_env)
-            Return _gui
+            Return New CConversionFunctionEdit(a_args, a_env)
         Catch ex As Exception
             Globals.ReportException(ex, System.Reflection.MethodBase.GetCurrentMethod, a_env)
         End Try
