@@ -426,7 +426,7 @@ Public Class CImportExport
 
         ' The interlock argument sits INTERLOCK_GV positions after the CFG_PARAMETER marker
         ' argument.
-        interlockBDTManager = InterlockManagerFactory.CreateIntsance(InterlockBusType.MainBus, MyBase.AppEnvironment, DirectCast(Me, JALDETO.GUI.CJaldetoAuxPrivateGUI), MyBase.Translator, FunctionArguments(ArgIndex(FunctionArguments, KEY_CFG_PARAMETER) + INTERLOCK_GV))
+        interlockBDTManager = InterlockManagerFactory.CreateIntsance(InterlockBusType.MainBus, MyBase.AppEnvironment, Me, MyBase.Translator, FunctionArguments(ArgIndex(FunctionArguments, KEY_CFG_PARAMETER) + INTERLOCK_GV))
 
         ' if there is no communication -> only import
         If (MyBase.AppEnvironment.Communication Is Nothing) Then
@@ -934,14 +934,14 @@ Public Class CImportExport
 
                 GetParamById(ID_DEVICE_TYPE).IntValue = m_ConfigDataProp.HeaderBlock.DeviceType
 
-                GetParamById(ID_TAG).Value = CType(m_ConfigBlock, CRecordingFileConfigData).TAG
-                GetParamById(ID_LONG_TAG).Value = CType(m_ConfigBlock, CRecordingFileConfigData).LongTAG
+                GetParamById(ID_TAG).Value = m_ConfigBlock.TAG
+                GetParamById(ID_LONG_TAG).Value = m_ConfigBlock.LongTAG
 
-                GetParamById(ID_LENGTH_UNIT_CLASS_UNIT_CODE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).LengthUnitClassUnitCode
-                GetParamById(ID_CONVERSION_UNIT_CLASS_UNIT_CODE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).ConversionUnitClassUnitCode
+                GetParamById(ID_LENGTH_UNIT_CLASS_UNIT_CODE).IntValue = m_ConfigBlock.LengthUnitClassUnitCode
+                GetParamById(ID_CONVERSION_UNIT_CLASS_UNIT_CODE).IntValue = m_ConfigBlock.ConversionUnitClassUnitCode
 
                 Dim l_convTableType As Integer
-                l_convTableType = getConversionType(CType(m_ConfigBlock, CRecordingFileConfigData).ConversionUnitClassUnitCode)
+                l_convTableType = getConversionType(m_ConfigBlock.ConversionUnitClassUnitCode)
                 GetParamById(ID_CONVERSION_TABLE_TYPE).IntValue = l_convTableType
                 ' The table type is derived from the file's conversion unit code instead of being
                 ' read from the file.
@@ -949,20 +949,20 @@ Public Class CImportExport
 
                 Select Case l_convTableType
                     Case 4
-                        GetParamById(ID_LENGTH_UNIT_CLASS_UNIT_CODE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).ConversionUnitClassUnitCode
+                        GetParamById(ID_LENGTH_UNIT_CLASS_UNIT_CODE).IntValue = m_ConfigBlock.ConversionUnitClassUnitCode
                     Case 5
-                        GetParamById(ID_VOLUME_UNIT_CLASS_UNIT_CODE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).ConversionUnitClassUnitCode
+                        GetParamById(ID_VOLUME_UNIT_CLASS_UNIT_CODE).IntValue = m_ConfigBlock.ConversionUnitClassUnitCode
                     Case 6
-                        GetParamById(ID_MASS_UNIT_CLASS_UNIT_CODE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).ConversionUnitClassUnitCode
+                        GetParamById(ID_MASS_UNIT_CLASS_UNIT_CODE).IntValue = m_ConfigBlock.ConversionUnitClassUnitCode
                     Case 10
-                        GetParamById(ID_VOLUME_FLOW_UNIT_CLASS_UNIT_CODE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).ConversionUnitClassUnitCode
+                        GetParamById(ID_VOLUME_FLOW_UNIT_CLASS_UNIT_CODE).IntValue = m_ConfigBlock.ConversionUnitClassUnitCode
                 End Select
 
 
                 ' The length unit argument is found by its name. The argument right after it
                 ' receives the unit code before the conversion runs.
                 Dim l_ArgIndex As Integer = ArgIndex(FunctionArguments, "COMBOBOX_LengthUnit_#CMI_1762_CMI#_1762")
-                FunctionArguments(l_ArgIndex + 1).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).LengthUnitClassUnitCode  ' *** to convert the complete product from meters to feet for the active length unit
+                FunctionArguments(l_ArgIndex + 1).IntValue = m_ConfigBlock.LengthUnitClassUnitCode  ' *** to convert the complete product from meters to feet for the active length unit
 
                 ' This copies every argument from l_ArgIndex to the end. With 100 arguments and
                 ' l_ArgIndex = 40, the array bounds are 0..59, which holds arguments 40..99.
@@ -978,69 +978,69 @@ Public Class CImportExport
                 ' before the block values below are assigned from the file.
                 CUnitConversionWithTrackingVelocity.DoSimpleUnitConversionWithVelocity(l_Args, MyBase.AppEnvironment)
 
-                GetParamById(ID_HMI_LANGUAGE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).HMILanguage
+                GetParamById(ID_HMI_LANGUAGE).IntValue = m_ConfigBlock.HMILanguage
 
-                GetParamById(ID_CURRENT_OUT_1_FUNCTION).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut1Function
-                GetParamById(ID_CURRENT_OUT_1_RANGE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut1Range
-                GetParamById(ID_CURRENT_OUT_1_ERROR).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut1Error
-                GetParamById(ID_CURRENT_OUT_1_ERROR_DELAY).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut1ErrorDelay
+                GetParamById(ID_CURRENT_OUT_1_FUNCTION).IntValue = m_ConfigBlock.CurrentOut1Function
+                GetParamById(ID_CURRENT_OUT_1_RANGE).IntValue = m_ConfigBlock.CurrentOut1Range
+                GetParamById(ID_CURRENT_OUT_1_ERROR).IntValue = m_ConfigBlock.CurrentOut1Error
+                GetParamById(ID_CURRENT_OUT_1_ERROR_DELAY).IntValue = m_ConfigBlock.CurrentOut1ErrorDelay
 
-                GetParamById(ID_CURRENT_OUT_2_FUNCTION).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut2Function
-                GetParamById(ID_CURRENT_OUT_2_RANGE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut2Range
-                GetParamById(ID_CURRENT_OUT_2_ERROR).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut2Error
-                GetParamById(ID_CURRENT_OUT_2_ERROR_DELAY).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut2ErrorDelay
+                GetParamById(ID_CURRENT_OUT_2_FUNCTION).IntValue = m_ConfigBlock.CurrentOut2Function
+                GetParamById(ID_CURRENT_OUT_2_RANGE).IntValue = m_ConfigBlock.CurrentOut2Range
+                GetParamById(ID_CURRENT_OUT_2_ERROR).IntValue = m_ConfigBlock.CurrentOut2Error
+                GetParamById(ID_CURRENT_OUT_2_ERROR_DELAY).IntValue = m_ConfigBlock.CurrentOut2ErrorDelay
 
-                GetParamById(ID_CURRENT_OUT_1_MAX_SCALE).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut1MaxScale
-                GetParamById(ID_CURRENT_OUT_1_MIN_SCALE).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut1MinScale
+                GetParamById(ID_CURRENT_OUT_1_MAX_SCALE).DoubleValue = m_ConfigBlock.CurrentOut1MaxScale
+                GetParamById(ID_CURRENT_OUT_1_MIN_SCALE).DoubleValue = m_ConfigBlock.CurrentOut1MinScale
 
-                GetParamById(ID_CURRENT_OUT_2_MAX_SCALE).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut2MaxScale
-                GetParamById(ID_CURRENT_OUT_2_MIN_SCALE).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut2MinScale
+                GetParamById(ID_CURRENT_OUT_2_MAX_SCALE).DoubleValue = m_ConfigBlock.CurrentOut2MaxScale
+                GetParamById(ID_CURRENT_OUT_2_MIN_SCALE).DoubleValue = m_ConfigBlock.CurrentOut2MinScale
 
-                GetParamById(ID_TANK_HEIGHT).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).TankHeight
-                GetParamById(ID_TANK_TYPE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).TankType
+                GetParamById(ID_TANK_HEIGHT).DoubleValue = m_ConfigBlock.TankHeight
+                GetParamById(ID_TANK_TYPE).IntValue = m_ConfigBlock.TankType
 
-                GetParamById(ID_STILLWELL_DIAMETER).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).StillwellDiameter
-                GetParamById(ID_STILLWELL_HEIGHT).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).StillwellHight
+                GetParamById(ID_STILLWELL_DIAMETER).DoubleValue = m_ConfigBlock.StillwellDiameter
+                GetParamById(ID_STILLWELL_HEIGHT).DoubleValue = m_ConfigBlock.StillwellHight
 
-                GetParamById(ID_REFERENCE_OFFSET).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).ReferenceOffset
-                GetParamById(ID_TANK_BOTTOM_OFFSET).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).TankBottomOffset
+                GetParamById(ID_REFERENCE_OFFSET).DoubleValue = m_ConfigBlock.ReferenceOffset
+                GetParamById(ID_TANK_BOTTOM_OFFSET).DoubleValue = m_ConfigBlock.TankBottomOffset
 
-                GetParamById(ID_BLOCKING_DISTANCE).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).BlockingDistance
-                GetParamById(ID_ANTENNA_TYPE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).AntennaType
-                GetParamById(ID_ANTENNA_EXTENSION).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).AntennaExtension
+                GetParamById(ID_BLOCKING_DISTANCE).DoubleValue = m_ConfigBlock.BlockingDistance
+                GetParamById(ID_ANTENNA_TYPE).IntValue = m_ConfigBlock.AntennaType
+                GetParamById(ID_ANTENNA_EXTENSION).DoubleValue = m_ConfigBlock.AntennaExtension
 
-                GetParamById(ID_DISTANCE_PIECE).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).DistancePiece
-                GetParamById(ID_MEASURING_MODE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).MeasuringMode
-                GetParamById(ID_PRODUCT_EPSILON_R).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).ProductEpsilonR
-                GetParamById(ID_GAS_PHASE_EPSILON_R).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).GasPhaseEpsilonR
+                GetParamById(ID_DISTANCE_PIECE).DoubleValue = m_ConfigBlock.DistancePiece
+                GetParamById(ID_MEASURING_MODE).IntValue = m_ConfigBlock.MeasuringMode
+                GetParamById(ID_PRODUCT_EPSILON_R).DoubleValue = m_ConfigBlock.ProductEpsilonR
+                GetParamById(ID_GAS_PHASE_EPSILON_R).DoubleValue = m_ConfigBlock.GasPhaseEpsilonR
 
-                GetParamById(ID_TRACKING_VELOCITY).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).TrackingVelocity
+                GetParamById(ID_TRACKING_VELOCITY).DoubleValue = m_ConfigBlock.TrackingVelocity
 
-                GetParamById(ID_TIME_CONSTANT).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).TimeConstant
+                GetParamById(ID_TIME_CONSTANT).DoubleValue = m_ConfigBlock.TimeConstant
 
-                GetParamById(ID_MULTIPLE_REFLECTION_ENABLE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).MultipleReflectionEnable
-                GetParamById(ID_EMPTY_SPECTRUM_ENABLE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).EmptySpectrumEnable
-                GetParamById(ID_OVERFILL_DETECTION_ENABLE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).OverfillDetectionEnable
-                GetParamById(ID_OVERFILL_DETECTION_THRESHOLD).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).OverfillDetectionThreshold
-                GetParamById(ID_MINIMUM_PEAK_REQUIRED).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).MinimumPeakRequired
-                GetParamById(ID_MINIMUM_PLAUSIBILITY_WINDOW).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).MinimumPlausibilityWindow
+                GetParamById(ID_MULTIPLE_REFLECTION_ENABLE).IntValue = m_ConfigBlock.MultipleReflectionEnable
+                GetParamById(ID_EMPTY_SPECTRUM_ENABLE).IntValue = m_ConfigBlock.EmptySpectrumEnable
+                GetParamById(ID_OVERFILL_DETECTION_ENABLE).IntValue = m_ConfigBlock.OverfillDetectionEnable
+                GetParamById(ID_OVERFILL_DETECTION_THRESHOLD).DoubleValue = m_ConfigBlock.OverfillDetectionThreshold
+                GetParamById(ID_MINIMUM_PEAK_REQUIRED).DoubleValue = m_ConfigBlock.MinimumPeakRequired
+                GetParamById(ID_MINIMUM_PLAUSIBILITY_WINDOW).DoubleValue = m_ConfigBlock.MinimumPlausibilityWindow
 
-                GetParamById(ID_CORRECTION_OFFSET).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CorrectionOffset
-                GetParamById(ID_CORRECTION_FACTOR).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CorrectionFactor
+                GetParamById(ID_CORRECTION_OFFSET).DoubleValue = m_ConfigBlock.CorrectionOffset
+                GetParamById(ID_CORRECTION_FACTOR).DoubleValue = m_ConfigBlock.CorrectionFactor
 
-                GetParamById(ID_CORRECTION_OFFSET_EXT).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CorrectionOffsetExt
-                GetParamById(ID_CORRECTION_FACTOR_EXT).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CorrectionFactorExt
+                GetParamById(ID_CORRECTION_OFFSET_EXT).DoubleValue = m_ConfigBlock.CorrectionOffsetExt
+                GetParamById(ID_CORRECTION_FACTOR_EXT).DoubleValue = m_ConfigBlock.CorrectionFactorExt
 
-                GetParamById(ID_CORRECTION_OFFSET_MID).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CorrectionOffsetMid
-                GetParamById(ID_CORRECTION_FACTOR_MID).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CorrectionFactorMid
+                GetParamById(ID_CORRECTION_OFFSET_MID).DoubleValue = m_ConfigBlock.CorrectionOffsetMid
+                GetParamById(ID_CORRECTION_FACTOR_MID).DoubleValue = m_ConfigBlock.CorrectionFactorMid
 
-                GetParamById(ID_CORRECTION_OFFSET_MANUAL).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CorrectionOffsetManual
-                GetParamById(ID_CORRECTION_FACTOR_MANUAL).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CorrectionFactorManual
+                GetParamById(ID_CORRECTION_OFFSET_MANUAL).DoubleValue = m_ConfigBlock.CorrectionOffsetManual
+                GetParamById(ID_CORRECTION_FACTOR_MANUAL).DoubleValue = m_ConfigBlock.CorrectionFactorManual
 
-                GetParamById(ID_SIL_ENABLED).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).SilEnabled
-                GetParamById(ID_WHG_ENABLED).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).WhgEnabled
+                GetParamById(ID_SIL_ENABLED).IntValue = m_ConfigBlock.SilEnabled
+                GetParamById(ID_WHG_ENABLED).IntValue = m_ConfigBlock.WhgEnabled
 
-                GetParamById(ID_AMPLITUDE_SCALING_FACTOR).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).AmplitudeScalingFactor
+                GetParamById(ID_AMPLITUDE_SCALING_FACTOR).DoubleValue = m_ConfigBlock.AmplitudeScalingFactor
 
                 ' Zero is written first, so importing without a conversion block clears the pair
                 ' count.
@@ -1050,9 +1050,9 @@ Public Class CImportExport
 
                 End If
 
-                GetParamById(ID_NUMBER_OF_SUB_BANDS).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).NumberOfSubBands
-                GetParamById(ID_NUMBER_OF_POINTS).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).NumberOfPoints
-                GetParamById(ID_HIGH_PASS_FILTER_TYPE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).HighPassFilterType
+                GetParamById(ID_NUMBER_OF_SUB_BANDS).IntValue = m_ConfigBlock.NumberOfSubBands
+                GetParamById(ID_NUMBER_OF_POINTS).IntValue = m_ConfigBlock.NumberOfPoints
+                GetParamById(ID_HIGH_PASS_FILTER_TYPE).IntValue = m_ConfigBlock.HighPassFilterType
             End If
 
             'Make selection for retrieving the imported data from the right CRecordFileLinTable block
@@ -1063,15 +1063,15 @@ Public Class CImportExport
             ' The write count and type come from the selected file block, not from the device.
             If Not m_ConversionTable Is Nothing Then
                 m_MaximumValuePairsToWrite = m_ConversionTable.NumberOfPoints
-                m_ConversionTableType = CType(m_ConversionTable.ConvTableType, Integer)
+                m_ConversionTableType = m_ConversionTable.ConvTableType
             Else
                 m_MaximumValuePairsToWrite = 0
                 m_ConversionTableType = 0
             End If
 
             'Here all retrieved data from table entry (sensor value unit, sensor value, conversion value unit, conversion value) will be written
-            m_SensorValueUnit = CType(m_ConfigBlock, CRecordingFileConfigData).LengthUnitClassUnitCode
-            m_ConversionValueUnit = CType(m_ConfigBlock, CRecordingFileConfigData).ConversionUnitClassUnitCode
+            m_SensorValueUnit = m_ConfigBlock.LengthUnitClassUnitCode
+            m_ConversionValueUnit = m_ConfigBlock.ConversionUnitClassUnitCode
 
 
         End If
@@ -2126,9 +2126,9 @@ Public Class CImportExport
             ' This uses the same offsets as ReadDataPairs. m_ComReadStep has not been incremented
             ' yet, so it still points at the pair just read. The unit arguments are read but not
             ' kept; only the two values go into the export arrays.
-            Dim l_sensorValueUnit As Integer = CType(FunctionArguments(l_argIndex + 1 + 4 * (m_ComReadStep - 1)).IntValue, Integer)
+            Dim l_sensorValueUnit As Integer = FunctionArguments(l_argIndex + 1 + 4 * (m_ComReadStep - 1)).IntValue
             m_SensorValue(m_ComReadStep - 1) = CType(FunctionArguments(l_argIndex + 2 + 4 * (m_ComReadStep - 1)).DoubleValue, Single)
-            Dim l_conversionValueUnit As Integer = CType(FunctionArguments(l_argIndex + 3 + 4 * (m_ComReadStep - 1)).IntValue, Integer)
+            Dim l_conversionValueUnit As Integer = FunctionArguments(l_argIndex + 3 + 4 * (m_ComReadStep - 1)).IntValue
             m_ConversionValue(m_ComReadStep - 1) = CType(FunctionArguments(l_argIndex + 4 + 4 * (m_ComReadStep - 1)).DoubleValue, Single)
 
             ' This keeps the bar value within Maximum in case the step counter runs past it.
