@@ -880,12 +880,12 @@ Public Class CImportExport
     ''' write.
     ''' </summary>
     Private Sub DoImport()
-        Dim m_ConfigBlock As CRecordingFileConfigData
-        Dim m_ConversionTable As CRecordingFileLinTable
+        Dim l_ConfigBlock As CRecordingFileConfigData
+        Dim l_ConversionTable As CRecordingFileLinTable
 
         If (m_ImportFileType = ImportFileType.cfg Or m_ImportFileType = ImportFileType.dat) Then
-            m_ConfigBlock = m_ConfigDataProp.GetConfigBlock(m_ConfigurationBlockIndex)
-            m_ConversionTable = m_ConfigDataProp.GetConversionBlock(m_LinearisationBlockIndex)
+            l_ConfigBlock = m_ConfigDataProp.GetConfigBlock(m_ConfigurationBlockIndex)
+            l_ConversionTable = m_ConfigDataProp.GetConversionBlock(m_LinearisationBlockIndex)
 
             'only if config data checked, write parameter (data to Procvalcont)
             If (cbx_ConfigurationDataImport.Checked) Then
@@ -920,28 +920,28 @@ Public Class CImportExport
 
 
                 ' *** Only dat-files and newest cfg-files have have these fields
-                If (m_ConfigBlock.m_version2DataExists = True) Then
-                    GetParamById(ID_V_NUMBER).Value = m_ConfigBlock.VNumber
-                    GetParamById(ID_ELECTRONIC_REVISION).Value = m_ConfigBlock.ElectronicRevision
-                    GetParamById(ID_ELECTRONIC_SERIAL_NUMBER).Value = m_ConfigBlock.ElectronicSerial.ToString()
-                    GetParamById(ID_PRODUCTION_DATE).Value = m_ConfigBlock.ProductionDate
-                    GetParamById(ID_CALIBRATION_DATE).Value = m_ConfigBlock.CalibrationDate
+                If (l_ConfigBlock.m_version2DataExists = True) Then
+                    GetParamById(ID_V_NUMBER).Value = l_ConfigBlock.VNumber
+                    GetParamById(ID_ELECTRONIC_REVISION).Value = l_ConfigBlock.ElectronicRevision
+                    GetParamById(ID_ELECTRONIC_SERIAL_NUMBER).Value = l_ConfigBlock.ElectronicSerial.ToString()
+                    GetParamById(ID_PRODUCTION_DATE).Value = l_ConfigBlock.ProductionDate
+                    GetParamById(ID_CALIBRATION_DATE).Value = l_ConfigBlock.CalibrationDate
 
-                    GetParamById(ID_TBM_ENABLED).IntValue = m_ConfigBlock.TBMEnabled
-                    GetParamById(ID_TBM_ENLARGEMENT).DoubleValue = m_ConfigBlock.TBMEnlargement
+                    GetParamById(ID_TBM_ENABLED).IntValue = l_ConfigBlock.TBMEnabled
+                    GetParamById(ID_TBM_ENLARGEMENT).DoubleValue = l_ConfigBlock.TBMEnlargement
 
                 End If
 
                 GetParamById(ID_DEVICE_TYPE).IntValue = m_ConfigDataProp.HeaderBlock.DeviceType
 
-                GetParamById(ID_TAG).Value = m_ConfigBlock.TAG
-                GetParamById(ID_LONG_TAG).Value = m_ConfigBlock.LongTAG
+                GetParamById(ID_TAG).Value = l_ConfigBlock.TAG
+                GetParamById(ID_LONG_TAG).Value = l_ConfigBlock.LongTAG
 
-                GetParamById(ID_LENGTH_UNIT_CLASS_UNIT_CODE).IntValue = m_ConfigBlock.LengthUnitClassUnitCode
-                GetParamById(ID_CONVERSION_UNIT_CLASS_UNIT_CODE).IntValue = m_ConfigBlock.ConversionUnitClassUnitCode
+                GetParamById(ID_LENGTH_UNIT_CLASS_UNIT_CODE).IntValue = l_ConfigBlock.LengthUnitClassUnitCode
+                GetParamById(ID_CONVERSION_UNIT_CLASS_UNIT_CODE).IntValue = l_ConfigBlock.ConversionUnitClassUnitCode
 
                 Dim l_convTableType As Integer
-                l_convTableType = getConversionType(m_ConfigBlock.ConversionUnitClassUnitCode)
+                l_convTableType = getConversionType(l_ConfigBlock.ConversionUnitClassUnitCode)
                 GetParamById(ID_CONVERSION_TABLE_TYPE).IntValue = l_convTableType
                 ' The table type is derived from the file's conversion unit code instead of being
                 ' read from the file.
@@ -949,20 +949,20 @@ Public Class CImportExport
 
                 Select Case l_convTableType
                     Case 4
-                        GetParamById(ID_LENGTH_UNIT_CLASS_UNIT_CODE).IntValue = m_ConfigBlock.ConversionUnitClassUnitCode
+                        GetParamById(ID_LENGTH_UNIT_CLASS_UNIT_CODE).IntValue = l_ConfigBlock.ConversionUnitClassUnitCode
                     Case 5
-                        GetParamById(ID_VOLUME_UNIT_CLASS_UNIT_CODE).IntValue = m_ConfigBlock.ConversionUnitClassUnitCode
+                        GetParamById(ID_VOLUME_UNIT_CLASS_UNIT_CODE).IntValue = l_ConfigBlock.ConversionUnitClassUnitCode
                     Case 6
-                        GetParamById(ID_MASS_UNIT_CLASS_UNIT_CODE).IntValue = m_ConfigBlock.ConversionUnitClassUnitCode
+                        GetParamById(ID_MASS_UNIT_CLASS_UNIT_CODE).IntValue = l_ConfigBlock.ConversionUnitClassUnitCode
                     Case 10
-                        GetParamById(ID_VOLUME_FLOW_UNIT_CLASS_UNIT_CODE).IntValue = m_ConfigBlock.ConversionUnitClassUnitCode
+                        GetParamById(ID_VOLUME_FLOW_UNIT_CLASS_UNIT_CODE).IntValue = l_ConfigBlock.ConversionUnitClassUnitCode
                 End Select
 
 
                 ' The length unit argument is found by its name. The argument right after it
                 ' receives the unit code before the conversion runs.
                 Dim l_ArgIndex As Integer = ArgIndex(FunctionArguments, "COMBOBOX_LengthUnit_#CMI_1762_CMI#_1762")
-                FunctionArguments(l_ArgIndex + 1).IntValue = m_ConfigBlock.LengthUnitClassUnitCode  ' *** to convert the complete product from meters to feet for the active length unit
+                FunctionArguments(l_ArgIndex + 1).IntValue = l_ConfigBlock.LengthUnitClassUnitCode  ' *** to convert the complete product from meters to feet for the active length unit
 
                 ' This copies every argument from l_ArgIndex to the end. With 100 arguments and
                 ' l_ArgIndex = 40, the array bounds are 0..59, which holds arguments 40..99.
@@ -978,81 +978,81 @@ Public Class CImportExport
                 ' before the block values below are assigned from the file.
                 CUnitConversionWithTrackingVelocity.DoSimpleUnitConversionWithVelocity(l_Args, MyBase.AppEnvironment)
 
-                GetParamById(ID_HMI_LANGUAGE).IntValue = m_ConfigBlock.HMILanguage
+                GetParamById(ID_HMI_LANGUAGE).IntValue = l_ConfigBlock.HMILanguage
 
-                GetParamById(ID_CURRENT_OUT_1_FUNCTION).IntValue = m_ConfigBlock.CurrentOut1Function
-                GetParamById(ID_CURRENT_OUT_1_RANGE).IntValue = m_ConfigBlock.CurrentOut1Range
-                GetParamById(ID_CURRENT_OUT_1_ERROR).IntValue = m_ConfigBlock.CurrentOut1Error
-                GetParamById(ID_CURRENT_OUT_1_ERROR_DELAY).IntValue = m_ConfigBlock.CurrentOut1ErrorDelay
+                GetParamById(ID_CURRENT_OUT_1_FUNCTION).IntValue = l_ConfigBlock.CurrentOut1Function
+                GetParamById(ID_CURRENT_OUT_1_RANGE).IntValue = l_ConfigBlock.CurrentOut1Range
+                GetParamById(ID_CURRENT_OUT_1_ERROR).IntValue = l_ConfigBlock.CurrentOut1Error
+                GetParamById(ID_CURRENT_OUT_1_ERROR_DELAY).IntValue = l_ConfigBlock.CurrentOut1ErrorDelay
 
-                GetParamById(ID_CURRENT_OUT_2_FUNCTION).IntValue = m_ConfigBlock.CurrentOut2Function
-                GetParamById(ID_CURRENT_OUT_2_RANGE).IntValue = m_ConfigBlock.CurrentOut2Range
-                GetParamById(ID_CURRENT_OUT_2_ERROR).IntValue = m_ConfigBlock.CurrentOut2Error
-                GetParamById(ID_CURRENT_OUT_2_ERROR_DELAY).IntValue = m_ConfigBlock.CurrentOut2ErrorDelay
+                GetParamById(ID_CURRENT_OUT_2_FUNCTION).IntValue = l_ConfigBlock.CurrentOut2Function
+                GetParamById(ID_CURRENT_OUT_2_RANGE).IntValue = l_ConfigBlock.CurrentOut2Range
+                GetParamById(ID_CURRENT_OUT_2_ERROR).IntValue = l_ConfigBlock.CurrentOut2Error
+                GetParamById(ID_CURRENT_OUT_2_ERROR_DELAY).IntValue = l_ConfigBlock.CurrentOut2ErrorDelay
 
-                GetParamById(ID_CURRENT_OUT_1_MAX_SCALE).DoubleValue = m_ConfigBlock.CurrentOut1MaxScale
-                GetParamById(ID_CURRENT_OUT_1_MIN_SCALE).DoubleValue = m_ConfigBlock.CurrentOut1MinScale
+                GetParamById(ID_CURRENT_OUT_1_MAX_SCALE).DoubleValue = l_ConfigBlock.CurrentOut1MaxScale
+                GetParamById(ID_CURRENT_OUT_1_MIN_SCALE).DoubleValue = l_ConfigBlock.CurrentOut1MinScale
 
-                GetParamById(ID_CURRENT_OUT_2_MAX_SCALE).DoubleValue = m_ConfigBlock.CurrentOut2MaxScale
-                GetParamById(ID_CURRENT_OUT_2_MIN_SCALE).DoubleValue = m_ConfigBlock.CurrentOut2MinScale
+                GetParamById(ID_CURRENT_OUT_2_MAX_SCALE).DoubleValue = l_ConfigBlock.CurrentOut2MaxScale
+                GetParamById(ID_CURRENT_OUT_2_MIN_SCALE).DoubleValue = l_ConfigBlock.CurrentOut2MinScale
 
-                GetParamById(ID_TANK_HEIGHT).DoubleValue = m_ConfigBlock.TankHeight
-                GetParamById(ID_TANK_TYPE).IntValue = m_ConfigBlock.TankType
+                GetParamById(ID_TANK_HEIGHT).DoubleValue = l_ConfigBlock.TankHeight
+                GetParamById(ID_TANK_TYPE).IntValue = l_ConfigBlock.TankType
 
-                GetParamById(ID_STILLWELL_DIAMETER).DoubleValue = m_ConfigBlock.StillwellDiameter
-                GetParamById(ID_STILLWELL_HEIGHT).DoubleValue = m_ConfigBlock.StillwellHight
+                GetParamById(ID_STILLWELL_DIAMETER).DoubleValue = l_ConfigBlock.StillwellDiameter
+                GetParamById(ID_STILLWELL_HEIGHT).DoubleValue = l_ConfigBlock.StillwellHight
 
-                GetParamById(ID_REFERENCE_OFFSET).DoubleValue = m_ConfigBlock.ReferenceOffset
-                GetParamById(ID_TANK_BOTTOM_OFFSET).DoubleValue = m_ConfigBlock.TankBottomOffset
+                GetParamById(ID_REFERENCE_OFFSET).DoubleValue = l_ConfigBlock.ReferenceOffset
+                GetParamById(ID_TANK_BOTTOM_OFFSET).DoubleValue = l_ConfigBlock.TankBottomOffset
 
-                GetParamById(ID_BLOCKING_DISTANCE).DoubleValue = m_ConfigBlock.BlockingDistance
-                GetParamById(ID_ANTENNA_TYPE).IntValue = m_ConfigBlock.AntennaType
-                GetParamById(ID_ANTENNA_EXTENSION).DoubleValue = m_ConfigBlock.AntennaExtension
+                GetParamById(ID_BLOCKING_DISTANCE).DoubleValue = l_ConfigBlock.BlockingDistance
+                GetParamById(ID_ANTENNA_TYPE).IntValue = l_ConfigBlock.AntennaType
+                GetParamById(ID_ANTENNA_EXTENSION).DoubleValue = l_ConfigBlock.AntennaExtension
 
-                GetParamById(ID_DISTANCE_PIECE).DoubleValue = m_ConfigBlock.DistancePiece
-                GetParamById(ID_MEASURING_MODE).IntValue = m_ConfigBlock.MeasuringMode
-                GetParamById(ID_PRODUCT_EPSILON_R).DoubleValue = m_ConfigBlock.ProductEpsilonR
-                GetParamById(ID_GAS_PHASE_EPSILON_R).DoubleValue = m_ConfigBlock.GasPhaseEpsilonR
+                GetParamById(ID_DISTANCE_PIECE).DoubleValue = l_ConfigBlock.DistancePiece
+                GetParamById(ID_MEASURING_MODE).IntValue = l_ConfigBlock.MeasuringMode
+                GetParamById(ID_PRODUCT_EPSILON_R).DoubleValue = l_ConfigBlock.ProductEpsilonR
+                GetParamById(ID_GAS_PHASE_EPSILON_R).DoubleValue = l_ConfigBlock.GasPhaseEpsilonR
 
-                GetParamById(ID_TRACKING_VELOCITY).DoubleValue = m_ConfigBlock.TrackingVelocity
+                GetParamById(ID_TRACKING_VELOCITY).DoubleValue = l_ConfigBlock.TrackingVelocity
 
-                GetParamById(ID_TIME_CONSTANT).DoubleValue = m_ConfigBlock.TimeConstant
+                GetParamById(ID_TIME_CONSTANT).DoubleValue = l_ConfigBlock.TimeConstant
 
-                GetParamById(ID_MULTIPLE_REFLECTION_ENABLE).IntValue = m_ConfigBlock.MultipleReflectionEnable
-                GetParamById(ID_EMPTY_SPECTRUM_ENABLE).IntValue = m_ConfigBlock.EmptySpectrumEnable
-                GetParamById(ID_OVERFILL_DETECTION_ENABLE).IntValue = m_ConfigBlock.OverfillDetectionEnable
-                GetParamById(ID_OVERFILL_DETECTION_THRESHOLD).DoubleValue = m_ConfigBlock.OverfillDetectionThreshold
-                GetParamById(ID_MINIMUM_PEAK_REQUIRED).DoubleValue = m_ConfigBlock.MinimumPeakRequired
-                GetParamById(ID_MINIMUM_PLAUSIBILITY_WINDOW).DoubleValue = m_ConfigBlock.MinimumPlausibilityWindow
+                GetParamById(ID_MULTIPLE_REFLECTION_ENABLE).IntValue = l_ConfigBlock.MultipleReflectionEnable
+                GetParamById(ID_EMPTY_SPECTRUM_ENABLE).IntValue = l_ConfigBlock.EmptySpectrumEnable
+                GetParamById(ID_OVERFILL_DETECTION_ENABLE).IntValue = l_ConfigBlock.OverfillDetectionEnable
+                GetParamById(ID_OVERFILL_DETECTION_THRESHOLD).DoubleValue = l_ConfigBlock.OverfillDetectionThreshold
+                GetParamById(ID_MINIMUM_PEAK_REQUIRED).DoubleValue = l_ConfigBlock.MinimumPeakRequired
+                GetParamById(ID_MINIMUM_PLAUSIBILITY_WINDOW).DoubleValue = l_ConfigBlock.MinimumPlausibilityWindow
 
-                GetParamById(ID_CORRECTION_OFFSET).DoubleValue = m_ConfigBlock.CorrectionOffset
-                GetParamById(ID_CORRECTION_FACTOR).DoubleValue = m_ConfigBlock.CorrectionFactor
+                GetParamById(ID_CORRECTION_OFFSET).DoubleValue = l_ConfigBlock.CorrectionOffset
+                GetParamById(ID_CORRECTION_FACTOR).DoubleValue = l_ConfigBlock.CorrectionFactor
 
-                GetParamById(ID_CORRECTION_OFFSET_EXT).DoubleValue = m_ConfigBlock.CorrectionOffsetExt
-                GetParamById(ID_CORRECTION_FACTOR_EXT).DoubleValue = m_ConfigBlock.CorrectionFactorExt
+                GetParamById(ID_CORRECTION_OFFSET_EXT).DoubleValue = l_ConfigBlock.CorrectionOffsetExt
+                GetParamById(ID_CORRECTION_FACTOR_EXT).DoubleValue = l_ConfigBlock.CorrectionFactorExt
 
-                GetParamById(ID_CORRECTION_OFFSET_MID).DoubleValue = m_ConfigBlock.CorrectionOffsetMid
-                GetParamById(ID_CORRECTION_FACTOR_MID).DoubleValue = m_ConfigBlock.CorrectionFactorMid
+                GetParamById(ID_CORRECTION_OFFSET_MID).DoubleValue = l_ConfigBlock.CorrectionOffsetMid
+                GetParamById(ID_CORRECTION_FACTOR_MID).DoubleValue = l_ConfigBlock.CorrectionFactorMid
 
-                GetParamById(ID_CORRECTION_OFFSET_MANUAL).DoubleValue = m_ConfigBlock.CorrectionOffsetManual
-                GetParamById(ID_CORRECTION_FACTOR_MANUAL).DoubleValue = m_ConfigBlock.CorrectionFactorManual
+                GetParamById(ID_CORRECTION_OFFSET_MANUAL).DoubleValue = l_ConfigBlock.CorrectionOffsetManual
+                GetParamById(ID_CORRECTION_FACTOR_MANUAL).DoubleValue = l_ConfigBlock.CorrectionFactorManual
 
-                GetParamById(ID_SIL_ENABLED).IntValue = m_ConfigBlock.SilEnabled
-                GetParamById(ID_WHG_ENABLED).IntValue = m_ConfigBlock.WhgEnabled
+                GetParamById(ID_SIL_ENABLED).IntValue = l_ConfigBlock.SilEnabled
+                GetParamById(ID_WHG_ENABLED).IntValue = l_ConfigBlock.WhgEnabled
 
-                GetParamById(ID_AMPLITUDE_SCALING_FACTOR).DoubleValue = m_ConfigBlock.AmplitudeScalingFactor
+                GetParamById(ID_AMPLITUDE_SCALING_FACTOR).DoubleValue = l_ConfigBlock.AmplitudeScalingFactor
 
                 ' Zero is written first, so importing without a conversion block clears the pair
                 ' count.
                 GetParamById(ID_NUMBER_OF_CONVERSION_VALUE_PAIRS_IN_USE).IntValue = 0
-                If Not (m_ConversionTable Is Nothing) Then
-                    GetParamById(ID_NUMBER_OF_CONVERSION_VALUE_PAIRS_IN_USE).IntValue = m_ConversionTable.NumberOfPoints
+                If Not (l_ConversionTable Is Nothing) Then
+                    GetParamById(ID_NUMBER_OF_CONVERSION_VALUE_PAIRS_IN_USE).IntValue = l_ConversionTable.NumberOfPoints
 
                 End If
 
-                GetParamById(ID_NUMBER_OF_SUB_BANDS).IntValue = m_ConfigBlock.NumberOfSubBands
-                GetParamById(ID_NUMBER_OF_POINTS).IntValue = m_ConfigBlock.NumberOfPoints
-                GetParamById(ID_HIGH_PASS_FILTER_TYPE).IntValue = m_ConfigBlock.HighPassFilterType
+                GetParamById(ID_NUMBER_OF_SUB_BANDS).IntValue = l_ConfigBlock.NumberOfSubBands
+                GetParamById(ID_NUMBER_OF_POINTS).IntValue = l_ConfigBlock.NumberOfPoints
+                GetParamById(ID_HIGH_PASS_FILTER_TYPE).IntValue = l_ConfigBlock.HighPassFilterType
             End If
 
             'Make selection for retrieving the imported data from the right CRecordFileLinTable block
@@ -1061,17 +1061,17 @@ Public Class CImportExport
 
 
             ' The write count and type come from the selected file block, not from the device.
-            If Not m_ConversionTable Is Nothing Then
-                m_MaximumValuePairsToWrite = m_ConversionTable.NumberOfPoints
-                m_ConversionTableType = m_ConversionTable.ConvTableType
+            If Not l_ConversionTable Is Nothing Then
+                m_MaximumValuePairsToWrite = l_ConversionTable.NumberOfPoints
+                m_ConversionTableType = l_ConversionTable.ConvTableType
             Else
                 m_MaximumValuePairsToWrite = 0
                 m_ConversionTableType = 0
             End If
 
             'Here all retrieved data from table entry (sensor value unit, sensor value, conversion value unit, conversion value) will be written
-            m_SensorValueUnit = m_ConfigBlock.LengthUnitClassUnitCode
-            m_ConversionValueUnit = m_ConfigBlock.ConversionUnitClassUnitCode
+            m_SensorValueUnit = l_ConfigBlock.LengthUnitClassUnitCode
+            m_ConversionValueUnit = l_ConfigBlock.ConversionUnitClassUnitCode
 
 
         End If
