@@ -263,8 +263,7 @@ Public Class CImportExport
 #Region "Conversion table reading/writing"
 
     ''' <summary>
-    ''' The stride of the per-pair argument groups after COM_READ_START; ReadDataPairs uses a
-    ''' literal 4 that must stay equal to this.
+    ''' The stride of the per-pair argument groups after COM_READ_START.
     ''' </summary>
     Private Const SIZE_OF_COMMUNICATION_READ_BLOCK As Integer = 4
 
@@ -1095,7 +1094,7 @@ Public Class CImportExport
                 ' The maximum is one above MAX_BYTES_IN_EMPTY_SPECTRUM_BLOCK_TRANSFER because
                 ' SequenceSendSuccessful sets the value to MAX + 1 (271). A ProgressBar throws
                 ' ArgumentOutOfRangeException for a value above Maximum.
-                PB_EmptySpectrum.Maximum = 271
+                PB_EmptySpectrum.Maximum = MAX_BYTES_IN_EMPTY_SPECTRUM_BLOCK_TRANSFER + 1
                 ' The state is set before the write starts, so Close is refused for the whole
                 ' transfer.
                 m_ComState = MyStateMachine.WriteEmptySpectrum
@@ -1858,8 +1857,8 @@ Public Class CImportExport
 
             Dim l_argIndex As Integer = ArgIndex(FunctionArguments, CONVERSION_TABLE_INFORMATION_INDEX)
             Dim l_Args(1) As IKS.DTM.PrivateFunctions.IFunctionArgument
-            l_Args(0) = MyBase.FunctionArguments(l_argIndex + 1)
-            l_Args(1) = MyBase.FunctionArguments(l_argIndex + 2)
+            l_Args(0) = MyBase.FunctionArguments(l_argIndex + CONVERSION_TABLE_DEVICE_VARIABLE_CODE_INDEX)
+            l_Args(1) = MyBase.FunctionArguments(l_argIndex + NUMBER_OF_CONVERSION_TABLE_VALUES_IN_USE_INDEX)
             If Not m_IsConnectionOpen Then
                 ICommunication.openConnection(IKS.DTM.PrivateFunctions.TValidateType.Write)
                 m_IsConnectionOpen = True
@@ -1893,10 +1892,10 @@ Public Class CImportExport
             ' sensor unit, sensor value, conversion unit, conversion value. With the marker at
             ' index 50 and m_ComReadStep = 3, the offsets are 50 + 1 + 4 * 2 = 59 through 62. The
             ' completion handler must use the same stride to read the results back.
-            l_Args(0) = MyBase.FunctionArguments(l_argIndex + 1 + 4 * (m_ComReadStep - 1))
-            l_Args(1) = MyBase.FunctionArguments(l_argIndex + 2 + 4 * (m_ComReadStep - 1))
-            l_Args(2) = MyBase.FunctionArguments(l_argIndex + 3 + 4 * (m_ComReadStep - 1))
-            l_Args(3) = MyBase.FunctionArguments(l_argIndex + 4 + 4 * (m_ComReadStep - 1))
+            l_Args(0) = MyBase.FunctionArguments(l_argIndex + 1 + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1))
+            l_Args(1) = MyBase.FunctionArguments(l_argIndex + 2 + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1))
+            l_Args(2) = MyBase.FunctionArguments(l_argIndex + 3 + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1))
+            l_Args(3) = MyBase.FunctionArguments(l_argIndex + 4 + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1))
 
             ReadFromDevice(l_Args)
         End If
@@ -1940,10 +1939,10 @@ Public Class CImportExport
 
             Dim l_argIndex As Integer = ArgIndex(FunctionArguments, CONVERSION_TABLE_INFORMATION_INDEX)
             ' The type is written as text into the argument's Value.
-            MyBase.FunctionArguments(l_argIndex + 1).Value = m_ConversionTableType.ToString
+            MyBase.FunctionArguments(l_argIndex + CONVERSION_TABLE_DEVICE_VARIABLE_CODE_INDEX).Value = m_ConversionTableType.ToString
 
             Dim l_Args(0) As IKS.DTM.PrivateFunctions.IFunctionArgument
-            l_Args(0) = MyBase.FunctionArguments(l_argIndex + 1)
+            l_Args(0) = MyBase.FunctionArguments(l_argIndex + CONVERSION_TABLE_DEVICE_VARIABLE_CODE_INDEX)
 
             If Not m_IsConnectionOpen Then
                 ICommunication.openConnection(IKS.DTM.PrivateFunctions.TValidateType.Write)
@@ -2021,19 +2020,19 @@ Public Class CImportExport
             If Not selectedConversionTableBlock Is Nothing AndAlso selectedConversionTableBlock.IsValidBlock Then
                 'Write the first point of table information (point values are for sensor value unit and conversion value unit). All other values will be written in this method later on)
                 'ARGUMENT OBJECTS SHOULD BE WRITTEN ONLY ONE TIME...LATER ON ONLY THE VALUES OF THEIR CONTENT OBJECTS SHOULD BE CHANGED (That's why I use now the value instead of PrFuncITem!)
-                MyBase.FunctionArguments(l_argIndex + 3).IntValue = m_ComWriteStep - 1
-                MyBase.FunctionArguments(l_argIndex + 4).IntValue = m_SensorValueUnit
+                MyBase.FunctionArguments(l_argIndex + TABLE_INDEX_INDEX).IntValue = m_ComWriteStep - 1
+                MyBase.FunctionArguments(l_argIndex + SENSOR_VALUE_UNIT_CLASS_AND_CODE_INDEX).IntValue = m_SensorValueUnit
 
-                MyBase.FunctionArguments(l_argIndex + 5).DoubleValue = selectedConversionTableBlock.MeasuredDistance(m_ComWriteStep - 1)
-                MyBase.FunctionArguments(l_argIndex + 6).IntValue = m_ConversionValueUnit
-                MyBase.FunctionArguments(l_argIndex + 7).DoubleValue = selectedConversionTableBlock.LinearizedDistance(m_ComWriteStep - 1)
+                MyBase.FunctionArguments(l_argIndex + SENSOR_VALUE_INDEX).DoubleValue = selectedConversionTableBlock.MeasuredDistance(m_ComWriteStep - 1)
+                MyBase.FunctionArguments(l_argIndex + ADJUSTED_SENSOR_VALUE_UNIT_CLASS_AND_CODE_INDEX).IntValue = m_ConversionValueUnit
+                MyBase.FunctionArguments(l_argIndex + ADJUSTED_SENSOR_VALUE_INDEX).DoubleValue = selectedConversionTableBlock.LinearizedDistance(m_ComWriteStep - 1)
 
                 Dim l_Args(4) As IKS.DTM.PrivateFunctions.IFunctionArgument
-                l_Args(0) = MyBase.FunctionArguments(l_argIndex + 3)
-                l_Args(1) = MyBase.FunctionArguments(l_argIndex + 4)
-                l_Args(2) = MyBase.FunctionArguments(l_argIndex + 5)
-                l_Args(3) = MyBase.FunctionArguments(l_argIndex + 6)
-                l_Args(4) = MyBase.FunctionArguments(l_argIndex + 7)
+                l_Args(0) = MyBase.FunctionArguments(l_argIndex + TABLE_INDEX_INDEX)
+                l_Args(1) = MyBase.FunctionArguments(l_argIndex + SENSOR_VALUE_UNIT_CLASS_AND_CODE_INDEX)
+                l_Args(2) = MyBase.FunctionArguments(l_argIndex + SENSOR_VALUE_INDEX)
+                l_Args(3) = MyBase.FunctionArguments(l_argIndex + ADJUSTED_SENSOR_VALUE_UNIT_CLASS_AND_CODE_INDEX)
+                l_Args(4) = MyBase.FunctionArguments(l_argIndex + ADJUSTED_SENSOR_VALUE_INDEX)
                 WriteToDevice(l_Args)
             End If
         End If
@@ -2100,7 +2099,7 @@ Public Class CImportExport
             Dim l_argIndex As Integer = ArgIndex(FunctionArguments, CONVERSION_TABLE_INFORMATION_INDEX)
 
             'Get the number of values pairs to read and for this to show the progress
-            m_MaximumValuePairsToRead = CType(FunctionArguments(l_argIndex + 2).IntValue, Byte)
+            m_MaximumValuePairsToRead = CType(FunctionArguments(l_argIndex + NUMBER_OF_CONVERSION_TABLE_VALUES_IN_USE_INDEX).IntValue, Byte)
             PB_ConversionTable.Maximum = CType(m_MaximumValuePairsToRead, Integer)
 
             PB_ConversionTable.Step = 1
@@ -2109,7 +2108,7 @@ Public Class CImportExport
                 PB_ConversionTable.Value = 1
             End If
 
-            m_ConversionTableType = CType(FunctionArguments(l_argIndex + 1).IntValue, Byte)
+            m_ConversionTableType = CType(FunctionArguments(l_argIndex + CONVERSION_TABLE_DEVICE_VARIABLE_CODE_INDEX).IntValue, Byte)
             m_ComReadStep = 1  ' *** Counting from 1 to "numberOfDataPairsToRead"
 
             'redim array
@@ -2126,10 +2125,10 @@ Public Class CImportExport
             ' This uses the same offsets as ReadDataPairs. m_ComReadStep has not been incremented
             ' yet, so it still points at the pair just read. The unit arguments are read but not
             ' kept; only the two values go into the export arrays.
-            Dim l_sensorValueUnit As Integer = FunctionArguments(l_argIndex + 1 + 4 * (m_ComReadStep - 1)).IntValue
-            m_SensorValue(m_ComReadStep - 1) = CType(FunctionArguments(l_argIndex + 2 + 4 * (m_ComReadStep - 1)).DoubleValue, Single)
-            Dim l_conversionValueUnit As Integer = FunctionArguments(l_argIndex + 3 + 4 * (m_ComReadStep - 1)).IntValue
-            m_ConversionValue(m_ComReadStep - 1) = CType(FunctionArguments(l_argIndex + 4 + 4 * (m_ComReadStep - 1)).DoubleValue, Single)
+            Dim l_sensorValueUnit As Integer = FunctionArguments(l_argIndex + 1 + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1)).IntValue
+            m_SensorValue(m_ComReadStep - 1) = CType(FunctionArguments(l_argIndex + 2 + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1)).DoubleValue, Single)
+            Dim l_conversionValueUnit As Integer = FunctionArguments(l_argIndex + 3 + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1)).IntValue
+            m_ConversionValue(m_ComReadStep - 1) = CType(FunctionArguments(l_argIndex + 4 + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1)).DoubleValue, Single)
 
             ' This keeps the bar value within Maximum in case the step counter runs past it.
             If (m_ComReadStep <= PB_ConversionTable.Maximum) Then
