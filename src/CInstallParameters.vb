@@ -243,7 +243,7 @@ Public Class CInstallParameters
         ' Rebuilds the whole sketch from the current function arguments. It always paints into the
         ' bitmap already held by TankPictureBox.Image, so it can run again on every update. Draw
         ' order is the layer order: later images cover earlier ones.
-        Dim bottom As Integer
+        Dim dimensionLineX As Integer
         Dim Offset, YOffset As Integer
 
         ' DirectCast throws InvalidCastException unless the designer image is a Bitmap. The same
@@ -299,15 +299,15 @@ Public Class CInstallParameters
                 g.DrawImageUnscaled(My.Resources.ow1400_device, SensorLeftOffset, YOffset - 28)
 
                 'D2.1 (D134)
-                bottom = SensorLeftOffset + 135
-                DrawVerticalLineWithArrows(g, bottom, YOffset, PictureBoxBottom - My.Resources.Boden.Height)
+                dimensionLineX = SensorLeftOffset + 135
+                DrawVerticalLineWithArrows(g, dimensionLineX, YOffset, PictureBoxBottom - My.Resources.Boden.Height)
 
                 'C1.5 (D45)
                 DrawVerticalLineWithArrows(g, SensorLeftOffset - 10, YOffset, Offset)
 
                 ' Both labels sit 80 px below the reference line. The C1.5 label ends 5 px left of
                 ' its arrow.
-                m_Label_C1_2.Location = New Point(bottom + 1, YOffset + 80)
+                m_Label_C1_2.Location = New Point(dimensionLineX + 1, YOffset + 80)
                 m_Label_C1_5.Location = New Point(SensorLeftOffset - 10 - (m_Label_C1_5.Width) - 5, YOffset + 80)
 
             End Using
