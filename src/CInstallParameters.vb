@@ -459,8 +459,7 @@ Public Class CInstallParameters
                         g.DrawImageUnscaled(My.Resources.Tropfen_ohne_Flansch, 104 - My.Resources.Tropfen_ohne_Flansch.Width \ 2, (117 + 42))
                     End Using
 
-                ' C_OW3500_80 equals 4, so this Case matches antenna code 4.
-                Case C_OW3500_80 'hygienisch
+                Case 4 'hygienisch
 
                     Using g As Graphics = Graphics.FromImage(tankPicture)
                         g.DrawImageUnscaled(My.Resources.Hygienisch, 88, (112))
@@ -560,8 +559,7 @@ Public Class CInstallParameters
                                             45 - My.Resources.Arrow_Down.Width \ 2, _
                                             159 - My.Resources.Arrow_Down.Height)
 
-                    ' C_OW3500_80 equals 4 here, so this Case matches antenna code 4.
-                    Case C_OW3500_80 ' hygienisch
+                    Case 4 ' hygienisch
 
                         m_Label_C1_8.Visible = False
                         ' Without an extension, C1.5 spans 117..220, so its label is centred near
