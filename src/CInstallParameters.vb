@@ -218,7 +218,7 @@ Public Class CInstallParameters
     ''' extension lines on both ends. This is the only place that shows m_Label_D2_12.
     ''' </summary>
     Private Sub DrawD212LinesAndLabel(ByVal tankPicture As Bitmap, ByVal xRight As Integer, ByVal yTop As Integer)
-        Using gr As Graphics = Graphics.FromImage(DirectCast(tankPicture, Image))
+        Using gr As Graphics = Graphics.FromImage(tankPicture)
             Dim bottom As Integer
             Dim xLeft As Integer
 
