@@ -153,17 +153,17 @@ Partial Public Class CJaldetoAuxPrivateGUICommWithDeviceFunctionHandling
 
         ' Without private dialogs, the running function is aborted without asking the user.
         If Me.m_privateDialogsAllowed = True Then
-            Dim showMessage As System.Windows.Forms.DialogResult
+            Dim userAnswer As System.Windows.Forms.DialogResult
 
 
-            showMessage = Me.AppEnvironment.ShowMessage(Me.stillRunningFunctionWarningText, "", Windows.Forms.MessageBoxButtons.YesNo, _
+            userAnswer = Me.AppEnvironment.ShowMessage(Me.stillRunningFunctionWarningText, "", Windows.Forms.MessageBoxButtons.YesNo, _
                                                                 Windows.Forms.MessageBoxIcon.Question, Windows.Forms.MessageBoxDefaultButton.Button1)
 
-            If showMessage = Windows.Forms.DialogResult.Yes Then
+            If userAnswer = Windows.Forms.DialogResult.Yes Then
                 Me.CreateCommunication_AbortRunningFunction()
             End If
 
-            If showMessage = Windows.Forms.DialogResult.No Then
+            If userAnswer = Windows.Forms.DialogResult.No Then
                 Me.ResetStateMashine()
                 RaiseEvent DeviceControlCommunicationEstablished(2)
             End If
