@@ -180,7 +180,7 @@ Public Class CCorrectedSpectrumDisplay
             ldata.spcLastEvaluatedPeakIndex = a_AnalysisData.LastEvaluatedPeakIndex
             ldata.spcMaximumPeakAmplitude = a_AnalysisData.MaximumPeakAmplitude
         End If
-        ldata.spcMaximumPeakAmplitude = Math.Sqrt(CDbl(ldata.spcMaximumPeakAmplitude)) * a_FullConfiguration.AmplitudeScalingFactor
+        ldata.spcMaximumPeakAmplitude = Math.Sqrt(ldata.spcMaximumPeakAmplitude) * a_FullConfiguration.AmplitudeScalingFactor
         ' Device amplitudes are converted by square root and then by the scaling factor. For
         ' example, a raw 400 with factor 0.5 gives 20 × 0.5 = 10. Thresholds and spectrum lines
         ' must use the same conversion, or the markers will not line up with the curve.
