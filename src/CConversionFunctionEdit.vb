@@ -960,24 +960,24 @@ Partial Public Class CConversionFunctionEdit
 
 
             'open the messagebox with the 
-            Dim MsgPage5_SaveMessageBeforeAsk As String = Translator.GetEntry(FunctionArguments(startindex + LOAD_SAVE_PRIVATE_DIALOGS_NOT_ALLOWED_MESSAGE_READ_INDEX).Value)
-            Dim MsgPage5_SaveCaptionBeforeAsk As String = Translator.GetEntry(FunctionArguments(startindex + LOAD_SAVE_PRIVATE_DIALOGS_NOT_ALLOWED_CAPTION_READ_INDEX).Value)
-            MsgPage5_SaveMessageBeforeAsk = MsgPage5_SaveMessageBeforeAsk & defaultFilePath
-            AppEnvironment.ShowMessage(MsgPage5_SaveMessageBeforeAsk, MsgPage5_SaveCaptionBeforeAsk, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+            Dim MsgPage5_LoadMessageBeforeAsk As String = Translator.GetEntry(FunctionArguments(startindex + LOAD_SAVE_PRIVATE_DIALOGS_NOT_ALLOWED_MESSAGE_READ_INDEX).Value)
+            Dim MsgPage5_LoadCaptionBeforeAsk As String = Translator.GetEntry(FunctionArguments(startindex + LOAD_SAVE_PRIVATE_DIALOGS_NOT_ALLOWED_CAPTION_READ_INDEX).Value)
+            MsgPage5_LoadMessageBeforeAsk = MsgPage5_LoadMessageBeforeAsk & defaultFilePath
+            AppEnvironment.ShowMessage(MsgPage5_LoadMessageBeforeAsk, MsgPage5_LoadCaptionBeforeAsk, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
 
-            Dim MsgPage5_SaveCaptionParameter As String = Translator.GetEntry(FunctionArguments(startindex + LOAD_SAVE_CAPTION_LOAD_RECORDED_DATA_INDEX).Value)
-            Dim MsgPage5_SaveMessageParameter As String = Translator.GetEntry(FunctionArguments(startindex + LOAD_SAVE_MESSAGE_LOAD_RECORDED_DATA_INDEX).Value)
+            Dim MsgPage5_LoadCaptionParameter As String = Translator.GetEntry(FunctionArguments(startindex + LOAD_SAVE_CAPTION_LOAD_RECORDED_DATA_INDEX).Value)
+            Dim MsgPage5_LoadMessageParameter As String = Translator.GetEntry(FunctionArguments(startindex + LOAD_SAVE_MESSAGE_LOAD_RECORDED_DATA_INDEX).Value)
 
-            Dim result2 As DialogResult = AppEnvironment.ShowMessage(MsgPage5_SaveMessageParameter, MsgPage5_SaveCaptionParameter, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
+            Dim result2 As DialogResult = AppEnvironment.ShowMessage(MsgPage5_LoadMessageParameter, MsgPage5_LoadCaptionParameter, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
             If result2 <> DialogResult.Yes Then
                 Return
             End If
 
             'check if file exists
             If Not IO.File.Exists(defaultFilePath) Then
-                Dim MsgPage5_SaveMessageAfterAsk As String = Translator.GetEntry(FunctionArguments(startindex + LOAD_SAVE_PRIVATE_DIALOGS_NOT_ALLOWED_FILE_NOT_EXIST_MESSAGE_INDEX).Value)
-                Dim MsgPage5_SaveCaptionAfterAsk As String = Translator.GetEntry(FunctionArguments(startindex + LOAD_SAVE_PRIVATE_DIALOGS_NOT_ALLOWED_FILE_NOT_EXIST_CAPTION_INDEX).Value)
-                AppEnvironment.ShowMessage(MsgPage5_SaveMessageAfterAsk, MsgPage5_SaveCaptionAfterAsk, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+                Dim MsgPage5_LoadMessageAfterAsk As String = Translator.GetEntry(FunctionArguments(startindex + LOAD_SAVE_PRIVATE_DIALOGS_NOT_ALLOWED_FILE_NOT_EXIST_MESSAGE_INDEX).Value)
+                Dim MsgPage5_LoadCaptionAfterAsk As String = Translator.GetEntry(FunctionArguments(startindex + LOAD_SAVE_PRIVATE_DIALOGS_NOT_ALLOWED_FILE_NOT_EXIST_CAPTION_INDEX).Value)
+                AppEnvironment.ShowMessage(MsgPage5_LoadMessageAfterAsk, MsgPage5_LoadCaptionAfterAsk, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
 
                 Return
             End If
