@@ -528,8 +528,8 @@ Public Class CCommunicator
             Dim sItems(1) As String
             ' The first two items after the section key, mapping and group status, are always
             ' requested. Detailed status items are added only for set bits.
-            sItems(0) = Me.m_args(iKeyOfSectionStart + 1).CommunicationItem
-            sItems(1) = Me.m_args(iKeyOfSectionStart + 2).CommunicationItem
+            sItems(0) = Me.m_args(iKeyOfSectionStart + MAPPING_INDEX).CommunicationItem
+            sItems(1) = Me.m_args(iKeyOfSectionStart + GROUP_STATUS_CMD48_INDEX).CommunicationItem
 
             ' BitArray takes the four bytes least significant bit first, so bit i is bit (i Mod 8)
             ' of byte (i \ 8). For example, byte 0 = &H05 sets bits 0 and 2, which adds the
@@ -539,7 +539,7 @@ Public Class CCommunicator
             For i As Integer = 0 To 31
                 If (oBits.Get(i)) Then
                     ReDim Preserve sItems(sItems.Length)
-                    sItems(sItems.Length - 1) = Me.m_args(iKeyOfSectionStart + 3 + i).CommunicationItem
+                    sItems(sItems.Length - 1) = Me.m_args(iKeyOfSectionStart + DETAILED_STATUS_0_INDEX + i).CommunicationItem
                 End If
             Next
             Me.m_CurrentState = CommState.ReadExtendedDeviceStatus
@@ -648,13 +648,13 @@ Public Class CCommunicator
                     ' This counter decides whether configuration, conversion table and empty
                     ' spectrum are read again in this cycle. It is compared with the count stored
                     ' when the last cycle completed.
-                    Me.m_CurrentCofigurationChangeCount = CLng(m_args(iKeyOfSectionStart + 1).Value)
+                    Me.m_CurrentCofigurationChangeCount = CLng(m_args(iKeyOfSectionStart + PARAM_CONFIGURATION_CHANGE_COUNTER_INDEX).Value)
 
-                    Dim byte_0 As Integer = m_args(iKeyOfSectionStart + 2).IntValue
-                    Dim byte_1 As Integer = m_args(iKeyOfSectionStart + 3).IntValue
-                    Dim byte_2 As Integer = m_args(iKeyOfSectionStart + 4).IntValue
-                    Dim byte_3 As Integer = m_args(iKeyOfSectionStart + 5).IntValue
-                    Dim byte_4 As Integer = m_args(iKeyOfSectionStart + 6).IntValue
+                    Dim byte_0 As Integer = m_args(iKeyOfSectionStart + PARAM_CMD_48_BYTE_0).IntValue
+                    Dim byte_1 As Integer = m_args(iKeyOfSectionStart + PARAM_CMD_48_BYTE_1).IntValue
+                    Dim byte_2 As Integer = m_args(iKeyOfSectionStart + PARAM_CMD_48_BYTE_2).IntValue
+                    Dim byte_3 As Integer = m_args(iKeyOfSectionStart + PARAM_CMD_48_BYTE_3).IntValue
+                    Dim byte_4 As Integer = m_args(iKeyOfSectionStart + PARAM_CMD_48_BYTE_4).IntValue
                     Dim byte_5 As Integer = m_args(iKeyOfSectionStart + PARAM_CMD_48_BYTE_5).IntValue
                     ' The conversion to Byte needs values from 0 to 255. Outside that range it
                     ' throws an OverflowException under default integer overflow checking.
@@ -696,7 +696,7 @@ Public Class CCommunicator
                     ' entry i aligned with bit i no matter which items were actually read.
                     For i As Integer = 0 To 31
                         If (oBits.Get(i)) Then
-                            m_ErrorData.addDetailedStatus(Me.m_args(iKeyOfSectionStart + 3 + i).IntValue)
+                            m_ErrorData.addDetailedStatus(Me.m_args(iKeyOfSectionStart + DETAILED_STATUS_0_INDEX + i).IntValue)
                         Else
                             m_ErrorData.addDetailedStatus(0)
                         End If
@@ -974,8 +974,8 @@ Public Class CCommunicator
                         ' are stored: measured distance and linearized distance. For pair i = 2
                         ' these are the key index + 10 and + 12. The first and third are read but
                         ' not kept here.
-                        Me.m_ConversionTableMeasuredDistance(i) = m_args(iKeyOfSectionStart + 2 + 4 * i).DoubleValue
-                        Me.m_ConversionTableLinearizedDistance(i) = m_args(iKeyOfSectionStart + 4 + 4 * i).DoubleValue
+                        Me.m_ConversionTableMeasuredDistance(i) = m_args(iKeyOfSectionStart + 2 + SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK * i).DoubleValue
+                        Me.m_ConversionTableLinearizedDistance(i) = m_args(iKeyOfSectionStart + 4 + SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK * i).DoubleValue
                     Next
 
 
@@ -1120,10 +1120,10 @@ Public Class CCommunicator
         Dim sItems(m_ConversionTableNumberDataPairs * SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK - 1) As String
 
         For i As Integer = 0 To Me.m_ConversionTableNumberDataPairs - 1
-            sItems(i * 4 + 0) = m_args(iKeyOfSectionStart + 1 + 4 * i).CommunicationItem
-            sItems(i * 4 + 1) = m_args(iKeyOfSectionStart + 2 + 4 * i).CommunicationItem
-            sItems(i * 4 + 2) = m_args(iKeyOfSectionStart + 3 + 4 * i).CommunicationItem
-            sItems(i * 4 + 3) = m_args(iKeyOfSectionStart + 4 + 4 * i).CommunicationItem
+            sItems(i * SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK + 0) = m_args(iKeyOfSectionStart + 1 + SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK * i).CommunicationItem
+            sItems(i * SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK + 1) = m_args(iKeyOfSectionStart + 2 + SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK * i).CommunicationItem
+            sItems(i * SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK + 2) = m_args(iKeyOfSectionStart + 3 + SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK * i).CommunicationItem
+            sItems(i * SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK + 3) = m_args(iKeyOfSectionStart + 4 + SIZE_OF_CONVERSIONTABLE_COMMUNICATION_READ_BLOCK * i).CommunicationItem
         Next
 
         'no enterprise and long range device 

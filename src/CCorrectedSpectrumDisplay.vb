@@ -143,14 +143,14 @@ Public Class CCorrectedSpectrumDisplay
         ldata.spcSearchRangeEndIndex = a_AnalysisData.SearchRangeEndIndex
         ldata.MinPeakRequired = a_FullConfiguration.MinimumPeakRequired
 
-        'MIDETRA060: Plausibility Window (Measuring mode Direct)
+        'Plausibility Window (Measuring mode Direct)
         If (a_FullConfiguration.MeasuringMode = MEASURING_MODE_DIRECT) Then
             ldata.spcPlausibilityRangeStartIndex = a_AnalysisData.PlausibilityRangeStartIndex
             ldata.spcPlausibilityRangeEndIndex = a_AnalysisData.PlausibilityRangeEndIndex
-            'MIDETRA060: End of Plausibility Window
+            'End of Plausibility Window
         End If
 
-        'MIDETRA060: Plausibility Window (Measuring Mode TBF Auto, TBF Full)
+        'Plausibility Window (Measuring Mode TBF Auto, TBF Full)
         If (a_FullConfiguration.MeasuringMode = MEASURING_MODE_TBF_AUTO Or _
            a_FullConfiguration.MeasuringMode = MEASURING_MODE_TBF_FULL) Then
             ldata.spcPlausibilityRangeStartIndex = a_AnalysisData.TBF_PlausibilityRangeStartIndex
@@ -160,14 +160,14 @@ Public Class CCorrectedSpectrumDisplay
         ldata.spcTankBottomRangeEndIndex = a_AnalysisData.TankBottomRangeEndIndex
         ldata.spcBlockDistanceIndex = a_AnalysisData.BlockDistanceIndex
 
-        'MIDETRA060: Last Evaluated Peak Index
+        'Last Evaluated Peak Index
         If (a_FullConfiguration.MeasuringMode = MEASURING_MODE_DIRECT) Then
             ldata.spcMaximumPeakIndex = a_AnalysisData.MaximumPeakIndex
             ldata.spcMaximumPeakAmplitude = a_AnalysisData.MaximumPeakAmplitude
             ldata.spcLastEvaluatedPeakIndex = a_AnalysisData.LastEvaluatedPeakIndex
-            'MIDETRA060:End of Last Evaluated peak index
+            'End of Last Evaluated peak index
         End If
-        'MIDETRA060: Tracking backup and manual mode (TBF Auto and TBF Full)
+        'Tracking backup and manual mode (TBF Auto and TBF Full)
         If (a_FullConfiguration.MeasuringMode = MEASURING_MODE_TBF_AUTO Or _
            a_FullConfiguration.MeasuringMode = MEASURING_MODE_TBF_FULL) Then
             ldata.spcMaximumPeakIndex = a_AnalysisData.TBF_MaximumPeakIndex
@@ -180,7 +180,7 @@ Public Class CCorrectedSpectrumDisplay
             ldata.spcLastEvaluatedPeakIndex = a_AnalysisData.LastEvaluatedPeakIndex
             ldata.spcMaximumPeakAmplitude = a_AnalysisData.MaximumPeakAmplitude
         End If
-        ldata.spcMaximumPeakAmplitude = Math.Sqrt(CDbl(ldata.spcMaximumPeakAmplitude)) * a_FullConfiguration.AmplitudeScalingFactor
+        ldata.spcMaximumPeakAmplitude = Math.Sqrt(ldata.spcMaximumPeakAmplitude) * a_FullConfiguration.AmplitudeScalingFactor
         ' Device amplitudes are converted by square root and then by the scaling factor. For
         ' example, a raw 400 with factor 0.5 gives 20 × 0.5 = 10. Thresholds and spectrum lines
         ' must use the same conversion, or the markers will not line up with the curve.
@@ -194,7 +194,7 @@ Public Class CCorrectedSpectrumDisplay
             For MyIndex As Integer = 0 To a_AnalysisData.SpectrumLong.Length - 1
                 ' Each spectrum line gets the same square-root and scaling conversion as the
                 ' thresholds, so the curve and the threshold lines share one amplitude scale.
-                MyArray(MyIndex) = CDbl(CDbl(Math.Sqrt(CDbl(a_CorrectedSpectrum.getSpectrumLines()(MyIndex)))) * a_FullConfiguration.AmplitudeScalingFactor)
+                MyArray(MyIndex) = Math.Sqrt(CDbl(a_CorrectedSpectrum.getSpectrumLines()(MyIndex))) * a_FullConfiguration.AmplitudeScalingFactor
             Next
             ldata.SpectrumData = MyArray
         End If

@@ -263,8 +263,7 @@ Public Class CImportExport
 #Region "Conversion table reading/writing"
 
     ''' <summary>
-    ''' The stride of the per-pair argument groups after COM_READ_START; ReadDataPairs uses a
-    ''' literal 4 that must stay equal to this.
+    ''' The stride of the per-pair argument groups after COM_READ_START.
     ''' </summary>
     Private Const SIZE_OF_COMMUNICATION_READ_BLOCK As Integer = 4
 
@@ -426,7 +425,7 @@ Public Class CImportExport
 
         ' The interlock argument sits INTERLOCK_GV positions after the CFG_PARAMETER marker
         ' argument.
-        interlockBDTManager = InterlockManagerFactory.CreateIntsance(InterlockBusType.MainBus, MyBase.AppEnvironment, DirectCast(Me, JALDETO.GUI.CJaldetoAuxPrivateGUI), MyBase.Translator, FunctionArguments(ArgIndex(FunctionArguments, KEY_CFG_PARAMETER) + INTERLOCK_GV))
+        interlockBDTManager = InterlockManagerFactory.CreateIntsance(InterlockBusType.MainBus, MyBase.AppEnvironment, Me, MyBase.Translator, FunctionArguments(ArgIndex(FunctionArguments, KEY_CFG_PARAMETER) + INTERLOCK_GV))
 
         ' if there is no communication -> only import
         If (MyBase.AppEnvironment.Communication Is Nothing) Then
@@ -880,12 +879,12 @@ Public Class CImportExport
     ''' write.
     ''' </summary>
     Private Sub DoImport()
-        Dim m_ConfigBlock As CRecordingFileConfigData
-        Dim m_ConversionTable As CRecordingFileLinTable
+        Dim l_ConfigBlock As CRecordingFileConfigData
+        Dim l_ConversionTable As CRecordingFileLinTable
 
         If (m_ImportFileType = ImportFileType.cfg Or m_ImportFileType = ImportFileType.dat) Then
-            m_ConfigBlock = m_ConfigDataProp.GetConfigBlock(m_ConfigurationBlockIndex)
-            m_ConversionTable = m_ConfigDataProp.GetConversionBlock(m_LinearisationBlockIndex)
+            l_ConfigBlock = m_ConfigDataProp.GetConfigBlock(m_ConfigurationBlockIndex)
+            l_ConversionTable = m_ConfigDataProp.GetConversionBlock(m_LinearisationBlockIndex)
 
             'only if config data checked, write parameter (data to Procvalcont)
             If (cbx_ConfigurationDataImport.Checked) Then
@@ -920,28 +919,28 @@ Public Class CImportExport
 
 
                 ' *** Only dat-files and newest cfg-files have have these fields
-                If (m_ConfigBlock.m_version2DataExists = True) Then
-                    GetParamById(ID_V_NUMBER).Value = m_ConfigBlock.VNumber
-                    GetParamById(ID_ELECTRONIC_REVISION).Value = m_ConfigBlock.ElectronicRevision
-                    GetParamById(ID_ELECTRONIC_SERIAL_NUMBER).Value = m_ConfigBlock.ElectronicSerial.ToString()
-                    GetParamById(ID_PRODUCTION_DATE).Value = m_ConfigBlock.ProductionDate
-                    GetParamById(ID_CALIBRATION_DATE).Value = m_ConfigBlock.CalibrationDate
+                If (l_ConfigBlock.m_version2DataExists = True) Then
+                    GetParamById(ID_V_NUMBER).Value = l_ConfigBlock.VNumber
+                    GetParamById(ID_ELECTRONIC_REVISION).Value = l_ConfigBlock.ElectronicRevision
+                    GetParamById(ID_ELECTRONIC_SERIAL_NUMBER).Value = l_ConfigBlock.ElectronicSerial.ToString()
+                    GetParamById(ID_PRODUCTION_DATE).Value = l_ConfigBlock.ProductionDate
+                    GetParamById(ID_CALIBRATION_DATE).Value = l_ConfigBlock.CalibrationDate
 
-                    GetParamById(ID_TBM_ENABLED).IntValue = m_ConfigBlock.TBMEnabled
-                    GetParamById(ID_TBM_ENLARGEMENT).DoubleValue = m_ConfigBlock.TBMEnlargement
+                    GetParamById(ID_TBM_ENABLED).IntValue = l_ConfigBlock.TBMEnabled
+                    GetParamById(ID_TBM_ENLARGEMENT).DoubleValue = l_ConfigBlock.TBMEnlargement
 
                 End If
 
                 GetParamById(ID_DEVICE_TYPE).IntValue = m_ConfigDataProp.HeaderBlock.DeviceType
 
-                GetParamById(ID_TAG).Value = CType(m_ConfigBlock, CRecordingFileConfigData).TAG
-                GetParamById(ID_LONG_TAG).Value = CType(m_ConfigBlock, CRecordingFileConfigData).LongTAG
+                GetParamById(ID_TAG).Value = l_ConfigBlock.TAG
+                GetParamById(ID_LONG_TAG).Value = l_ConfigBlock.LongTAG
 
-                GetParamById(ID_LENGTH_UNIT_CLASS_UNIT_CODE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).LengthUnitClassUnitCode
-                GetParamById(ID_CONVERSION_UNIT_CLASS_UNIT_CODE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).ConversionUnitClassUnitCode
+                GetParamById(ID_LENGTH_UNIT_CLASS_UNIT_CODE).IntValue = l_ConfigBlock.LengthUnitClassUnitCode
+                GetParamById(ID_CONVERSION_UNIT_CLASS_UNIT_CODE).IntValue = l_ConfigBlock.ConversionUnitClassUnitCode
 
                 Dim l_convTableType As Integer
-                l_convTableType = getConversionType(CType(m_ConfigBlock, CRecordingFileConfigData).ConversionUnitClassUnitCode)
+                l_convTableType = getConversionType(l_ConfigBlock.ConversionUnitClassUnitCode)
                 GetParamById(ID_CONVERSION_TABLE_TYPE).IntValue = l_convTableType
                 ' The table type is derived from the file's conversion unit code instead of being
                 ' read from the file.
@@ -949,20 +948,20 @@ Public Class CImportExport
 
                 Select Case l_convTableType
                     Case 4
-                        GetParamById(ID_LENGTH_UNIT_CLASS_UNIT_CODE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).ConversionUnitClassUnitCode
+                        GetParamById(ID_LENGTH_UNIT_CLASS_UNIT_CODE).IntValue = l_ConfigBlock.ConversionUnitClassUnitCode
                     Case 5
-                        GetParamById(ID_VOLUME_UNIT_CLASS_UNIT_CODE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).ConversionUnitClassUnitCode
+                        GetParamById(ID_VOLUME_UNIT_CLASS_UNIT_CODE).IntValue = l_ConfigBlock.ConversionUnitClassUnitCode
                     Case 6
-                        GetParamById(ID_MASS_UNIT_CLASS_UNIT_CODE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).ConversionUnitClassUnitCode
+                        GetParamById(ID_MASS_UNIT_CLASS_UNIT_CODE).IntValue = l_ConfigBlock.ConversionUnitClassUnitCode
                     Case 10
-                        GetParamById(ID_VOLUME_FLOW_UNIT_CLASS_UNIT_CODE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).ConversionUnitClassUnitCode
+                        GetParamById(ID_VOLUME_FLOW_UNIT_CLASS_UNIT_CODE).IntValue = l_ConfigBlock.ConversionUnitClassUnitCode
                 End Select
 
 
                 ' The length unit argument is found by its name. The argument right after it
                 ' receives the unit code before the conversion runs.
                 Dim l_ArgIndex As Integer = ArgIndex(FunctionArguments, "COMBOBOX_LengthUnit_#CMI_1762_CMI#_1762")
-                FunctionArguments(l_ArgIndex + 1).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).LengthUnitClassUnitCode  ' *** to convert the complete product from meters to feet for the active length unit
+                FunctionArguments(l_ArgIndex + 1).IntValue = l_ConfigBlock.LengthUnitClassUnitCode  ' *** to convert the complete product from meters to feet for the active length unit
 
                 ' This copies every argument from l_ArgIndex to the end. With 100 arguments and
                 ' l_ArgIndex = 40, the array bounds are 0..59, which holds arguments 40..99.
@@ -978,81 +977,81 @@ Public Class CImportExport
                 ' before the block values below are assigned from the file.
                 CUnitConversionWithTrackingVelocity.DoSimpleUnitConversionWithVelocity(l_Args, MyBase.AppEnvironment)
 
-                GetParamById(ID_HMI_LANGUAGE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).HMILanguage
+                GetParamById(ID_HMI_LANGUAGE).IntValue = l_ConfigBlock.HMILanguage
 
-                GetParamById(ID_CURRENT_OUT_1_FUNCTION).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut1Function
-                GetParamById(ID_CURRENT_OUT_1_RANGE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut1Range
-                GetParamById(ID_CURRENT_OUT_1_ERROR).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut1Error
-                GetParamById(ID_CURRENT_OUT_1_ERROR_DELAY).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut1ErrorDelay
+                GetParamById(ID_CURRENT_OUT_1_FUNCTION).IntValue = l_ConfigBlock.CurrentOut1Function
+                GetParamById(ID_CURRENT_OUT_1_RANGE).IntValue = l_ConfigBlock.CurrentOut1Range
+                GetParamById(ID_CURRENT_OUT_1_ERROR).IntValue = l_ConfigBlock.CurrentOut1Error
+                GetParamById(ID_CURRENT_OUT_1_ERROR_DELAY).IntValue = l_ConfigBlock.CurrentOut1ErrorDelay
 
-                GetParamById(ID_CURRENT_OUT_2_FUNCTION).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut2Function
-                GetParamById(ID_CURRENT_OUT_2_RANGE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut2Range
-                GetParamById(ID_CURRENT_OUT_2_ERROR).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut2Error
-                GetParamById(ID_CURRENT_OUT_2_ERROR_DELAY).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut2ErrorDelay
+                GetParamById(ID_CURRENT_OUT_2_FUNCTION).IntValue = l_ConfigBlock.CurrentOut2Function
+                GetParamById(ID_CURRENT_OUT_2_RANGE).IntValue = l_ConfigBlock.CurrentOut2Range
+                GetParamById(ID_CURRENT_OUT_2_ERROR).IntValue = l_ConfigBlock.CurrentOut2Error
+                GetParamById(ID_CURRENT_OUT_2_ERROR_DELAY).IntValue = l_ConfigBlock.CurrentOut2ErrorDelay
 
-                GetParamById(ID_CURRENT_OUT_1_MAX_SCALE).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut1MaxScale
-                GetParamById(ID_CURRENT_OUT_1_MIN_SCALE).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut1MinScale
+                GetParamById(ID_CURRENT_OUT_1_MAX_SCALE).DoubleValue = l_ConfigBlock.CurrentOut1MaxScale
+                GetParamById(ID_CURRENT_OUT_1_MIN_SCALE).DoubleValue = l_ConfigBlock.CurrentOut1MinScale
 
-                GetParamById(ID_CURRENT_OUT_2_MAX_SCALE).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut2MaxScale
-                GetParamById(ID_CURRENT_OUT_2_MIN_SCALE).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CurrentOut2MinScale
+                GetParamById(ID_CURRENT_OUT_2_MAX_SCALE).DoubleValue = l_ConfigBlock.CurrentOut2MaxScale
+                GetParamById(ID_CURRENT_OUT_2_MIN_SCALE).DoubleValue = l_ConfigBlock.CurrentOut2MinScale
 
-                GetParamById(ID_TANK_HEIGHT).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).TankHeight
-                GetParamById(ID_TANK_TYPE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).TankType
+                GetParamById(ID_TANK_HEIGHT).DoubleValue = l_ConfigBlock.TankHeight
+                GetParamById(ID_TANK_TYPE).IntValue = l_ConfigBlock.TankType
 
-                GetParamById(ID_STILLWELL_DIAMETER).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).StillwellDiameter
-                GetParamById(ID_STILLWELL_HEIGHT).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).StillwellHight
+                GetParamById(ID_STILLWELL_DIAMETER).DoubleValue = l_ConfigBlock.StillwellDiameter
+                GetParamById(ID_STILLWELL_HEIGHT).DoubleValue = l_ConfigBlock.StillwellHight
 
-                GetParamById(ID_REFERENCE_OFFSET).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).ReferenceOffset
-                GetParamById(ID_TANK_BOTTOM_OFFSET).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).TankBottomOffset
+                GetParamById(ID_REFERENCE_OFFSET).DoubleValue = l_ConfigBlock.ReferenceOffset
+                GetParamById(ID_TANK_BOTTOM_OFFSET).DoubleValue = l_ConfigBlock.TankBottomOffset
 
-                GetParamById(ID_BLOCKING_DISTANCE).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).BlockingDistance
-                GetParamById(ID_ANTENNA_TYPE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).AntennaType
-                GetParamById(ID_ANTENNA_EXTENSION).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).AntennaExtension
+                GetParamById(ID_BLOCKING_DISTANCE).DoubleValue = l_ConfigBlock.BlockingDistance
+                GetParamById(ID_ANTENNA_TYPE).IntValue = l_ConfigBlock.AntennaType
+                GetParamById(ID_ANTENNA_EXTENSION).DoubleValue = l_ConfigBlock.AntennaExtension
 
-                GetParamById(ID_DISTANCE_PIECE).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).DistancePiece
-                GetParamById(ID_MEASURING_MODE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).MeasuringMode
-                GetParamById(ID_PRODUCT_EPSILON_R).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).ProductEpsilonR
-                GetParamById(ID_GAS_PHASE_EPSILON_R).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).GasPhaseEpsilonR
+                GetParamById(ID_DISTANCE_PIECE).DoubleValue = l_ConfigBlock.DistancePiece
+                GetParamById(ID_MEASURING_MODE).IntValue = l_ConfigBlock.MeasuringMode
+                GetParamById(ID_PRODUCT_EPSILON_R).DoubleValue = l_ConfigBlock.ProductEpsilonR
+                GetParamById(ID_GAS_PHASE_EPSILON_R).DoubleValue = l_ConfigBlock.GasPhaseEpsilonR
 
-                GetParamById(ID_TRACKING_VELOCITY).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).TrackingVelocity
+                GetParamById(ID_TRACKING_VELOCITY).DoubleValue = l_ConfigBlock.TrackingVelocity
 
-                GetParamById(ID_TIME_CONSTANT).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).TimeConstant
+                GetParamById(ID_TIME_CONSTANT).DoubleValue = l_ConfigBlock.TimeConstant
 
-                GetParamById(ID_MULTIPLE_REFLECTION_ENABLE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).MultipleReflectionEnable
-                GetParamById(ID_EMPTY_SPECTRUM_ENABLE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).EmptySpectrumEnable
-                GetParamById(ID_OVERFILL_DETECTION_ENABLE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).OverfillDetectionEnable
-                GetParamById(ID_OVERFILL_DETECTION_THRESHOLD).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).OverfillDetectionThreshold
-                GetParamById(ID_MINIMUM_PEAK_REQUIRED).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).MinimumPeakRequired
-                GetParamById(ID_MINIMUM_PLAUSIBILITY_WINDOW).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).MinimumPlausibilityWindow
+                GetParamById(ID_MULTIPLE_REFLECTION_ENABLE).IntValue = l_ConfigBlock.MultipleReflectionEnable
+                GetParamById(ID_EMPTY_SPECTRUM_ENABLE).IntValue = l_ConfigBlock.EmptySpectrumEnable
+                GetParamById(ID_OVERFILL_DETECTION_ENABLE).IntValue = l_ConfigBlock.OverfillDetectionEnable
+                GetParamById(ID_OVERFILL_DETECTION_THRESHOLD).DoubleValue = l_ConfigBlock.OverfillDetectionThreshold
+                GetParamById(ID_MINIMUM_PEAK_REQUIRED).DoubleValue = l_ConfigBlock.MinimumPeakRequired
+                GetParamById(ID_MINIMUM_PLAUSIBILITY_WINDOW).DoubleValue = l_ConfigBlock.MinimumPlausibilityWindow
 
-                GetParamById(ID_CORRECTION_OFFSET).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CorrectionOffset
-                GetParamById(ID_CORRECTION_FACTOR).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CorrectionFactor
+                GetParamById(ID_CORRECTION_OFFSET).DoubleValue = l_ConfigBlock.CorrectionOffset
+                GetParamById(ID_CORRECTION_FACTOR).DoubleValue = l_ConfigBlock.CorrectionFactor
 
-                GetParamById(ID_CORRECTION_OFFSET_EXT).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CorrectionOffsetExt
-                GetParamById(ID_CORRECTION_FACTOR_EXT).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CorrectionFactorExt
+                GetParamById(ID_CORRECTION_OFFSET_EXT).DoubleValue = l_ConfigBlock.CorrectionOffsetExt
+                GetParamById(ID_CORRECTION_FACTOR_EXT).DoubleValue = l_ConfigBlock.CorrectionFactorExt
 
-                GetParamById(ID_CORRECTION_OFFSET_MID).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CorrectionOffsetMid
-                GetParamById(ID_CORRECTION_FACTOR_MID).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CorrectionFactorMid
+                GetParamById(ID_CORRECTION_OFFSET_MID).DoubleValue = l_ConfigBlock.CorrectionOffsetMid
+                GetParamById(ID_CORRECTION_FACTOR_MID).DoubleValue = l_ConfigBlock.CorrectionFactorMid
 
-                GetParamById(ID_CORRECTION_OFFSET_MANUAL).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CorrectionOffsetManual
-                GetParamById(ID_CORRECTION_FACTOR_MANUAL).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).CorrectionFactorManual
+                GetParamById(ID_CORRECTION_OFFSET_MANUAL).DoubleValue = l_ConfigBlock.CorrectionOffsetManual
+                GetParamById(ID_CORRECTION_FACTOR_MANUAL).DoubleValue = l_ConfigBlock.CorrectionFactorManual
 
-                GetParamById(ID_SIL_ENABLED).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).SilEnabled
-                GetParamById(ID_WHG_ENABLED).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).WhgEnabled
+                GetParamById(ID_SIL_ENABLED).IntValue = l_ConfigBlock.SilEnabled
+                GetParamById(ID_WHG_ENABLED).IntValue = l_ConfigBlock.WhgEnabled
 
-                GetParamById(ID_AMPLITUDE_SCALING_FACTOR).DoubleValue = CType(m_ConfigBlock, CRecordingFileConfigData).AmplitudeScalingFactor
+                GetParamById(ID_AMPLITUDE_SCALING_FACTOR).DoubleValue = l_ConfigBlock.AmplitudeScalingFactor
 
                 ' Zero is written first, so importing without a conversion block clears the pair
                 ' count.
                 GetParamById(ID_NUMBER_OF_CONVERSION_VALUE_PAIRS_IN_USE).IntValue = 0
-                If Not (m_ConversionTable Is Nothing) Then
-                    GetParamById(ID_NUMBER_OF_CONVERSION_VALUE_PAIRS_IN_USE).IntValue = m_ConversionTable.NumberOfPoints
+                If Not (l_ConversionTable Is Nothing) Then
+                    GetParamById(ID_NUMBER_OF_CONVERSION_VALUE_PAIRS_IN_USE).IntValue = l_ConversionTable.NumberOfPoints
 
                 End If
 
-                GetParamById(ID_NUMBER_OF_SUB_BANDS).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).NumberOfSubBands
-                GetParamById(ID_NUMBER_OF_POINTS).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).NumberOfPoints
-                GetParamById(ID_HIGH_PASS_FILTER_TYPE).IntValue = CType(m_ConfigBlock, CRecordingFileConfigData).HighPassFilterType
+                GetParamById(ID_NUMBER_OF_SUB_BANDS).IntValue = l_ConfigBlock.NumberOfSubBands
+                GetParamById(ID_NUMBER_OF_POINTS).IntValue = l_ConfigBlock.NumberOfPoints
+                GetParamById(ID_HIGH_PASS_FILTER_TYPE).IntValue = l_ConfigBlock.HighPassFilterType
             End If
 
             'Make selection for retrieving the imported data from the right CRecordFileLinTable block
@@ -1061,17 +1060,17 @@ Public Class CImportExport
 
 
             ' The write count and type come from the selected file block, not from the device.
-            If Not m_ConversionTable Is Nothing Then
-                m_MaximumValuePairsToWrite = m_ConversionTable.NumberOfPoints
-                m_ConversionTableType = CType(m_ConversionTable.ConvTableType, Integer)
+            If Not l_ConversionTable Is Nothing Then
+                m_MaximumValuePairsToWrite = l_ConversionTable.NumberOfPoints
+                m_ConversionTableType = l_ConversionTable.ConvTableType
             Else
                 m_MaximumValuePairsToWrite = 0
                 m_ConversionTableType = 0
             End If
 
             'Here all retrieved data from table entry (sensor value unit, sensor value, conversion value unit, conversion value) will be written
-            m_SensorValueUnit = CType(m_ConfigBlock, CRecordingFileConfigData).LengthUnitClassUnitCode
-            m_ConversionValueUnit = CType(m_ConfigBlock, CRecordingFileConfigData).ConversionUnitClassUnitCode
+            m_SensorValueUnit = l_ConfigBlock.LengthUnitClassUnitCode
+            m_ConversionValueUnit = l_ConfigBlock.ConversionUnitClassUnitCode
 
 
         End If
@@ -1095,7 +1094,7 @@ Public Class CImportExport
                 ' The maximum is one above MAX_BYTES_IN_EMPTY_SPECTRUM_BLOCK_TRANSFER because
                 ' SequenceSendSuccessful sets the value to MAX + 1 (271). A ProgressBar throws
                 ' ArgumentOutOfRangeException for a value above Maximum.
-                PB_EmptySpectrum.Maximum = 271
+                PB_EmptySpectrum.Maximum = MAX_BYTES_IN_EMPTY_SPECTRUM_BLOCK_TRANSFER + 1
                 ' The state is set before the write starts, so Close is refused for the whole
                 ' transfer.
                 m_ComState = MyStateMachine.WriteEmptySpectrum
@@ -1858,8 +1857,8 @@ Public Class CImportExport
 
             Dim l_argIndex As Integer = ArgIndex(FunctionArguments, CONVERSION_TABLE_INFORMATION_INDEX)
             Dim l_Args(1) As IKS.DTM.PrivateFunctions.IFunctionArgument
-            l_Args(0) = MyBase.FunctionArguments(l_argIndex + 1)
-            l_Args(1) = MyBase.FunctionArguments(l_argIndex + 2)
+            l_Args(0) = MyBase.FunctionArguments(l_argIndex + CONVERSION_TABLE_DEVICE_VARIABLE_CODE_INDEX)
+            l_Args(1) = MyBase.FunctionArguments(l_argIndex + NUMBER_OF_CONVERSION_TABLE_VALUES_IN_USE_INDEX)
             If Not m_IsConnectionOpen Then
                 ICommunication.openConnection(IKS.DTM.PrivateFunctions.TValidateType.Write)
                 m_IsConnectionOpen = True
@@ -1893,10 +1892,10 @@ Public Class CImportExport
             ' sensor unit, sensor value, conversion unit, conversion value. With the marker at
             ' index 50 and m_ComReadStep = 3, the offsets are 50 + 1 + 4 * 2 = 59 through 62. The
             ' completion handler must use the same stride to read the results back.
-            l_Args(0) = MyBase.FunctionArguments(l_argIndex + 1 + 4 * (m_ComReadStep - 1))
-            l_Args(1) = MyBase.FunctionArguments(l_argIndex + 2 + 4 * (m_ComReadStep - 1))
-            l_Args(2) = MyBase.FunctionArguments(l_argIndex + 3 + 4 * (m_ComReadStep - 1))
-            l_Args(3) = MyBase.FunctionArguments(l_argIndex + 4 + 4 * (m_ComReadStep - 1))
+            l_Args(0) = MyBase.FunctionArguments(l_argIndex + 1 + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1))
+            l_Args(1) = MyBase.FunctionArguments(l_argIndex + 2 + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1))
+            l_Args(2) = MyBase.FunctionArguments(l_argIndex + 3 + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1))
+            l_Args(3) = MyBase.FunctionArguments(l_argIndex + 4 + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1))
 
             ReadFromDevice(l_Args)
         End If
@@ -1940,10 +1939,10 @@ Public Class CImportExport
 
             Dim l_argIndex As Integer = ArgIndex(FunctionArguments, CONVERSION_TABLE_INFORMATION_INDEX)
             ' The type is written as text into the argument's Value.
-            MyBase.FunctionArguments(l_argIndex + 1).Value = m_ConversionTableType.ToString
+            MyBase.FunctionArguments(l_argIndex + CONVERSION_TABLE_DEVICE_VARIABLE_CODE_INDEX).Value = m_ConversionTableType.ToString
 
             Dim l_Args(0) As IKS.DTM.PrivateFunctions.IFunctionArgument
-            l_Args(0) = MyBase.FunctionArguments(l_argIndex + 1)
+            l_Args(0) = MyBase.FunctionArguments(l_argIndex + CONVERSION_TABLE_DEVICE_VARIABLE_CODE_INDEX)
 
             If Not m_IsConnectionOpen Then
                 ICommunication.openConnection(IKS.DTM.PrivateFunctions.TValidateType.Write)
@@ -2021,19 +2020,19 @@ Public Class CImportExport
             If Not selectedConversionTableBlock Is Nothing AndAlso selectedConversionTableBlock.IsValidBlock Then
                 'Write the first point of table information (point values are for sensor value unit and conversion value unit). All other values will be written in this method later on)
                 'ARGUMENT OBJECTS SHOULD BE WRITTEN ONLY ONE TIME...LATER ON ONLY THE VALUES OF THEIR CONTENT OBJECTS SHOULD BE CHANGED (That's why I use now the value instead of PrFuncITem!)
-                MyBase.FunctionArguments(l_argIndex + 3).IntValue = m_ComWriteStep - 1
-                MyBase.FunctionArguments(l_argIndex + 4).IntValue = m_SensorValueUnit
+                MyBase.FunctionArguments(l_argIndex + TABLE_INDEX_INDEX).IntValue = m_ComWriteStep - 1
+                MyBase.FunctionArguments(l_argIndex + SENSOR_VALUE_UNIT_CLASS_AND_CODE_INDEX).IntValue = m_SensorValueUnit
 
-                MyBase.FunctionArguments(l_argIndex + 5).DoubleValue = selectedConversionTableBlock.MeasuredDistance(m_ComWriteStep - 1)
-                MyBase.FunctionArguments(l_argIndex + 6).IntValue = m_ConversionValueUnit
-                MyBase.FunctionArguments(l_argIndex + 7).DoubleValue = selectedConversionTableBlock.LinearizedDistance(m_ComWriteStep - 1)
+                MyBase.FunctionArguments(l_argIndex + SENSOR_VALUE_INDEX).DoubleValue = selectedConversionTableBlock.MeasuredDistance(m_ComWriteStep - 1)
+                MyBase.FunctionArguments(l_argIndex + ADJUSTED_SENSOR_VALUE_UNIT_CLASS_AND_CODE_INDEX).IntValue = m_ConversionValueUnit
+                MyBase.FunctionArguments(l_argIndex + ADJUSTED_SENSOR_VALUE_INDEX).DoubleValue = selectedConversionTableBlock.LinearizedDistance(m_ComWriteStep - 1)
 
                 Dim l_Args(4) As IKS.DTM.PrivateFunctions.IFunctionArgument
-                l_Args(0) = MyBase.FunctionArguments(l_argIndex + 3)
-                l_Args(1) = MyBase.FunctionArguments(l_argIndex + 4)
-                l_Args(2) = MyBase.FunctionArguments(l_argIndex + 5)
-                l_Args(3) = MyBase.FunctionArguments(l_argIndex + 6)
-                l_Args(4) = MyBase.FunctionArguments(l_argIndex + 7)
+                l_Args(0) = MyBase.FunctionArguments(l_argIndex + TABLE_INDEX_INDEX)
+                l_Args(1) = MyBase.FunctionArguments(l_argIndex + SENSOR_VALUE_UNIT_CLASS_AND_CODE_INDEX)
+                l_Args(2) = MyBase.FunctionArguments(l_argIndex + SENSOR_VALUE_INDEX)
+                l_Args(3) = MyBase.FunctionArguments(l_argIndex + ADJUSTED_SENSOR_VALUE_UNIT_CLASS_AND_CODE_INDEX)
+                l_Args(4) = MyBase.FunctionArguments(l_argIndex + ADJUSTED_SENSOR_VALUE_INDEX)
                 WriteToDevice(l_Args)
             End If
         End If
@@ -2100,7 +2099,7 @@ Public Class CImportExport
             Dim l_argIndex As Integer = ArgIndex(FunctionArguments, CONVERSION_TABLE_INFORMATION_INDEX)
 
             'Get the number of values pairs to read and for this to show the progress
-            m_MaximumValuePairsToRead = CType(FunctionArguments(l_argIndex + 2).IntValue, Byte)
+            m_MaximumValuePairsToRead = CType(FunctionArguments(l_argIndex + NUMBER_OF_CONVERSION_TABLE_VALUES_IN_USE_INDEX).IntValue, Byte)
             PB_ConversionTable.Maximum = CType(m_MaximumValuePairsToRead, Integer)
 
             PB_ConversionTable.Step = 1
@@ -2109,7 +2108,7 @@ Public Class CImportExport
                 PB_ConversionTable.Value = 1
             End If
 
-            m_ConversionTableType = CType(FunctionArguments(l_argIndex + 1).IntValue, Byte)
+            m_ConversionTableType = CType(FunctionArguments(l_argIndex + CONVERSION_TABLE_DEVICE_VARIABLE_CODE_INDEX).IntValue, Byte)
             m_ComReadStep = 1  ' *** Counting from 1 to "numberOfDataPairsToRead"
 
             'redim array
@@ -2126,10 +2125,10 @@ Public Class CImportExport
             ' This uses the same offsets as ReadDataPairs. m_ComReadStep has not been incremented
             ' yet, so it still points at the pair just read. The unit arguments are read but not
             ' kept; only the two values go into the export arrays.
-            Dim l_sensorValueUnit As Integer = CType(FunctionArguments(l_argIndex + 1 + 4 * (m_ComReadStep - 1)).IntValue, Integer)
-            m_SensorValue(m_ComReadStep - 1) = CType(FunctionArguments(l_argIndex + 2 + 4 * (m_ComReadStep - 1)).DoubleValue, Single)
-            Dim l_conversionValueUnit As Integer = CType(FunctionArguments(l_argIndex + 3 + 4 * (m_ComReadStep - 1)).IntValue, Integer)
-            m_ConversionValue(m_ComReadStep - 1) = CType(FunctionArguments(l_argIndex + 4 + 4 * (m_ComReadStep - 1)).DoubleValue, Single)
+            Dim l_sensorValueUnit As Integer = FunctionArguments(l_argIndex + 1 + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1)).IntValue
+            m_SensorValue(m_ComReadStep - 1) = CType(FunctionArguments(l_argIndex + 2 + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1)).DoubleValue, Single)
+            Dim l_conversionValueUnit As Integer = FunctionArguments(l_argIndex + 3 + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1)).IntValue
+            m_ConversionValue(m_ComReadStep - 1) = CType(FunctionArguments(l_argIndex + 4 + SIZE_OF_COMMUNICATION_READ_BLOCK * (m_ComReadStep - 1)).DoubleValue, Single)
 
             ' This keeps the bar value within Maximum in case the step counter runs past it.
             If (m_ComReadStep <= PB_ConversionTable.Maximum) Then
