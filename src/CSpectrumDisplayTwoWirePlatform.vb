@@ -417,7 +417,7 @@ Public Class CSpectrumDisplayTwoWirePlatform
             ' The displayed x range starts at +Infinity/-Infinity so the first point sets both.
             ' With a Nothing or empty spectrum array they stay infinite, and ScaleXAxis replaces
             ' them with 0 and 100.
-            Dim DEV_MinDistanceValue As Double = Double.PositiveInfinity    'DEVELOPMENT #3674: Mechanism to limit display flicker
+            Dim DEV_MinDistanceValue As Double = Double.PositiveInfinity    'Mechanism to limit display flicker
             Dim DEV_MaxDistanceValue As Double = Double.NegativeInfinity
 
             ' Check if we got new spectrum data or not

@@ -232,7 +232,7 @@ Public Class CTankViewDistance
 
     Private Sub CMeasurementValue_CommTransactionsFinished() Handles MyBase.CommTransactionsFinished
         ' Once disposal has begun, a late transaction result changes nothing and raises no event.
-        If (Disposing = False And IsDisposed = False) Then 'bug#0000059
+        If (Disposing = False And IsDisposed = False) Then
             Select Case m_CurrentState
                 Case eState.Initialize
                     m_CurrentState = eState.ReadMeasurementValues

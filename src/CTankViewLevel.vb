@@ -243,7 +243,7 @@ Public Class CTankViewLevel
     Private Sub CMeasurementValue_CommTransactionsFinished() Handles MyBase.CommTransactionsFinished
         ' Transactions can finish after disposal has begun. In that case nothing is updated and no
         ' event is raised.
-        If (Disposing = False And IsDisposed = False) Then 'bug#0000059
+        If (Disposing = False And IsDisposed = False) Then
             Select Case m_CurrentState
                 Case eState.Initialize
                     m_CurrentState = eState.ReadMeasurementValues
