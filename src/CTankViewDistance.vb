@@ -56,7 +56,7 @@ Public Class CTankViewDistance
         myInitialize()
 
         'Signalizes to the DTM focus view, that this ist a correct connected DTM function 
-        a_args(0).IntValue = CInt(1)
+        a_args(0).IntValue = 1
         ' add dictionary files of this library, before retranslate 
         'Instantiate needed Translator dictionaries 
         Translator.AddDictionaryFile("DTMFunctions")
