@@ -56,7 +56,7 @@ Public Class CTankViewDistance
         myInitialize()
 
         'Signalizes to the DTM focus view, that this ist a correct connected DTM function 
-        a_args(0).IntValue = 1
+        a_args(SUPPRESS_FRAME_MESSAGES_INDEX).IntValue = 1
         ' add dictionary files of this library, before retranslate 
         'Instantiate needed Translator dictionaries 
         Translator.AddDictionaryFile("DTMFunctions")
@@ -103,9 +103,9 @@ Public Class CTankViewDistance
             ICommunication.abortAllAsync()
             ICommunication.closeConnection()
             ComCreated = False
-            If Not FunctionArguments.Item(0) Is Nothing Then
+            If Not FunctionArguments.Item(SUPPRESS_FRAME_MESSAGES_INDEX) Is Nothing Then
                 ' Undoes the value 1 written in the constructor and reports the change.
-                FunctionArguments.Item(0).IntValue = 0
+                FunctionArguments.Item(SUPPRESS_FRAME_MESSAGES_INDEX).IntValue = 0
                 RaiseUpdateDataEvent()
             End If
         End If
@@ -247,7 +247,7 @@ Public Class CTankViewDistance
 
             ' Index 1 is PARAM_GUID_INDEX. A new GUID makes its value change on every successful
             ' round.
-            FunctionArguments.Item(1).Value = System.Guid.NewGuid.ToString
+            FunctionArguments.Item(PARAM_GUID_INDEX).Value = System.Guid.NewGuid.ToString
 
             ' UpdateDataToExternalControlFinished starts the next read only from this state, which
             ' keeps the reads repeating.

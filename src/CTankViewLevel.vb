@@ -56,7 +56,7 @@ Public Class CTankViewLevel
         myInitialize()
 
         'Signalizes to the DTM focus view, that this ist a correct connected DTM function 
-        a_args(0).IntValue = 1
+        a_args(SUPPRESS_FRAME_MESSAGES_INDEX).IntValue = 1
         ' add dictionary files of this library, before retranslate 
         'Instantiate needed Translator dictionaries 
         Translator.AddDictionaryFile("DTMFunctions")
@@ -105,9 +105,9 @@ Public Class CTankViewLevel
             ICommunication.abortAllAsync()
             ICommunication.closeConnection()
             ComCreated = False
-            If Not FunctionArguments.Item(0) Is Nothing Then
+            If Not FunctionArguments.Item(SUPPRESS_FRAME_MESSAGES_INDEX) Is Nothing Then
                 ' Resets the flag the constructor set to 1 and publishes it to the host.
-                FunctionArguments.Item(0).IntValue = 0
+                FunctionArguments.Item(SUPPRESS_FRAME_MESSAGES_INDEX).IntValue = 0
                 RaiseUpdateDataEvent()
             End If
         End If
@@ -258,7 +258,7 @@ Public Class CTankViewLevel
 
             ' This is the PARAM_GUID_INDEX slot. A fresh GUID each round makes this argument's
             ' value differ from the previous one.
-            FunctionArguments.Item(1).Value = System.Guid.NewGuid.ToString
+            FunctionArguments.Item(PARAM_GUID_INDEX).Value = System.Guid.NewGuid.ToString
 
             ' The next read is started only from UpdateDataToExternalControlFinished, which checks
             ' for this state. Together they keep reading in a continuous loop.

@@ -165,7 +165,7 @@ Partial Public Class CTankViewSensorValue
     MyBase.SetLanguage(a_strLanguage)
     If Not m_TankVisualization Is Nothing Then
       ' Index 2 is PARAM_DISTANCE_INDEX, so the label shows that argument's name.
-      m_TankVisualization.SetLevelOrDistanceLabelText(FunctionArguments.Item(2).Name & ":")
+      m_TankVisualization.SetLevelOrDistanceLabelText(FunctionArguments.Item(PARAM_DISTANCE_INDEX).Name & ":")
       m_TankVisualization.SetStatusText(Translator.GetEntry(DICTIONARY_ENTRY_STATUS))
     End If
   End Sub
