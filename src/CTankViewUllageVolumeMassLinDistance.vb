@@ -93,7 +93,7 @@ Public Class CTankViewUllageVolumeMassLinDistance
 
         ' Argument 0 (SUPPRESS_FRAME_MESSAGES_INDEX) stays 1 while the panel is open. Close sets
         ' it back to 0 and raises an update.
-        a_args(0).IntValue = 1
+        a_args(SUPPRESS_FRAME_MESSAGES_INDEX).IntValue = 1
 
         ' Initialize the translator
         MyBase.Translator.AddDictionaryFile("DTMFunctions")
@@ -142,7 +142,7 @@ Public Class CTankViewUllageVolumeMassLinDistance
 
         If (Me.m_TankVisualization IsNot Nothing) Then
             ' Argument 5 is the measured value; its name becomes the label text.
-            Call Me.m_TankVisualization.SetLevelOrDistanceLabelText(MyBase.FunctionArguments(5).Name & ":")
+            Call Me.m_TankVisualization.SetLevelOrDistanceLabelText(MyBase.FunctionArguments(DEVICE_VALUE_INDEX).Name & ":")
             Call Me.m_TankVisualization.SetStatusText(MyBase.Translator.GetEntry(DICTIONARY_ENTRY_STATUS))
         End If
 
@@ -167,8 +167,8 @@ Public Class CTankViewUllageVolumeMassLinDistance
                 If MyBase.ICommunication IsNot Nothing Then
                     Call MyBase.ICommunication.closeConnection()
                 End If
-                If (MyBase.FunctionArguments IsNot Nothing) AndAlso (MyBase.FunctionArguments(0) IsNot Nothing) Then
-                    MyBase.FunctionArguments(0).IntValue = 0
+                If (MyBase.FunctionArguments IsNot Nothing) AndAlso (MyBase.FunctionArguments(SUPPRESS_FRAME_MESSAGES_INDEX) IsNot Nothing) Then
+                    MyBase.FunctionArguments(SUPPRESS_FRAME_MESSAGES_INDEX).IntValue = 0
                     Call Me.RaiseUpdateDataEvent()
                 End If
                 ComCreated = False
@@ -341,11 +341,11 @@ Public Class CTankViewUllageVolumeMassLinDistance
         ' device type. Step 2 relies on the counter read here.
         Dim arrList(5) As PrivateFunctions.IFunctionArgument
         arrList(0) = MyBase.FunctionArguments(DEVICE_VALUE_INDEX)
-        arrList(1) = MyBase.FunctionArguments(9)
-        arrList(2) = MyBase.FunctionArguments(6)
-        arrList(3) = MyBase.FunctionArguments(7)
-        arrList(4) = MyBase.FunctionArguments(4)
-        arrList(5) = MyBase.FunctionArguments(11)
+        arrList(1) = MyBase.FunctionArguments(CONFIGURATION_CHANGE_COUNTER_INDEX)
+        arrList(2) = MyBase.FunctionArguments(SELECT_CONVERSION_INDEX)
+        arrList(3) = MyBase.FunctionArguments(CONVERSION_VALID_INDEX)
+        arrList(4) = MyBase.FunctionArguments(DEVICE_STATUS_INDEX)
+        arrList(5) = MyBase.FunctionArguments(DEVICE_TYPE)
 
         Call ReadFromDevice(arrList)
 
@@ -361,8 +361,8 @@ Public Class CTankViewUllageVolumeMassLinDistance
         ' Step 2 reads the unit and the number of pairs in use. ReadValuesStep3 needs that count
         ' to locate the last pair.
         Dim arrList(1) As PrivateFunctions.IFunctionArgument
-        arrList(0) = MyBase.FunctionArguments(2)
-        arrList(1) = MyBase.FunctionArguments(8)
+        arrList(0) = MyBase.FunctionArguments(DEVICE_UNIT_INDEX)
+        arrList(1) = MyBase.FunctionArguments(CONVERSION_VALUE_PAIRS_IN_USE_INDEX)
         Call ReadFromDevice(arrList)
 
     End Sub
@@ -380,10 +380,10 @@ Public Class CTankViewUllageVolumeMassLinDistance
         ' SIZE_OF_COMMUNICATION_READ_BLOCK arguments after the COM_READ_START marker, at offsets 1
         ' to 4. For example, a marker at 20 with 3 pairs gives indices 29 to 32. A pair count of 0
         ' would point at or before the marker, so step 2 only comes here with 2 or more pairs.
-        arrList(0) = MyBase.FunctionArguments(iArgIndex + 1 + SIZE_OF_COMMUNICATION_READ_BLOCK * (MyBase.FunctionArguments(8).IntValue - 1))
-        arrList(1) = MyBase.FunctionArguments(iArgIndex + 2 + SIZE_OF_COMMUNICATION_READ_BLOCK * (MyBase.FunctionArguments(8).IntValue - 1))
-        arrList(2) = MyBase.FunctionArguments(iArgIndex + 3 + SIZE_OF_COMMUNICATION_READ_BLOCK * (MyBase.FunctionArguments(8).IntValue - 1))
-        arrList(3) = MyBase.FunctionArguments(iArgIndex + 4 + SIZE_OF_COMMUNICATION_READ_BLOCK * (MyBase.FunctionArguments(8).IntValue - 1))
+        arrList(0) = MyBase.FunctionArguments(iArgIndex + CONVERSION_LENGTH_UNIT_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (MyBase.FunctionArguments(CONVERSION_VALUE_PAIRS_IN_USE_INDEX).IntValue - 1))
+        arrList(1) = MyBase.FunctionArguments(iArgIndex + CONVERSION_LENGTH_VALUE_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (MyBase.FunctionArguments(CONVERSION_VALUE_PAIRS_IN_USE_INDEX).IntValue - 1))
+        arrList(2) = MyBase.FunctionArguments(iArgIndex + CONVERSION_CONVERSION_UNIT_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (MyBase.FunctionArguments(CONVERSION_VALUE_PAIRS_IN_USE_INDEX).IntValue - 1))
+        arrList(3) = MyBase.FunctionArguments(iArgIndex + CONVERSION_CONVERSION_VALUE_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (MyBase.FunctionArguments(CONVERSION_VALUE_PAIRS_IN_USE_INDEX).IntValue - 1))
         Call ReadFromDevice(arrList)
 
     End Sub
@@ -406,9 +406,9 @@ Public Class CTankViewUllageVolumeMassLinDistance
                 Case eState.ReadMeasurementValues_Step1
 
                     ' is the configuration change counter the same as our basic one
-                    If MyBase.FunctionArguments(9).IntValue = Me.m_ConfigurationChangeCounterValue Then
+                    If MyBase.FunctionArguments(CONFIGURATION_CHANGE_COUNTER_INDEX).IntValue = Me.m_ConfigurationChangeCounterValue Then
                         ' change the guid so that the GUI gets updated
-                        MyBase.FunctionArguments(1).Value = System.Guid.NewGuid.ToString
+                        MyBase.FunctionArguments(PARAM_GUID_INDEX).Value = System.Guid.NewGuid.ToString
                         ' A new GUID in PARAM_GUID_INDEX makes the data model report a change. The
                         ' resulting UpdateDataToExternalControlFinished starts step 1 again, which
                         ' keeps the values polled.
@@ -416,7 +416,7 @@ Public Class CTankViewUllageVolumeMassLinDistance
                         Call Me.RaiseUpdateDataEvent()
                     Else
                         ' update the basic one
-                        Me.m_ConfigurationChangeCounterValue = MyBase.FunctionArguments(9).IntValue
+                        Me.m_ConfigurationChangeCounterValue = MyBase.FunctionArguments(CONFIGURATION_CHANGE_COUNTER_INDEX).IntValue
                         Call ReadValuesStep2()
                     End If
 
@@ -430,14 +430,14 @@ Public Class CTankViewUllageVolumeMassLinDistance
                 ' shows "---" and retries.
                 Case eState.ReadMeasurementValues_Step2
                     ' Are more than 1 values for conversion used and are the conversion values valid?
-                    If ((MyBase.FunctionArguments(8).IntValue >= 2) And (MyBase.FunctionArguments(7).IntValue = 1) And (MyBase.FunctionArguments(6).IntValue = Me.m_ConversionTypeOfThisFunction)) Then
+                    If ((MyBase.FunctionArguments(CONVERSION_VALUE_PAIRS_IN_USE_INDEX).IntValue >= 2) And (MyBase.FunctionArguments(CONVERSION_VALID_INDEX).IntValue = 1) And (MyBase.FunctionArguments(SELECT_CONVERSION_INDEX).IntValue = Me.m_ConversionTypeOfThisFunction)) Then
                         ' read level limits, but it's necessary to wait till the communication is free
                         Me.m_CurrentState = eState.ReadMeasurementValues_Step3
                         Call ReadValuesStep3()
                     Else
                         'conversion values are not valid or the pressure signal can't be used
                         ' change the guid so that the GUI gets updated
-                        MyBase.FunctionArguments(1).Value = System.Guid.NewGuid.ToString
+                        MyBase.FunctionArguments(PARAM_GUID_INDEX).Value = System.Guid.NewGuid.ToString
                         Call PerformTimer()
                         Me.m_TankVisualization.SetStatus("---")
                         Call Me.RaiseUpdateDataEvent()
@@ -445,14 +445,14 @@ Public Class CTankViewUllageVolumeMassLinDistance
 
                 Case eState.ReadMeasurementValues_Step3
                     ' change the guid so that the GUI gets updated
-                    MyBase.FunctionArguments(1).Value = System.Guid.NewGuid.ToString
+                    MyBase.FunctionArguments(PARAM_GUID_INDEX).Value = System.Guid.NewGuid.ToString
                     ' The upper range comes from offset 4 (the conversion value) of the same last
                     ' pair that ReadValuesStep3 read. Keep both formulas in step.
                     Me.m_CurrentState = eState.WaitingForDataModelUpdate
                     'find read conversion table start
                     Dim iArgIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_COMMUNICATION_CONVERSION_TABLE_START)
                     ' we need the upper range Value
-                    Me.m_MaxDeviceValue = MyBase.FunctionArguments(iArgIndex + 4 + SIZE_OF_COMMUNICATION_READ_BLOCK * (MyBase.FunctionArguments(8).IntValue - 1)).DoubleValue
+                    Me.m_MaxDeviceValue = MyBase.FunctionArguments(iArgIndex + CONVERSION_CONVERSION_VALUE_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (MyBase.FunctionArguments(CONVERSION_VALUE_PAIRS_IN_USE_INDEX).IntValue - 1)).DoubleValue
                     Call Me.RaiseUpdateDataEvent()
 
             End Select
