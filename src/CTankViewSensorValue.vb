@@ -205,18 +205,18 @@ Partial Public Class CTankViewSensorValue
     Dim lHeight As Double = lTankHeight
     lHeight = lTankHeight
 
-    Dim LevelPercentage As Double = lDistance
+    Dim lLevelOrDistance As Double = lDistance
     Dim lPercentage As Double = 0.0
 
     If lHeight <> 0 Then
       ' For example, a distance of 2.5 with a tank height of 10 gives 25 percent; a zero height
       ' gives 0 instead of a division by zero.
-      lPercentage = LevelPercentage / lHeight * 100.0
+      lPercentage = lLevelOrDistance / lHeight * 100.0
     Else
       lPercentage = 0.0
     End If
 
-    m_TankVisualization.UpdateTankGraphicLevelOrDistance(lPercentage, LevelPercentage, 0.0, lDistanceUnit, lDistanceUnitEdit)
+    m_TankVisualization.UpdateTankGraphicLevelOrDistance(lPercentage, lLevelOrDistance, 0.0, lDistanceUnit, lDistanceUnitEdit)
     m_TankVisualization.SetStatus(lLevelStatus)
 
   End Sub
