@@ -83,7 +83,7 @@ Public Class CSpectrumDisplayConfig
     ''' </summary>
     Private Sub cbx_XAxisSelection_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbx_XAxisSelection.SelectedIndexChanged
         Select Case cbx_XAxisSelection.SelectedIndex
-            Case 0
+            Case BLOCK_NUMBERS
                 m_SpectrumCtrl.XAxisOption = CEmptySpectrumDisplayTwoWirePlatform.SpectrumXAxisOptions.SpectrumLines
                 m_SpectrumCtrl.XAxisText = cbx_XAxisSelection.SelectedItem.ToString
                 m_SpectrumCtrl.ResetScale()
@@ -92,7 +92,7 @@ Public Class CSpectrumDisplayConfig
                 ' Unchecking raises CheckedChanged, which also turns XAxisShowAllIndices off on
                 ' the display.
                 CheckBoxShowAll.Checked = False
-            Case 1
+            Case VALUE_IN_METERS
                 m_SpectrumCtrl.XAxisOption = CEmptySpectrumDisplayTwoWirePlatform.SpectrumXAxisOptions.LengthInMeters
                 ' The axis label is only the bracketed unit, not the item text.
                 m_SpectrumCtrl.XAxisText = "[" & m_UnitText & "]"
