@@ -57,7 +57,7 @@ Public Class CTimeSignalDisplayTwoWirePlatform
         Chart1.ChartArea.AxisY.VerticalText = True
         Chart1.ChartArea.AxisY.Alignment = StringAlignment.Far
         Chart1.ChartArea.AxisY.Text = ""
-        Chart1.ChartArea.AxisY.Min = 0
+        Chart1.ChartArea.AxisY.Min = Y_AXIS_MIN_DEFAULT
         Chart1.ChartArea.AxisY.Max = Y_AXIS_MAX_DEFAULT
 
         ClearChart()
