@@ -133,17 +133,17 @@ Public Class CTracking
     End Sub
 
     ''' <summary>
-    ''' The unit value packs two bytes. The low byte is the unit class and the next byte is the unit
-    ''' code; bits above 16 are dropped. For example, &amp;H0102 splits into class 2 and code 1.
+    ''' The unit value packs two bytes. The high byte is the unit class and the low byte is the unit
+    ''' code; bits above 16 are dropped. For example, &amp;H0102 splits into class 1 and code 2.
     ''' </summary>
     Protected Function GetUnitText(ByVal a_UnitCode As Integer) As String
         Dim strReturn As String
         ' A new stub environment is built on every call, and it answers every query with fixed
         ' values.
         Dim myEnv As MIDETRA.DTM.PrivateFunctions.IAppEnvironment = New MyAppEnvironment
-        Dim lngClass As Integer = (a_UnitCode And 255)
-        Dim lngTemp As Integer = (a_UnitCode And 65280) >> 8
-        strReturn = HART7.CSimulationUnits.GetUnitText(lngTemp, lngClass, myEnv)
+        Dim lngUnitCode As Integer = (a_UnitCode And 255)
+        Dim lngUnitClass As Integer = (a_UnitCode And 65280) >> 8
+        strReturn = HART7.CSimulationUnits.GetUnitText(lngUnitClass, lngUnitCode, myEnv)
         Return strReturn
     End Function
 
