@@ -137,14 +137,12 @@ Public Class CTracking
     ''' code; bits above 16 are dropped. For example, &amp;H0102 splits into class 1 and code 2.
     ''' </summary>
     Protected Function GetUnitText(ByVal a_UnitCode As Integer) As String
-        Dim strReturn As String
         ' A new stub environment is built on every call, and it answers every query with fixed
         ' values.
         Dim myEnv As MIDETRA.DTM.PrivateFunctions.IAppEnvironment = New MyAppEnvironment
         Dim lngUnitCode As Integer = (a_UnitCode And 255)
         Dim lngUnitClass As Integer = (a_UnitCode And 65280) >> 8
-        strReturn = HART7.CSimulationUnits.GetUnitText(lngUnitClass, lngUnitCode, myEnv)
-        Return strReturn
+        Return HART7.CSimulationUnits.GetUnitText(lngUnitClass, lngUnitCode, myEnv)
     End Function
 
     ''' <summary>

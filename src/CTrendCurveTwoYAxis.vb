@@ -566,8 +566,7 @@ Public Class CTrendCurveTwoYAxis
         Set(ByVal value As String)
             m_YAxisTextGroup1 = value
             ' The same order applies as for group 0: set UnitTextGroup1 before this text.
-            Dim AxisText As String = IIf(String.IsNullOrEmpty(UnitTextGroup1), m_YAxisTextGroup1.Replace("[UNIT]", ""), m_YAxisTextGroup1.Replace(UNIT_REPLACE_STRING, UnitTextGroup1))
-            Chart1.ChartArea.AxisY2.Text = AxisText
+            Chart1.ChartArea.AxisY2.Text = IIf(String.IsNullOrEmpty(UnitTextGroup1), m_YAxisTextGroup1.Replace("[UNIT]", ""), m_YAxisTextGroup1.Replace(UNIT_REPLACE_STRING, UnitTextGroup1))
         End Set
     End Property
 

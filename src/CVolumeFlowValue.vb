@@ -123,8 +123,7 @@ Public Class CVolumeFlowValue
 
         m_TrendCtrl.YAxisText = "[UNIT]"
 
-        Dim trendNames As String() = {m_ControlName}
-        m_TrendCtrl.SetTrendNames(trendNames)
+        m_TrendCtrl.SetTrendNames(New String() {m_ControlName})
 
     End Sub
 
