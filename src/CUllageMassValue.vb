@@ -24,7 +24,7 @@ Public Class CUllageMassValue
 #Region "Private members"
 
     ' this string is defined in the language file
-    Private Const NAME_DISTANCE_VALUE As String = "Trend.UllageMass"
+    Private Const NAME_ULLAGE_MASS_VALUE As String = "Trend.UllageMass"
 
     ' this string is defined in the language file
     Protected Const NAME_VALUE_NOT_AVAILABLE As String = "Trend.ValueNotAvailable"
@@ -184,7 +184,7 @@ Public Class CUllageMassValue
         lbl_ValueNotValid.Text = a_Translator.GetEntry(NAME_VALUE_NOT_AVAILABLE)
 
         ' translate the control name
-        m_ControlName = a_Translator.GetEntry(NAME_DISTANCE_VALUE)
+        m_ControlName = a_Translator.GetEntry(NAME_ULLAGE_MASS_VALUE)
 
         m_TrendCtrl.YAxisText = "[UNIT]"
 

@@ -22,7 +22,7 @@ Public Class CUllageVolumeValue
 #Region "Private members"
 
     ' this string is defined in the language file
-    Private Const NAME_DISTANCE_VALUE As String = "Trend.UllageVolume"
+    Private Const NAME_ULLAGE_VOLUME_VALUE As String = "Trend.UllageVolume"
 
     ' this string is defined in the language file
     Protected Const NAME_VALUE_NOT_AVAILABLE As String = "Trend.ValueNotAvailable"
@@ -177,7 +177,7 @@ Public Class CUllageVolumeValue
         lbl_ValueNotValid.Text = a_Translator.GetEntry(NAME_VALUE_NOT_AVAILABLE)
 
         ' translate the control name
-        m_ControlName = a_Translator.GetEntry(NAME_DISTANCE_VALUE)
+        m_ControlName = a_Translator.GetEntry(NAME_ULLAGE_VOLUME_VALUE)
 
         m_TrendCtrl.YAxisText = "[UNIT]"
 

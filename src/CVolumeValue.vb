@@ -22,7 +22,7 @@ Public Class CVolumeValue
 #Region "Private members"
 
     ' this string is defined in the language file
-    Private Const NAME_DISTANCE_VALUE As String = "Trend.Volume"
+    Private Const NAME_VOLUME_VALUE As String = "Trend.Volume"
 
     ' this string is defined in the language file
     Protected Const NAME_VALUE_NOT_AVAILABLE As String = "Trend.ValueNotAvailable"
@@ -178,7 +178,7 @@ Public Class CVolumeValue
         lbl_ValueNotValid.Text = a_Translator.GetEntry(NAME_VALUE_NOT_AVAILABLE)
 
         ' translate the control name
-        m_ControlName = a_Translator.GetEntry(NAME_DISTANCE_VALUE)
+        m_ControlName = a_Translator.GetEntry(NAME_VOLUME_VALUE)
 
         m_TrendCtrl.YAxisText = "[UNIT]"
 
