@@ -64,7 +64,7 @@ Partial Friend Class CUllageVolumeMassLengthSimulation
     Private Sub CTempSimulation_SimulationStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStart
         ' The tenth function argument is the translation key for the confirmation text. The
         ' value is sent only if the user answers Yes.
-        If Me.AppEnvironment.ShowMessage(Me.Translator.GetEntry(Me.FunctionArguments(9).Value), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
+        If Me.AppEnvironment.ShowMessage(Me.Translator.GetEntry(Me.FunctionArguments(WARNING_TEXT).Value), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
             Me.SetSimulationValue(Me.m_SimCtrl.SimulationValue)
         End If
 

@@ -66,7 +66,7 @@ Friend Class CVolumeFlowSimulation
     ''' <remarks></remarks>
     Private Sub CTempSimulation_SimulationStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SimulationStart
         'ask if realy safe
-        If Me.AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(18).Value), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, _
+        If Me.AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(WARNING_TEXT).Value), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, _
         MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
             ' The value goes to the device only if the user answers Yes; otherwise nothing is
             ' sent.

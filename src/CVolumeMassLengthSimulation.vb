@@ -60,7 +60,7 @@ Partial Friend Class CVolumeMassLengthSimulation
     ''' </summary>
     Private Sub CTempSimulation_SimulationStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SimulationStart
         ' first ask user if he really wants to run sim on device:
-        If AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(9).Value), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
+        If AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(WARNING_TEXT).Value), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
             SetSimulationValue(m_SimCtrl.SimulationValue)
         End If
     End Sub
