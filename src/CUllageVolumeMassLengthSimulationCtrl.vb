@@ -251,7 +251,7 @@ Public Property DeviceType() As Int32
 
                     m_SimulationValue = Result
                     'Calculate number value for trackbar
-                    SafePositioning = CType(100 - CType((m_SimulationValue - LowerTransducerLimit) / (UpperTransducerLimit - LowerTransducerLimit) * 100, Int32), Int32)
+                    SafePositioning = 100 - CType((m_SimulationValue - LowerTransducerLimit) / (UpperTransducerLimit - LowerTransducerLimit) * 100, Int32)
 
                     Me.tbr_SimulationValue.Value = SafePositioning
                     ' Unlike the slider path, the tank picture is redrawn here only when an

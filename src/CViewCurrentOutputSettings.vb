@@ -131,13 +131,13 @@ Public Class CViewCurrentOutputSettings
                 Me.CCurrentOutputSettings1.ErrorCurrent = MyBase.FunctionArguments(PARAM_HIGH_ERROR_CURRENT).DoubleValue
                 Me.CCurrentOutputSettings1.ErrorCurrentVisible = True
 
-            Case CInt(240 - 1), CInt(252 - 1)
+            Case 240 - 1, 252 - 1
                 Me.CCurrentOutputSettings1.ErrorCurrentVisible = False
 
         End Select
 
 
-        index = CType(MyBase.FunctionArguments(PARAM_RANGE_CURRENT_OUTPUT).IntValue, Integer)
+        index = MyBase.FunctionArguments(PARAM_RANGE_CURRENT_OUTPUT).IntValue
 
         ' The ramp codes only choose which end is 4 mA: 0 and 1 put 4 mA at the minimum, 2 and 3
         ' put 20 mA there. Unknown codes keep the previous ends.

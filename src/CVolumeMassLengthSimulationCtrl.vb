@@ -358,7 +358,7 @@ Friend Class CVolumeMassLengthSimulationCtrl
 
         'Parse the value in the dynamic gauge TextBox and build a double value with his
         '------------------------------------------------------------------------------
-        parsingWasSuccessful = CType(Double.TryParse(PrepareStringForParsing(tbx_SimulationValue.Text), newPressureValue), Boolean)
+        parsingWasSuccessful = Double.TryParse(PrepareStringForParsing(tbx_SimulationValue.Text), newPressureValue)
 
         If parsingWasSuccessful Then
 
