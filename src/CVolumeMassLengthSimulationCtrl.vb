@@ -351,14 +351,14 @@ Friend Class CVolumeMassLengthSimulationCtrl
 
     Public Sub UpdateSimulationValue()
         Dim parsingWasSuccessful As Boolean
-        Dim newPressureValue As Double = 0
+        Dim newSimulationValue As Double = 0
 
         ' Set before parsing and cleared at the end of this method.
         m_TextChanged = True
 
         'Parse the value in the dynamic gauge TextBox and build a double value with his
         '------------------------------------------------------------------------------
-        parsingWasSuccessful = Double.TryParse(PrepareStringForParsing(tbx_SimulationValue.Text), newPressureValue)
+        parsingWasSuccessful = Double.TryParse(PrepareStringForParsing(tbx_SimulationValue.Text), newSimulationValue)
 
         If parsingWasSuccessful Then
 
@@ -367,10 +367,10 @@ Friend Class CVolumeMassLengthSimulationCtrl
             If UpperTransducerLimit - LowerTransducerLimit > 0 Then
 
                 ' Both limits are inclusive.
-                If newPressureValue <= UpperTransducerLimit And newPressureValue >= LowerTransducerLimit Then
+                If newSimulationValue <= UpperTransducerLimit And newSimulationValue >= LowerTransducerLimit Then
                     'Update the simulation value
                     '---------------------------
-                    m_SimulationValue = newPressureValue
+                    m_SimulationValue = newSimulationValue
 
                     'Update the trackbar
                     '---------------------------
