@@ -164,15 +164,15 @@ Public Class CVolumeFlowValue
 
         If Not latestDataCasted Is Nothing Then
 
-            Dim measurementTypeLatest As Integer = latestDataCasted.MeasurementValues.VolumeFlowUnit
+            Dim latestVolumeFlowUnit As Integer = latestDataCasted.MeasurementValues.VolumeFlowUnit
 
             m_TrendCtrl.SetScale()
             m_TrendCtrl.AutoScale()
             ' Axis unit text follows the latest record, matching the unit the points were
             ' converted to.
-            m_TrendCtrl.UnitText = GetUnitText(measurementTypeLatest)
+            m_TrendCtrl.UnitText = GetUnitText(latestVolumeFlowUnit)
             m_TrendCtrl.YAxisText = "[UNIT]"
-            m_LastVolumeUnit = measurementTypeLatest
+            m_LastVolumeUnit = latestVolumeFlowUnit
 
         End If
     End Sub
@@ -186,12 +186,12 @@ Public Class CVolumeFlowValue
             If Not m_StorageManager.GetLatestData() Is Nothing Then
                 Dim latestDataCasted As CTrendData = CType(m_StorageManager.GetLatestData(), CTrendData)
 
-                Dim measurementTypeLatest As Integer = latestDataCasted.MeasurementValues.VolumeFlowUnit
+                Dim latestVolumeFlowUnit As Integer = latestDataCasted.MeasurementValues.VolumeFlowUnit
 
                 ' The series is already in this unit, so the newest reading is appended
                 ' unconverted. m_LastVolumeUnit starts at -1, so the first recording update
                 ' takes the rebuild branch below.
-                If m_LastVolumeUnit = measurementTypeLatest Then
+                If m_LastVolumeUnit = latestVolumeFlowUnit Then
                     'only add the latest value 
 
                     m_TrendCtrl.AddValues(latestDataCasted.TimeStamp, New Double() {latestDataCasted.MeasurementValues.VolumeFlow})
@@ -215,7 +215,7 @@ Public Class CVolumeFlowValue
                             If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                                 Dim actualData As CTrendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
 
-                                Dim convertedVolumeValue As Double = UnitConversionForTrendControls.ConvertVolumeFlowUnitToTargetUnit(actualData.MeasurementValues.VolumeFlowUnit, measurementTypeLatest, actualData.MeasurementValues.VolumeFlow)
+                                Dim convertedVolumeValue As Double = UnitConversionForTrendControls.ConvertVolumeFlowUnitToTargetUnit(actualData.MeasurementValues.VolumeFlowUnit, latestVolumeFlowUnit, actualData.MeasurementValues.VolumeFlow)
 
                                 m_TrendCtrl.AddValues(actualData.TimeStamp, New Double() {convertedVolumeValue})
 
@@ -231,7 +231,7 @@ Public Class CVolumeFlowValue
 
                         m_TrendCtrl.SetScale()
                         m_TrendCtrl.AutoScale()
-                        m_TrendCtrl.UnitText = GetUnitText(measurementTypeLatest)
+                        m_TrendCtrl.UnitText = GetUnitText(latestVolumeFlowUnit)
                         m_TrendCtrl.YAxisText = "[UNIT]"
                     End If
                 End If
@@ -262,7 +262,7 @@ Public Class CVolumeFlowValue
             If Not m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex()) Is Nothing Then
 
                 Dim latestDataCasted As CTrendData = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex()), CTrendData)
-                Dim measurementTypeLatest As Integer = CType(m_StorageManager.GetLatestData(), CTrendData).MeasurementValues.VolumeFlowUnit
+                Dim latestVolumeFlowUnit As Integer = CType(m_StorageManager.GetLatestData(), CTrendData).MeasurementValues.VolumeFlowUnit
 
                 If m_StorageManager.GetLatestDataIndex() + 1 > m_TrendCtrl.Count Then
 
@@ -276,7 +276,7 @@ Public Class CVolumeFlowValue
 
                             If Not dataTemp Is Nothing Then
                                 ' Points are converted to the latest record's unit.
-                                Dim convertedVolumeFlowValue As Double = UnitConversionForTrendControls.ConvertVolumeFlowUnitToTargetUnit(dataTemp.MeasurementValues.VolumeFlowUnit, measurementTypeLatest, dataTemp.MeasurementValues.VolumeFlow)
+                                Dim convertedVolumeFlowValue As Double = UnitConversionForTrendControls.ConvertVolumeFlowUnitToTargetUnit(dataTemp.MeasurementValues.VolumeFlowUnit, latestVolumeFlowUnit, dataTemp.MeasurementValues.VolumeFlow)
 
                                 m_TrendCtrl.AddValues(dataTemp.TimeStamp, New Double() {convertedVolumeFlowValue})
                             End If
@@ -285,13 +285,13 @@ Public Class CVolumeFlowValue
 
                     m_TrendCtrl.SetScale()
                     m_TrendCtrl.AutoScale()
-                    m_TrendCtrl.UnitText = GetUnitText(measurementTypeLatest)
+                    m_TrendCtrl.UnitText = GetUnitText(latestVolumeFlowUnit)
                     m_TrendCtrl.YAxisText = "[UNIT]"
                 End If
                 m_TrendCtrl.SetPositionCursor(m_StorageManager.GetCurrentIndex())
 
                 ' Remembers the latest record's unit, which the series is now in.
-                m_LastVolumeUnit = measurementTypeLatest
+                m_LastVolumeUnit = latestVolumeFlowUnit
             End If
         Else
             SetValidState(False)
