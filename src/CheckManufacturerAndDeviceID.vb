@@ -41,7 +41,7 @@ Public Class CheckManufacturerAndDeviceID
             End If
             m_Translator.RunTranslation(a_env.Language)
             ' a_args(2) is the PARAM_MANUFACTURER_NAME argument.
-            Dim message As String = m_Translator.GetEntry("TXT_DeviceManufacturerIdCheck").Replace("[MANUFACTURER]", a_args(2).Value)
+            Dim message As String = m_Translator.GetEntry("TXT_DeviceManufacturerIdCheck").Replace("[MANUFACTURER]", a_args(PARAM_MANUFACTURER_NAME).Value)
             a_env.ShowMessage(message, m_Translator.GetEntry("TXT_DeviceTypeCheck"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
             Return False
         End If
@@ -75,8 +75,8 @@ Public Class CheckManufacturerAndDeviceID
         ' The flag is read only when there are at least four arguments. A missing or Nothing
         ' argument, or an IntValue of 0, lets verification run; any nonzero IntValue
         ' suppresses it.
-        If a_args.Length() - 1 >= 3 Then
-            Dim cnt As IKS.DTM.PrivateFunctions.IFunctionArgument = a_args(3)
+        If a_args.Length() - 1 >= PARAM_SUPPRESS_DEVICE_VERIFICATION Then
+            Dim cnt As IKS.DTM.PrivateFunctions.IFunctionArgument = a_args(PARAM_SUPPRESS_DEVICE_VERIFICATION)
             If (cnt) IsNot Nothing Then
                 If Convert.ToBoolean(cnt.IntValue) Then
                     Return True
