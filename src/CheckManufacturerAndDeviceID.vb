@@ -76,9 +76,9 @@ Public Class CheckManufacturerAndDeviceID
         ' argument, or an IntValue of 0, lets verification run; any nonzero IntValue
         ' suppresses it.
         If a_args.Length() - 1 >= PARAM_SUPPRESS_DEVICE_VERIFICATION Then
-            Dim cnt As IKS.DTM.PrivateFunctions.IFunctionArgument = a_args(PARAM_SUPPRESS_DEVICE_VERIFICATION)
-            If (cnt) IsNot Nothing Then
-                If Convert.ToBoolean(cnt.IntValue) Then
+            Dim suppressArgument As IKS.DTM.PrivateFunctions.IFunctionArgument = a_args(PARAM_SUPPRESS_DEVICE_VERIFICATION)
+            If (suppressArgument) IsNot Nothing Then
+                If Convert.ToBoolean(suppressArgument.IntValue) Then
                     Return True
                 End If
             End If
