@@ -337,7 +337,7 @@ Public Class CWizardParameterViewWithCommunication
     End If
 
     For i = 0 To 3
-      functionArgumentsToWrite(i) = FunctionArguments(iAdditionalCommStartIndex + 1 + i)
+      functionArgumentsToWrite(i) = FunctionArguments(iAdditionalCommStartIndex + FUNCTION_SCOPE_INDEX + i)
     Next
 
     ' When this write finishes, the dispatcher goes straight to AbortDeviceControlCommunication.
