@@ -110,7 +110,7 @@ Partial Public Class ClusterChecks
 
 		' The check is an exact string comparison. Any value other than "True" hides both
 		' controls.
-		If (a_args(5).Value = "True") Then
+		If (a_args(SHOW_CLUSTER_NAME).Value = "True") Then
 			Me.LabelClusterFailurePresent.Visible = True
 			Me.TextBoxClusterFailurePresent.Visible = True
 		Else
