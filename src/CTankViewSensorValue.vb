@@ -165,7 +165,7 @@ Partial Public Class CTankViewSensorValue
     MyBase.SetLanguage(a_strLanguage)
     If Not m_TankVisualization Is Nothing Then
       ' Index 2 is PARAM_DISTANCE_INDEX, so the label shows that argument's name.
-      m_TankVisualization.SetLevelOrDistanceLabelText(FunctionArguments.Item(2).Name & ":")
+      m_TankVisualization.SetLevelOrDistanceLabelText(FunctionArguments.Item(PARAM_DISTANCE_INDEX).Name & ":")
       m_TankVisualization.SetStatusText(Translator.GetEntry(DICTIONARY_ENTRY_STATUS))
     End If
   End Sub
@@ -205,18 +205,18 @@ Partial Public Class CTankViewSensorValue
     Dim lHeight As Double = lTankHeight
     lHeight = lTankHeight
 
-    Dim LevelPercentage As Double = lDistance
+    Dim lLevelOrDistance As Double = lDistance
     Dim lPercentage As Double = 0.0
 
     If lHeight <> 0 Then
       ' For example, a distance of 2.5 with a tank height of 10 gives 25 percent; a zero height
       ' gives 0 instead of a division by zero.
-      lPercentage = LevelPercentage / lHeight * 100.0
+      lPercentage = lLevelOrDistance / lHeight * 100.0
     Else
       lPercentage = 0.0
     End If
 
-    m_TankVisualization.UpdateTankGraphicLevelOrDistance(lPercentage, LevelPercentage, 0.0, lDistanceUnit, lDistanceUnitEdit)
+    m_TankVisualization.UpdateTankGraphicLevelOrDistance(lPercentage, lLevelOrDistance, 0.0, lDistanceUnit, lDistanceUnitEdit)
     m_TankVisualization.SetStatus(lLevelStatus)
 
   End Sub
