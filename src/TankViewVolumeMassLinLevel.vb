@@ -118,7 +118,7 @@ Public Class CTankViewVolumeMassLinLevel
         myInitialize()
 
         ' Close sets it back to 0 and raises an update.
-        a_args(0).IntValue = 1 ' Don't suppress frame messages, default is suppressing
+        a_args(SUPPRESS_FRAME_MESSAGES_INDEX).IntValue = 1 ' Don't suppress frame messages, default is suppressing
 
         Translator.AddDictionaryFile("DTMFunctions")
         Translator.AddDictionaryFile("DTMDataModel")
@@ -149,7 +149,7 @@ Public Class CTankViewVolumeMassLinLevel
     Public Overrides Sub SetLanguage(ByVal a_strLanguage As String)
         MyBase.SetLanguage(a_strLanguage)
         If Not m_TankVisualization Is Nothing Then
-            m_TankVisualization.SetLevelOrDistanceLabelText(FunctionArguments(5).Name + ":")
+            m_TankVisualization.SetLevelOrDistanceLabelText(FunctionArguments(DEVICE_VALUE_INDEX).Name + ":")
             m_TankVisualization.SetStatusText(Translator.GetEntry(DICTIONARY_ENTRY_STATUS))
         End If
     End Sub
@@ -174,8 +174,8 @@ Public Class CTankViewVolumeMassLinLevel
                 End If
 
                 ' Set suppress frame messages
-                If Not FunctionArguments Is Nothing AndAlso Not FunctionArguments(0) Is Nothing Then
-                    FunctionArguments(0).IntValue = 0
+                If Not FunctionArguments Is Nothing AndAlso Not FunctionArguments(SUPPRESS_FRAME_MESSAGES_INDEX) Is Nothing Then
+                    FunctionArguments(SUPPRESS_FRAME_MESSAGES_INDEX).IntValue = 0
                     RaiseUpdateDataEvent()
                 End If
             End SyncLock
@@ -189,10 +189,10 @@ Public Class CTankViewVolumeMassLinLevel
     ' -----------------------------------------------------------------------------------------------------------------
 
     Private Sub UpdateGUI()
-        Dim unit As String = FunctionArguments(2).DisplayValue 'DeviceUnit
-        Dim unitEdit As String = FunctionArguments(3).Value 'DeviceUnit
-        Dim status As String = FunctionArguments(4).DisplayValue
-        Dim deviceValue As Double = FunctionArguments(5).DoubleValue
+        Dim unit As String = FunctionArguments(DEVICE_UNIT_INDEX).DisplayValue 'DeviceUnit
+        Dim unitEdit As String = FunctionArguments(DEVICE_UNIT_EDIT_INDEX).Value 'DeviceUnit
+        Dim status As String = FunctionArguments(DEVICE_STATUS_INDEX).DisplayValue
+        Dim deviceValue As Double = FunctionArguments(DEVICE_VALUE_INDEX).DoubleValue
 
         ' Fill level in percent of the maximum taken from the conversion table. For example, 2.5
         ' against a maximum of 10 gives 25. The maximum stays 0 until step 3 has completed once,
@@ -297,11 +297,11 @@ Public Class CTankViewVolumeMassLinLevel
         ' device type together. This is enough to decide whether unit and table must be read
         ' again.
         Dim args(5) As IKS.DTM.PrivateFunctions.IFunctionArgument
-        args(0) = FunctionArguments(5)
-        args(1) = FunctionArguments(9)
-        args(2) = FunctionArguments(6)
-        args(3) = FunctionArguments(7)
-        args(4) = FunctionArguments(4)
+        args(0) = FunctionArguments(DEVICE_VALUE_INDEX)
+        args(1) = FunctionArguments(CONFIGURATION_CHANGE_COUNTER_INDEX)
+        args(2) = FunctionArguments(SELECT_CONVERSION_INDEX)
+        args(3) = FunctionArguments(CONVERSION_VALID_INDEX)
+        args(4) = FunctionArguments(DEVICE_STATUS_INDEX)
         args(5) = FunctionArguments(DEVICE_TYPE)
         ReadFromDevice(args)
     End Sub
@@ -310,8 +310,8 @@ Public Class CTankViewVolumeMassLinLevel
         m_CurrentState = eState.ReadMeasurementValues_Step2
         Dim args(1) As IKS.DTM.PrivateFunctions.IFunctionArgument
         ' Step 2 reads the unit and the pair number needed to locate the table block.
-        args(0) = FunctionArguments(2)
-        args(1) = FunctionArguments(8)
+        args(0) = FunctionArguments(DEVICE_UNIT_INDEX)
+        args(1) = FunctionArguments(CONVERSION_VALUE_PAIRS_IN_USE_INDEX)
         ReadFromDevice(args)
     End Sub
 
@@ -320,10 +320,10 @@ Public Class CTankViewVolumeMassLinLevel
         Dim startIndex As Integer = SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_COMMUNICATION_CONVERSION_TABLE_START)
         Dim args(3) As IKS.DTM.PrivateFunctions.IFunctionArgument
         ' Only one table entry is read: the block of the pair number from argument 8.
-        args(0) = FunctionArguments(startIndex + CONVERSION_LENGTH_UNIT_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (FunctionArguments(8).IntValue - 1))
-        args(1) = FunctionArguments(startIndex + CONVERSION_LENGTH_VALUE_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (FunctionArguments(8).IntValue - 1))
-        args(2) = FunctionArguments(startIndex + CONVERSION_CONVERSION_UNIT_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (FunctionArguments(8).IntValue - 1))
-        args(3) = FunctionArguments(startIndex + CONVERSION_CONVERSION_VALUE_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (FunctionArguments(8).IntValue - 1))
+        args(0) = FunctionArguments(startIndex + CONVERSION_LENGTH_UNIT_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (FunctionArguments(CONVERSION_VALUE_PAIRS_IN_USE_INDEX).IntValue - 1))
+        args(1) = FunctionArguments(startIndex + CONVERSION_LENGTH_VALUE_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (FunctionArguments(CONVERSION_VALUE_PAIRS_IN_USE_INDEX).IntValue - 1))
+        args(2) = FunctionArguments(startIndex + CONVERSION_CONVERSION_UNIT_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (FunctionArguments(CONVERSION_VALUE_PAIRS_IN_USE_INDEX).IntValue - 1))
+        args(3) = FunctionArguments(startIndex + CONVERSION_CONVERSION_VALUE_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (FunctionArguments(CONVERSION_VALUE_PAIRS_IN_USE_INDEX).IntValue - 1))
         ReadFromDevice(args)
     End Sub
 
@@ -333,12 +333,12 @@ Public Class CTankViewVolumeMassLinLevel
                 Case eState.ReadMeasurementValues_Step1
                     ' An unchanged counter means unit and table are taken as unchanged. Steps 2
                     ' and 3 are skipped and the stored maximum is reused.
-                    If FunctionArguments(9).IntValue = m_ConfigurationChangeCounterValue Then
-                        FunctionArguments(1).Value = System.Guid.NewGuid().ToString()
+                    If FunctionArguments(CONFIGURATION_CHANGE_COUNTER_INDEX).IntValue = m_ConfigurationChangeCounterValue Then
+                        FunctionArguments(PARAM_GUID_INDEX).Value = System.Guid.NewGuid().ToString()
                         m_CurrentState = eState.WaitingForDataModelUpdate
                         RaiseUpdateDataEvent()
                     Else
-                        m_ConfigurationChangeCounterValue = FunctionArguments(9).IntValue
+                        m_ConfigurationChangeCounterValue = FunctionArguments(CONFIGURATION_CHANGE_COUNTER_INDEX).IntValue
                         ReadValuesStep2()
                     End If
                     If Not m_TankVisualization Is Nothing Then
@@ -351,23 +351,23 @@ Public Class CTankViewVolumeMassLinLevel
                     ' view falls back to the retry timer with status "---". The counter was
                     ' already stored, but the retry resets it to -1, so the next try reads
                     ' everything again.
-                    If FunctionArguments(8).IntValue >= 2 And FunctionArguments(7).IntValue = 1 And FunctionArguments(6).IntValue = m_ConversionTypeOfThisFunction Then
+                    If FunctionArguments(CONVERSION_VALUE_PAIRS_IN_USE_INDEX).IntValue >= 2 And FunctionArguments(CONVERSION_VALID_INDEX).IntValue = 1 And FunctionArguments(SELECT_CONVERSION_INDEX).IntValue = m_ConversionTypeOfThisFunction Then
                         m_CurrentState = eState.ReadMeasurementValues_Step3
                         ReadValuesStep3()
                     Else
-                        FunctionArguments(1).Value = System.Guid.NewGuid().ToString()
+                        FunctionArguments(PARAM_GUID_INDEX).Value = System.Guid.NewGuid().ToString()
                         PerformTimer()
                         m_TankVisualization.SetStatus("---")
                         RaiseUpdateDataEvent()
                     End If
 
                 Case eState.ReadMeasurementValues_Step3
-                    FunctionArguments(1).Value = System.Guid.NewGuid().ToString()
+                    FunctionArguments(PARAM_GUID_INDEX).Value = System.Guid.NewGuid().ToString()
                     m_CurrentState = eState.WaitingForDataModelUpdate
                     Dim startIndex As Integer = SimpleHelpFunctions.ArgIndex(FunctionArguments, KEY_COMMUNICATION_CONVERSION_TABLE_START)
                     ' The conversion value of the selected pair becomes the 100 % mark for the
                     ' fill level.
-                    m_MaxDeviceValue = FunctionArguments(startIndex + CONVERSION_CONVERSION_VALUE_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (FunctionArguments(8).IntValue - 1)).DoubleValue
+                    m_MaxDeviceValue = FunctionArguments(startIndex + CONVERSION_CONVERSION_VALUE_INDEX + SIZE_OF_COMMUNICATION_READ_BLOCK * (FunctionArguments(CONVERSION_VALUE_PAIRS_IN_USE_INDEX).IntValue - 1)).DoubleValue
                     RaiseUpdateDataEvent()
             End Select
         End If
