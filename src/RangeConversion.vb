@@ -179,8 +179,8 @@ Public Class RangeConversion
                 Dim StartIndexOfTransmitterDeviceVariableUnitConversionArgumentInTheArrCFunctionArguments As Integer = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_LENGTH) + 1
                 ' Sensor value reads offsets 1 and 2 and uses the length unit's conversion
                 ' arguments.
-                convertedValue = ConversionOfFixRange(a_args, a_env, StartIndexOfTransmitterDeviceVariableUnitConversionArgumentInTheArrCFunctionArguments, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkIndexPosition + 1).Value _
-                                                  , a_args(StartMarkIndexPosition + 2).Value, RangeValueDefinitionForConversion)
+                convertedValue = ConversionOfFixRange(a_args, a_env, StartIndexOfTransmitterDeviceVariableUnitConversionArgumentInTheArrCFunctionArguments, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkIndexPosition + SENSOR_VALUE_MIN_INDEX).Value _
+                                                  , a_args(StartMarkIndexPosition + SENSOR_VALUE_MAX_INDEX).Value, RangeValueDefinitionForConversion)
 
 
             Case "DV_Level"
