@@ -143,9 +143,7 @@ Public Class RangeConversion
             End If
 
             ' For example, min 0 and max INF give "0..INF".
-            Dim doSetUnitFromBasic As String = convertedMinValueUnitFromBasicAsString & ".." & convertedMaxValueUnitFromBasicAsString
-
-            Return doSetUnitFromBasic
+            Return convertedMinValueUnitFromBasicAsString & ".." & convertedMaxValueUnitFromBasicAsString
         End If
 
 
