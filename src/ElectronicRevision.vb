@@ -68,7 +68,7 @@ Public Class ElectronicRevision
             '    )
 
             Dim DeviceHardware, DeviceHardwareFrom As String()
-            Dim deviceHardwareFromInt, deviceSoftwareFromInt, deviceHadwareToInt As Integer
+            Dim deviceHardwareFromInt, deviceSoftwareFromInt, deviceTestFromInt As Integer
             Dim deviceHardwareToInt, deviceSoftwareToInt As Integer
             Dim equal_to, bigger_than As Boolean
 
@@ -80,7 +80,7 @@ Public Class ElectronicRevision
             DeviceHardwareFrom = DeviceHardware
             deviceHardwareFromInt = a_args(1).IntValue
             deviceSoftwareFromInt = a_args(2).IntValue
-            deviceHadwareToInt = a_args(3).IntValue
+            deviceTestFromInt = a_args(3).IntValue
 
             deviceHardwareToInt = 999999
             deviceSoftwareToInt = 999999
@@ -120,7 +120,7 @@ Public Class ElectronicRevision
                     bigger_than = True
                 ElseIf ((deviceHardwareInt1 >= deviceHardwareFromInt) And (deviceSoftwareInt1 > deviceSoftwareFromInt)) Then
                     bigger_than = True
-                ElseIf ((deviceHardwareInt1 >= deviceHardwareFromInt) And (deviceSoftwareInt1 >= deviceSoftwareFromInt) And (deviceTestInt1 >= deviceHadwareToInt)) Then
+                ElseIf ((deviceHardwareInt1 >= deviceHardwareFromInt) And (deviceSoftwareInt1 >= deviceSoftwareFromInt) And (deviceTestInt1 >= deviceTestFromInt)) Then
                     bigger_than = True
                 Else
                 End If
