@@ -38,9 +38,7 @@ Public Class ElectronicRevision
     ''' because they need three. The argument is only read.
     ''' </summary>
     Private Shared Function GetElectronicRevsion(ByRef revsion As String) As String()
-        Dim separator As String = Environment.NewLine
-
-        Return RemoveCharacter(CutString(CutString(CutString(revsion, "  "), "\n"), separator), "0123456789.").Split(New Char() {"."c})
+        Return RemoveCharacter(CutString(CutString(CutString(revsion, "  "), "\n"), Environment.NewLine), "0123456789.").Split(New Char() {"."c})
     End Function
 
     ''' <summary>
