@@ -98,32 +98,32 @@ Public Class DefaultConversion
     Select Case DeviceVariable
       Case "DV_SensorValue"
         ' With the marker at 30, the conversion arguments are indices 31 to 39.
-        Dim BasicMinValueIndex = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_LENGTH) + 1
-        returnValue = ConversionOfFixRange(a_args, a_env, BasicMinValueIndex, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkDefaultValueDefinitions_Index + SENSOR_VALUE_DEFAULT_INDEX).Value)
+        Dim UnitConversionStartIndex = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_LENGTH) + 1
+        returnValue = ConversionOfFixRange(a_args, a_env, UnitConversionStartIndex, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkDefaultValueDefinitions_Index + SENSOR_VALUE_DEFAULT_INDEX).Value)
       Case "DV_Level"
-        Dim BasicMinValueIndex = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_LENGTH) + 1
-        returnValue = ConversionOfFixRange(a_args, a_env, BasicMinValueIndex, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkDefaultValueDefinitions_Index + LEVEL_DEFAULT_INDEX).Value)
+        Dim UnitConversionStartIndex = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_LENGTH) + 1
+        returnValue = ConversionOfFixRange(a_args, a_env, UnitConversionStartIndex, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkDefaultValueDefinitions_Index + LEVEL_DEFAULT_INDEX).Value)
       Case "DV_Distance"
-        Dim BasicMinValueIndex = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_LENGTH) + 1
-        returnValue = ConversionOfFixRange(a_args, a_env, BasicMinValueIndex, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkDefaultValueDefinitions_Index + DISTANCE_DEFAULT_INDEX).Value)
+        Dim UnitConversionStartIndex = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_LENGTH) + 1
+        returnValue = ConversionOfFixRange(a_args, a_env, UnitConversionStartIndex, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkDefaultValueDefinitions_Index + DISTANCE_DEFAULT_INDEX).Value)
       Case "DV_LinLevel"
-        Dim BasicMinValueIndex = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_LENGTH) + 1
-        returnValue = ConversionOfFixRange(a_args, a_env, BasicMinValueIndex, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkDefaultValueDefinitions_Index + LIN_LEVEL_DEFAULT_INDEX).Value)
+        Dim UnitConversionStartIndex = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_LENGTH) + 1
+        returnValue = ConversionOfFixRange(a_args, a_env, UnitConversionStartIndex, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkDefaultValueDefinitions_Index + LIN_LEVEL_DEFAULT_INDEX).Value)
       Case "DV_LinDistance"
-        Dim BasicMinValueIndex = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_LENGTH) + 1
-        returnValue = ConversionOfFixRange(a_args, a_env, BasicMinValueIndex, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkDefaultValueDefinitions_Index + LIN_DISTANCE_DEFAULT_INDEX).Value)
+        Dim UnitConversionStartIndex = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_LENGTH) + 1
+        returnValue = ConversionOfFixRange(a_args, a_env, UnitConversionStartIndex, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkDefaultValueDefinitions_Index + LIN_DISTANCE_DEFAULT_INDEX).Value)
       Case "DV_Volume"
-        Dim BasicMinValueIndex = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_VOLUME) + 1
-        returnValue = ConversionOfFixRange(a_args, a_env, BasicMinValueIndex, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkDefaultValueDefinitions_Index + VOLUME_DEFAULT_INDEX).Value)
+        Dim UnitConversionStartIndex = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_VOLUME) + 1
+        returnValue = ConversionOfFixRange(a_args, a_env, UnitConversionStartIndex, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkDefaultValueDefinitions_Index + VOLUME_DEFAULT_INDEX).Value)
       Case "DV_Mass"
-        Dim BasicMinValueIndex = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_MASS) + 1
-        returnValue = ConversionOfFixRange(a_args, a_env, BasicMinValueIndex, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkDefaultValueDefinitions_Index + MASS_DEFAULT_INDEX).Value)
+        Dim UnitConversionStartIndex = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_MASS) + 1
+        returnValue = ConversionOfFixRange(a_args, a_env, UnitConversionStartIndex, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkDefaultValueDefinitions_Index + MASS_DEFAULT_INDEX).Value)
       Case "DV_UllageVolume"
-        Dim BasicMinValueIndex = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_VOLUME) + 1
-        returnValue = ConversionOfFixRange(a_args, a_env, BasicMinValueIndex, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkDefaultValueDefinitions_Index + ULLAGE_VOLUME_DEFAULT_INDEX).Value)
+        Dim UnitConversionStartIndex = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_VOLUME) + 1
+        returnValue = ConversionOfFixRange(a_args, a_env, UnitConversionStartIndex, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkDefaultValueDefinitions_Index + ULLAGE_VOLUME_DEFAULT_INDEX).Value)
       Case "DV_UllageMass"
-        Dim BasicMinValueIndex = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_MASS) + 1
-        returnValue = ConversionOfFixRange(a_args, a_env, BasicMinValueIndex, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkDefaultValueDefinitions_Index + ULLAGE_MASS_DEFAULT_INDEX).Value)
+        Dim UnitConversionStartIndex = SimpleHelpFunctions.ArgIndex(a_args, START_MARK_MASS) + 1
+        returnValue = ConversionOfFixRange(a_args, a_env, UnitConversionStartIndex, UNIT_CONVERSION_ARGUMENT_LENGTH_EACH_UNIT, a_args(StartMarkDefaultValueDefinitions_Index + ULLAGE_MASS_DEFAULT_INDEX).Value)
       Case "DV_Reflection"
         returnValue = a_args(StartMarkDefaultValueDefinitions_Index + REFLECTION_DEFAULT_INDEX).Value
       Case Else
