@@ -138,7 +138,7 @@ Public Class TwoPointCalibrateCurrentOutForService
         ' The box sits between the label at x 19 (width 116, ending at 135) and the mA label at x
         ' 265. Since 135 + 120 = 255, a 10 px gap remains. y 170 lines it up with both labels,
         ' above the button at y 200.
-        m_CurrentValueTextBoxForPanel3.Location = New System.Drawing.Point(CInt(TEXTBOX_CURRENT_VALUE_POSITION_START_X), CInt(TEXTBOX_CURRENT_VALUE_POSITION_START_Y))
+        m_CurrentValueTextBoxForPanel3.Location = New System.Drawing.Point(TEXTBOX_CURRENT_VALUE_POSITION_START_X, TEXTBOX_CURRENT_VALUE_POSITION_START_Y)
         m_CurrentValueTextBoxForPanel3.Name = "TextBox2"
         m_CurrentValueTextBoxForPanel3.Size = New System.Drawing.Size(TEXTBOX_CURRENT_VALUE_Size_X, TEXTBOX_CURRENT_VALUE_Size_Y)
         m_CurrentValueTextBoxForPanel3.TabIndex = 4
@@ -146,7 +146,7 @@ Public Class TwoPointCalibrateCurrentOutForService
         Me.Panel3.Controls.Add(m_CurrentValueTextBoxForPanel3)
 
         m_CurrentValueTextBoxForPanel4 = New TextBoxDouble
-        m_CurrentValueTextBoxForPanel4.Location = New System.Drawing.Point(CInt(TEXTBOX_CURRENT_VALUE_POSITION_START_X), CInt(TEXTBOX_CURRENT_VALUE_POSITION_START_Y))
+        m_CurrentValueTextBoxForPanel4.Location = New System.Drawing.Point(TEXTBOX_CURRENT_VALUE_POSITION_START_X, TEXTBOX_CURRENT_VALUE_POSITION_START_Y)
         m_CurrentValueTextBoxForPanel4.Name = "TextBox2"
         m_CurrentValueTextBoxForPanel4.Size = New System.Drawing.Size(TEXTBOX_CURRENT_VALUE_Size_X, TEXTBOX_CURRENT_VALUE_Size_Y)
         m_CurrentValueTextBoxForPanel4.TabIndex = 4
