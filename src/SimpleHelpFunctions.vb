@@ -366,7 +366,7 @@ Public Class SimpleHelpFunctions
                     ReDim Preserve spectrumLineIndices(spectrumLineIndices.Length)
                     spectrumLineIndices(spectrumLineIndices.Length - 1) = Convert.ToUInt16(i)
                     ReDim Preserve spectrumLineValues(spectrumLineValues.Length)
-                    spectrumLineValues(spectrumLineValues.Length - 1) = Convert.ToUInt32(spectrumLines(i))
+                    spectrumLineValues(spectrumLineValues.Length - 1) = spectrumLines(i)
                 End If
             Next
 
