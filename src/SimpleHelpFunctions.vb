@@ -226,9 +226,7 @@ Public Class SimpleHelpFunctions
                 Array.Reverse(subArray)
             End If
             ' Int64 holds the full UInt32 range without a sign change.
-            Dim myLong As Int64 = BitConverter.ToUInt32(subArray, 0)
-
-            arr(index) = myLong
+            arr(index) = BitConverter.ToUInt32(subArray, 0)
             index += 1
 
         Next
@@ -247,9 +245,7 @@ Public Class SimpleHelpFunctions
             If (a_ReverseByteOrder = True) Then
                 Array.Reverse(subArray)
             End If
-            Dim myLong As UInt32 = BitConverter.ToUInt32(subArray, 0)
-
-            arr(index) = myLong
+            arr(index) = BitConverter.ToUInt32(subArray, 0)
             index += 1
 
         Next
