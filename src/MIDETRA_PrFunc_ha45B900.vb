@@ -214,8 +214,6 @@ Public Class CErrorTrendNE107
 
                 Dim oEvent As [Event] = CType(events(llInner), [Event])
 
-                Dim szText As String = oEvent.labelRef
-
                 ' Category mask
                 Dim constCategoryMask As Byte = CType(oGroup.CategoryMask, Byte)
 
