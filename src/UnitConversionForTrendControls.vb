@@ -70,25 +70,25 @@ Public Class UnitConversionForTrendControls
     ''' </summary>
     Public Shared Function ConvertLengthUnitToTargetUnit(ByVal a_LengthClassAndCode As Integer, _
                                   ByVal a_TargetLengthClassAndCode As Integer, ByVal a_Length As Double) As Double
-        Dim lengthInDevBaseUnitInch As Double = 0.0
+        Dim lengthInDevBaseUnitMeter As Double = 0.0
         Dim lengthConvertedToTargetUnit As Double = 0.0
         Select Case a_LengthClassAndCode
             ' The case lists of both Select blocks must stay paired. A code added here without its
             ' divisor below converts in only one direction.
             Case 17709  'T_CLASS_AND_CODE_LENGTH_MM = 17709
-                lengthInDevBaseUnitInch = a_Length
+                lengthInDevBaseUnitMeter = a_Length
             Case 17712  'T_CLASS_AND_CODE_LENGTH_CM = 17712
-                lengthInDevBaseUnitInch = a_Length * (0.01)
+                lengthInDevBaseUnitMeter = a_Length * (0.01)
             Case 17713  'T_CLASS_AND_CODE_LENGTH_M = 17713
-                lengthInDevBaseUnitInch = a_Length * (0.001)
+                lengthInDevBaseUnitMeter = a_Length * (0.001)
             Case 17708
-                lengthInDevBaseUnitInch = a_Length * (0.3048)
+                lengthInDevBaseUnitMeter = a_Length * (0.3048)
             Case 17711
-                lengthInDevBaseUnitInch = a_Length * (0.0254)
+                lengthInDevBaseUnitMeter = a_Length * (0.0254)
             Case 17913  'T_CLASS_AND_CODE_LENGTH_ULLAGE = 17913
-                lengthInDevBaseUnitInch = a_Length
+                lengthInDevBaseUnitMeter = a_Length
             Case Else
-                lengthInDevBaseUnitInch = a_Length
+                lengthInDevBaseUnitMeter = a_Length
         End Select
 
         ' Example: 1 with source 17708 and target 17711 gives 1 * 0.3048 / 0.0254 = 12. A value
@@ -96,20 +96,20 @@ Public Class UnitConversionForTrendControls
         ' because each code divides by exactly the factor it multiplied by.
         Select Case a_TargetLengthClassAndCode
             Case 17709 ' T_CLASS_AND_CODE_LENGTH_MM = 17709
-                lengthConvertedToTargetUnit = lengthInDevBaseUnitInch
+                lengthConvertedToTargetUnit = lengthInDevBaseUnitMeter
             Case 17712  'T_CLASS_AND_CODE_LENGTH_CM = 17712
-                lengthConvertedToTargetUnit = lengthInDevBaseUnitInch / (0.01)
+                lengthConvertedToTargetUnit = lengthInDevBaseUnitMeter / (0.01)
             Case 17713  'T_CLASS_AND_CODE_LENGTH_M = 17713
-                lengthConvertedToTargetUnit = lengthInDevBaseUnitInch / (0.001)
+                lengthConvertedToTargetUnit = lengthInDevBaseUnitMeter / (0.001)
             Case 17708
-                lengthConvertedToTargetUnit = (lengthInDevBaseUnitInch / (0.3048))
+                lengthConvertedToTargetUnit = (lengthInDevBaseUnitMeter / (0.3048))
             Case 17711
-                lengthConvertedToTargetUnit = lengthInDevBaseUnitInch / (0.0254)
+                lengthConvertedToTargetUnit = lengthInDevBaseUnitMeter / (0.0254)
             ' 17913 uses factor 1 in both directions, so the value passes through unchanged.
             Case 17913   'T_CLASS_AND_CODE_LENGTH_ULLAGE = 17913
-                lengthConvertedToTargetUnit = lengthInDevBaseUnitInch
+                lengthConvertedToTargetUnit = lengthInDevBaseUnitMeter
             Case Else
-                lengthConvertedToTargetUnit = lengthInDevBaseUnitInch
+                lengthConvertedToTargetUnit = lengthInDevBaseUnitMeter
         End Select
         Return lengthConvertedToTargetUnit
     End Function
