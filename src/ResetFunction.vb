@@ -158,8 +158,8 @@ Public Class ResetFunction
         m_Progressbar.Name = "ProgressBar1"
         m_Progressbar.Size = New System.Drawing.Size(PROGRESSBAR_SIZE_X, PROGRESSBAR_SIZY_Y)
         ' The bar runs from 0 to 400: 100 after setup, 200 after the write, and up to about 296
-        ' during the wait. It reaches 400 on a successful abort, which reuses the same constant.
-        m_Progressbar.Maximum = BUTTON_EXCECUTE_POSITION_START_X
+        ' during the wait. It reaches 400 on a successful abort.
+        m_Progressbar.Maximum = 400
         m_Progressbar.Step = 1
         m_Progressbar.Value = 0
         m_Progressbar.TabIndex = 100
@@ -232,7 +232,7 @@ Public Class ResetFunction
         ' so the Windows Forms default of 100 ms applies. Status 1 resets at once.
         If (m_MyState = MyState.AbortCommunication) Then
             If status = 0 Then
-                m_Progressbar.Value = BUTTON_EXCECUTE_POSITION_START_X
+                m_Progressbar.Value = 400
                 Timer1.Start()
             End If
             If (status = 1) Then
