@@ -115,7 +115,6 @@ Partial Class CSimulationBaseComm
         ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment, _
         ByVal a_UseOffset As Boolean)
 
-        ' AP R420-115
         MyBase.New(a_args, a_env)
 
         ' This call is required by the Windows Form Designer.
@@ -141,7 +140,6 @@ Partial Class CSimulationBaseComm
 
         Me.ShowErrorDlg = False
 
-        ' AP R420-115
         'READ WRITE DEVICE VARIABLE
         If AppEnvironment.Communication Is Nothing Then
 
@@ -221,7 +219,6 @@ Partial Class CSimulationBaseComm
         a_Output(a_NumOutputParams - 3) = Me.FunctionArguments(PARAM_DEVICE_VARIABLE_CLASSIFICATION)
         a_Output(a_NumOutputParams - 2) = Me.FunctionArguments(PARAM_DEVICE_VARIABLE_PROPERTIES)
 
-        ' PR Н351-106
         ' changed sequence - CONVERSION_VALID_INDEX is last parameter in enumeration
         '                    it is also last output parameter
         a_Output(a_NumOutputParams - 1) = Me.FunctionArguments(SELECT_CONVERSION_INDEX)
@@ -371,7 +368,6 @@ Partial Class CSimulationBaseComm
 
         Dim a_paramNames() As IKS.DTM.PrivateFunctions.IFunctionArgument = Me.GetSimulationParams(a_Value, True)
 
-        ' AP R420-366
         ' Open connection to device if it is not open
         If Not m_ConnectionState Then
 
@@ -400,7 +396,6 @@ Partial Class CSimulationBaseComm
             ' Set only after the device has confirmed the write.
             m_SimulationActive = True
 
-            ' PR 40836
             ' Connection is open, don't close it now
             ChangeState(eState.Ready)
 
@@ -450,7 +445,6 @@ Partial Class CSimulationBaseComm
             ' m_SimulationActive stays True and Close will still ask.
             m_SimulationActive = False
 
-            ' AP R420-366
             ' Close connection
             Me.ICommunication.closeConnection()
             m_ConnectionState = False
@@ -716,7 +710,6 @@ Partial Class CSimulationBaseComm
     ''' saved state is therefore the step that failed, not the error state that follows.
     ''' </summary>
     Private Sub CSimulationBase_CommTransactionsFinishedWithError(ByVal a_args As IKS.DTM.PrivateFunctions.ICommunicationItemEventArgs) Handles Me.CommTransactionsFinishedWithError
-        ' Mantes 13154
         ' remember info about error because Release 420 version returns immediately (due to threading)
 
         'Communications error
