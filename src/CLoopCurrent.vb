@@ -160,8 +160,8 @@ Public Class CLoopCurrent
         appEnv = New MyAppEnvironment()
         ' High byte is the unit class and low byte the unit code, e.g. &H0C20 gives class 12 and
         ' unit 32. Bits above 16 are dropped.
-        Dim ClassCode As Integer = CInt((a_UnitCode And &HFF00) >> 8)
-        Dim UnitCode As Integer = CInt(a_UnitCode And &HFF)
+        Dim ClassCode As Integer = (a_UnitCode And &HFF00) >> 8
+        Dim UnitCode As Integer = a_UnitCode And &HFF
         Return HART7.CSimulationUnits.GetUnitText(ClassCode, UnitCode, appEnv)
     End Function
 
