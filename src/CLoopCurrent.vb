@@ -530,7 +530,7 @@ End Class
     Public Class CTemperature
         Inherits CLoopCurrent
 
-        Private Const LOOP_CURRENT As String = "Trend.Temperature"
+        Private Const TEMPERATURE As String = "Trend.Temperature"
         Private Const NAME_GROUP As String = "Trend.GroupNameTrendGraphs"
         Private Const CONVERTER_TEMPERATURE As String = "Trends.ConverterTemperature"
         Private Const SENSOR_TEMPERATURE As String = "Trends.SensorTemperature"
@@ -597,7 +597,7 @@ End Class
             ' Does not call the base, so the configuration name and panel language are not set
             ' here.
             m_GroupName = a_Translator.GetEntry(NAME_GROUP)
-            m_ControlName = a_Translator.GetEntry(LOOP_CURRENT)
+            m_ControlName = a_Translator.GetEntry(TEMPERATURE)
             m_ConverterTemperature = a_Translator.GetEntry(CONVERTER_TEMPERATURE)
             m_SensorTemperature = a_Translator.GetEntry(SENSOR_TEMPERATURE)
             m_TrendCtrl.YAxisText = "[UNIT]"
