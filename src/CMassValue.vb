@@ -7,7 +7,7 @@ Imports JALDETO.GUI.CJaldetoPrivateGUITranslator
 Public Class CMassValue
     Inherits CSensorTrend
 
-    Private Const NAME_DISTANCE_VALUE As String = "Trend.Mass"
+    Private Const NAME_MASS_VALUE As String = "Trend.Mass"
 
     '######################################################
     ' Translation Strings
@@ -118,7 +118,7 @@ Public Class CMassValue
 
         Me.lbl_ValueNotValid.Text = a_Translator.GetEntry(NAME_VALUE_NOT_AVAILABLE)
 
-        m_ControlName = a_Translator.GetEntry(NAME_DISTANCE_VALUE)
+        m_ControlName = a_Translator.GetEntry(NAME_MASS_VALUE)
 
         m_TrendCtrl.YAxisText = "[UNIT]"
 
