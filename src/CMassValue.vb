@@ -165,15 +165,15 @@ Public Class CMassValue
 
         If Not latestDataCasted Is Nothing Then
 
-            Dim measurementTypeLatest As Integer = latestDataCasted.MeasurementValues.MassUnitCode
+            Dim latestMassUnit As Integer = latestDataCasted.MeasurementValues.MassUnitCode
 
             m_TrendCtrl.SetScale()
             m_TrendCtrl.AutoScale()
             ' Axis unit text follows the latest record, matching the unit the points were
             ' converted to.
-            m_TrendCtrl.UnitText = GetUnitText(measurementTypeLatest)
+            m_TrendCtrl.UnitText = GetUnitText(latestMassUnit)
             m_TrendCtrl.YAxisText = "[UNIT]"
-            m_LastMassUnit = measurementTypeLatest
+            m_LastMassUnit = latestMassUnit
 
         End If
     End Sub
@@ -187,12 +187,12 @@ Public Class CMassValue
             If Not m_StorageManager.GetLatestData() Is Nothing Then
                 Dim latestDataCasted As CTrendData = CType(m_StorageManager.GetLatestData(), CTrendData)
 
-                Dim measurementTypeLatest As Integer = latestDataCasted.MeasurementValues.MassUnitCode
+                Dim latestMassUnit As Integer = latestDataCasted.MeasurementValues.MassUnitCode
 
                 ' The series is already in this unit, so the newest reading is appended
                 ' unconverted. m_LastMassUnit starts at -1, so the first recording update
                 ' takes the rebuild branch below.
-                If m_LastMassUnit = measurementTypeLatest Then
+                If m_LastMassUnit = latestMassUnit Then
                     'only add the latest value 
 
                     m_TrendCtrl.AddValues(latestDataCasted.TimeStamp, New Double() {latestDataCasted.MeasurementValues.MassValue})
@@ -216,7 +216,7 @@ Public Class CMassValue
                             If Not m_StorageManager.GetDataByIndex(i) Is Nothing Then
                                 Dim actualData As CTrendData = CType(m_StorageManager.GetDataByIndex(i), CTrendData)
 
-                                Dim convertedMassValue As Double = UnitConversionForTrendControls.ConvertMassUnitToTargetUnit(actualData.MeasurementValues.MassUnitCode, measurementTypeLatest, actualData.MeasurementValues.MassValue)
+                                Dim convertedMassValue As Double = UnitConversionForTrendControls.ConvertMassUnitToTargetUnit(actualData.MeasurementValues.MassUnitCode, latestMassUnit, actualData.MeasurementValues.MassValue)
 
                                 m_TrendCtrl.AddValues(actualData.TimeStamp, New Double() {convertedMassValue})
                             End If
@@ -225,7 +225,7 @@ Public Class CMassValue
 
                         m_TrendCtrl.SetScale()
                         m_TrendCtrl.AutoScale()
-                        m_TrendCtrl.UnitText = GetUnitText(measurementTypeLatest)
+                        m_TrendCtrl.UnitText = GetUnitText(latestMassUnit)
                         m_TrendCtrl.YAxisText = "[UNIT]"
                     End If
                 End If
@@ -256,7 +256,7 @@ Public Class CMassValue
             If Not m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex()) Is Nothing Then
 
                 Dim latestDataCasted As CTrendData = CType(m_StorageManager.GetDataByIndex(m_StorageManager.GetCurrentIndex()), CTrendData)
-                Dim measurementTypeLatest As Integer = CType(m_StorageManager.GetLatestData(), CTrendData).MeasurementValues.MassUnitCode
+                Dim latestMassUnit As Integer = CType(m_StorageManager.GetLatestData(), CTrendData).MeasurementValues.MassUnitCode
 
                 If m_StorageManager.GetLatestDataIndex() + 1 > m_TrendCtrl.Count Then
 
@@ -270,7 +270,7 @@ Public Class CMassValue
 
                             If Not dataTemp Is Nothing Then
                                 ' Points are converted to the latest record's unit.
-                                Dim convertedMassValue As Double = UnitConversionForTrendControls.ConvertMassUnitToTargetUnit(dataTemp.MeasurementValues.MassUnitCode, measurementTypeLatest, dataTemp.MeasurementValues.MassValue)
+                                Dim convertedMassValue As Double = UnitConversionForTrendControls.ConvertMassUnitToTargetUnit(dataTemp.MeasurementValues.MassUnitCode, latestMassUnit, dataTemp.MeasurementValues.MassValue)
 
                                 m_TrendCtrl.AddValues(dataTemp.TimeStamp, New Double() {convertedMassValue})
 
@@ -286,13 +286,13 @@ Public Class CMassValue
 
                     m_TrendCtrl.SetScale()
                     m_TrendCtrl.AutoScale()
-                    m_TrendCtrl.UnitText = GetUnitText(measurementTypeLatest)
+                    m_TrendCtrl.UnitText = GetUnitText(latestMassUnit)
                     m_TrendCtrl.YAxisText = "[UNIT]"
                 End If
                 m_TrendCtrl.SetPositionCursor(m_StorageManager.GetCurrentIndex())
 
                 ' Remembers the latest record's unit, which the series is now in.
-                m_LastMassUnit = measurementTypeLatest
+                m_LastMassUnit = latestMassUnit
             End If
         Else
             SetValidState(False)
