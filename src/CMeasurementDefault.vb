@@ -13,8 +13,8 @@ Partial Class CMeasurementDefault
     Const MEASUREMENT_HEADER As String = "Measurement.Header"
 
     ''' <summary>
-    ''' These are positions in the function argument array. The code indexes it with the literal
-    ''' numbers instead.
+    ''' These are positions in the function argument array. Apart from the bar graph, the code
+    ''' indexes it with the literal numbers.
     ''' </summary>
     Const C_GUID As Integer = 0
     Const C_VALUE As Integer = 1
@@ -186,7 +186,7 @@ Partial Class CMeasurementDefault
 
 
             ' The bar graph is shown only when argument 7 is exactly 1. Any other value hides it.
-            If a_args(7).IntValue = 1 Then
+            If a_args(C_SHOW_BARGRAPH).IntValue = 1 Then
                 Me.ValueBar.Visible = True
             Else
                 Me.ValueBar.Visible = False
@@ -228,10 +228,10 @@ Partial Class CMeasurementDefault
 
             ' The bar scale follows the lower range (argument 2) and upper range (argument 3), and
             ' the bar shows argument 1.
-            Me.ValueBar.ScaleMin = a_args(2).DoubleValue
-            Me.ValueBar.ScaleMax = a_args(3).DoubleValue
+            Me.ValueBar.ScaleMin = a_args(C_LOWER_RANGE).DoubleValue
+            Me.ValueBar.ScaleMax = a_args(C_UPPER_RANGE).DoubleValue
 
-            Me.ValueBar.Value = a_args(1).DoubleValue
+            Me.ValueBar.Value = a_args(C_VALUE).DoubleValue
 
         End If
 
