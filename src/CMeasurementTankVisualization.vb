@@ -231,7 +231,7 @@ Partial Public Class CMeasurementTankVisualization
         End If
         ' Types 2 and 3 are the solid devices and get the grey fill. Device types outside 0 to 5
         ' get no fill at all.
-        If m_DeviceType = 2 Or m_DeviceType = 3 Then
+        If m_DeviceType = OPTIWAVE_6400_24_GHZ_SOLID Or m_DeviceType = OPTIWAVE_6500_80_GHZ_SOLID Then
             a_graphics.FillRectangle(SolidBrushColorSolidGrey, 74, CInt(146 + _100PercentValue * _Level), _FluidWidth, _TankHeight + 12 - CInt(_100PercentValue * _Level))
         End If
 
@@ -261,7 +261,7 @@ Partial Public Class CMeasurementTankVisualization
             a_graphics.FillRectangle(SolidBrushColorLiquidBlue, 74, CInt(146 + _100PercentValue * _Level), _FluidWidth, _TankHeight + 12 - CInt(_100PercentValue * _Level))
 
         End If
-        If m_DeviceType = 2 Or m_DeviceType = 3 Then
+        If m_DeviceType = OPTIWAVE_6400_24_GHZ_SOLID Or m_DeviceType = OPTIWAVE_6500_80_GHZ_SOLID Then
             a_graphics.FillRectangle(SolidBrushColorSolidGrey, 74, CInt(146 + _100PercentValue * _Level), _FluidWidth, _TankHeight + 12 - CInt(_100PercentValue * _Level))
         End If
 
