@@ -153,24 +153,24 @@ Partial Public Class CMeasurementTankVisualization
     End Sub
 
     Private Sub UpdateDistanceLabelText(ByVal a_DistanceInPercent As Double, ByVal a_DistanceInLengthUnit As Double, ByVal a_TankOffset As Double, ByVal a_UnitText As String, ByVal a_Precision As String)
-        Dim _Input1 As String
-        Dim _Input2 As String
-        _Input1 = CAnsiCFormatter.formatString(a_Precision, a_DistanceInLengthUnit) + " " + a_UnitText
-        _Input2 = CAnsiCFormatter.formatString(a_Precision, a_TankOffset) + " " + a_UnitText
+        Dim _ResultText As String
+        Dim _OffsetText As String
+        _ResultText = CAnsiCFormatter.formatString(a_Precision, a_DistanceInLengthUnit) + " " + a_UnitText
+        _OffsetText = CAnsiCFormatter.formatString(a_Precision, a_TankOffset) + " " + a_UnitText
 
-        LabelResult.Text = _Input1
-        LabelReferenceOffset.Text = _Input2
+        LabelResult.Text = _ResultText
+        LabelReferenceOffset.Text = _OffsetText
     End Sub
 
 
     Private Sub UpdateLevelLabelText(ByVal a_LevelInPercent As Double, ByVal a_LevelInLengthUnit As Double, ByVal a_TankOffset As Double, ByVal a_UnitText As String, ByVal a_Precision As String)
-        Dim _Input1 As String
-        Dim _Input2 As String
-        _Input1 = CAnsiCFormatter.formatString(a_Precision, a_LevelInLengthUnit) + " " + a_UnitText
-        _Input2 = CAnsiCFormatter.formatString(a_Precision, a_TankOffset) + " " + a_UnitText
+        Dim _ResultText As String
+        Dim _OffsetText As String
+        _ResultText = CAnsiCFormatter.formatString(a_Precision, a_LevelInLengthUnit) + " " + a_UnitText
+        _OffsetText = CAnsiCFormatter.formatString(a_Precision, a_TankOffset) + " " + a_UnitText
 
-        LabelResult.Text = _Input1
-        LabelTankBottomOffset.Text = _Input2
+        LabelResult.Text = _ResultText
+        LabelTankBottomOffset.Text = _OffsetText
     End Sub
 
     ''' <summary>
