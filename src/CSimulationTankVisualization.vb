@@ -8,8 +8,7 @@ Public Class CSimulationTankVisualization
 #Region " Instance Constants "
 
     ''' <summary>
-    ''' Values of m_DeviceType. The fill code compares m_DeviceType against the literals 0 to 5, not
-    ''' these names, so changing a value here does not change which fill branch runs.
+    ''' Values of m_DeviceType, which the fill code compares against.
     ''' </summary>
     Const OPTIWAVE_7400_24_GHZ_LIQUIDS As Integer = 0 'for a_Type = 0
     Const OPTIWAVE_7500_80_GHZ_LIQUIDS As Integer = 1 'for a_Type = 0
@@ -257,7 +256,7 @@ Public Class CSimulationTankVisualization
             l_FluidWidth = l_Fluid.Width
         End Using
 
-        If ((m_DeviceType = 0) Or (m_DeviceType = 1) Or (m_DeviceType = 4) Or (m_DeviceType = 5)) Then
+        If ((m_DeviceType = OPTIWAVE_7400_24_GHZ_LIQUIDS) Or (m_DeviceType = OPTIWAVE_7500_80_GHZ_LIQUIDS) Or (m_DeviceType = OPTIWAVE_3500_80_GHz_LIQUIDS) Or (m_DeviceType = OPTIWAVE_5400_24_GHz_LIQUIDS)) Then
             ' The top is 146 + 2.6 × percent and the height is 272 - CInt(2.6 × percent), so the
             ' bottom always stays at 418. Example: distance 25 % gives a top of 211 and a height
             ' of 207.
@@ -266,7 +265,7 @@ Public Class CSimulationTankVisualization
 
         End If
 
-        If ((m_DeviceType = 2) Or (m_DeviceType = 3)) Then
+        If ((m_DeviceType = OPTIWAVE_6400_24_GHZ_SOLID) Or (m_DeviceType = OPTIWAVE_6500_80_GHZ_SOLID)) Then
             a_graphics.FillRectangle(SolidBrushColorSolidGrey, 74, CInt(146 + ((l_PercentageScaling * l_FillPercentage))), l_FluidWidth, _
                                         (l_TankHeightUnscaled + 12) - CInt((l_PercentageScaling * l_FillPercentage)))
         End If
@@ -302,13 +301,13 @@ Public Class CSimulationTankVisualization
             l_FluidWidth = l_Fluid.Width
         End Using
 
-        If ((m_DeviceType = 0) Or (m_DeviceType = 1) Or (m_DeviceType = 4) Or (m_DeviceType = 5)) Then
+        If ((m_DeviceType = OPTIWAVE_7400_24_GHZ_LIQUIDS) Or (m_DeviceType = OPTIWAVE_7500_80_GHZ_LIQUIDS) Or (m_DeviceType = OPTIWAVE_3500_80_GHz_LIQUIDS) Or (m_DeviceType = OPTIWAVE_5400_24_GHz_LIQUIDS)) Then
             a_graphics.FillRectangle(SolidBrushColorLiquidBlue, 74, CInt(146 + ((l_PercentageScaling * l_FillPercentage))), l_FluidWidth, _
                                         (l_TankHeightUnscaled + 12) - CInt((l_PercentageScaling * l_FillPercentage)))
 
         End If
 
-        If ((m_DeviceType = 2) Or (m_DeviceType = 3)) Then
+        If ((m_DeviceType = OPTIWAVE_6400_24_GHZ_SOLID) Or (m_DeviceType = OPTIWAVE_6500_80_GHZ_SOLID)) Then
             a_graphics.FillRectangle(SolidBrushColorSolidGrey, 74, CInt(146 + ((l_PercentageScaling * l_FillPercentage))), l_FluidWidth, _
                                         (l_TankHeightUnscaled + 12) - CInt((l_PercentageScaling * l_FillPercentage)))
         End If
