@@ -327,7 +327,7 @@ Public Class CSimulationTankVisualization
     Private Sub DrawOffsetTop(ByRef a_g As Graphics)
         ' A double arrow at x = 225 from 22 to 146 shows the reference offset. The horizontal line
         ' at y = 146 marks where the distance measurement starts.
-        a_g.DrawLine(Pens.Black, CInt(270 - 45), VIRTUAL_TOP, CInt(270 - 45), 146)
+        a_g.DrawLine(Pens.Black, 270 - 45, VIRTUAL_TOP, 270 - 45, 146)
         Using l_Up As Image = My.Resources.Arrow_Up, l_Down As Image = My.Resources.Arrow_Down
             a_g.DrawImageUnscaled(l_Up, (270 - 45) - (l_Up.Width \ 2), 23)
             a_g.DrawImageUnscaled(l_Down, (270 - 45) - (l_Down.Width \ 2), (146 - l_Down.Height))
@@ -341,12 +341,12 @@ Public Class CSimulationTankVisualization
     Private Sub DrawOffsetBottom(ByRef a_g As Graphics)
         ' A double arrow at x = 225 from the tank bottom (406) to 454 shows the tank bottom offset
         ' below the measured range.
-        a_g.DrawLine(Pens.Black, CInt(270 - 45), CInt(406), CInt(270 - 45), VIRTUAL_BOTTOM)
+        a_g.DrawLine(Pens.Black, 270 - 45, 406, 270 - 45, VIRTUAL_BOTTOM)
         Using l_Up As Image = My.Resources.Arrow_Up, l_Down As Image = My.Resources.Arrow_Down
-            a_g.DrawImageUnscaled(l_Up, (270 - 45) - (l_Up.Width \ 2), CInt(406))
+            a_g.DrawImageUnscaled(l_Up, (270 - 45) - (l_Up.Width \ 2), 406)
             a_g.DrawImageUnscaled(l_Down, (270 - 45) - (l_Down.Width \ 2), (VIRTUAL_BOTTOM - l_Down.Height))
         End Using
-        a_g.DrawLine(Pens.Black, TANK_BOTTOM_OFFSET, CInt(406), RIGHT_SIDE_OF_HORIZONTAL_LINES, CInt(406))
+        a_g.DrawLine(Pens.Black, TANK_BOTTOM_OFFSET, 406, RIGHT_SIDE_OF_HORIZONTAL_LINES, 406)
     End Sub
 
 #End Region
