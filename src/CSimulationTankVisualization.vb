@@ -314,9 +314,9 @@ Public Class CSimulationTankVisualization
 
         UpdateLevelLabelLocation(TANK_BOTTOM, BOTTOM_OF_FLANGE, TANK_BOTTOM - CInt((l_PercentageScaling * a_LevelInPercent)))
         UpdateLevelLabelText(a_LevelInLengthUnit, a_LevelInLengthUnit, a_TankOffset, a_UnitText, a_Precision)
-        ' 46 + 360 = 406, the tank bottom, so the arrow tip is at the level surface. At 100 % it
+        ' Measured up from TANK_BOTTOM, so the arrow tip is at the level surface. At 100 % it
         ' reaches 146, the top of the fill.
-        DrawDirectionHintLevel(a_graphics, 46 + 360 - CInt((l_PercentageScaling * a_LevelInPercent)))
+        DrawDirectionHintLevel(a_graphics, TANK_BOTTOM - CInt((l_PercentageScaling * a_LevelInPercent)))
     End Sub
 
 
@@ -341,12 +341,12 @@ Public Class CSimulationTankVisualization
     Private Sub DrawOffsetBottom(ByRef a_g As Graphics)
         ' A double arrow at x = 225 from the tank bottom (406) to 454 shows the tank bottom offset
         ' below the measured range.
-        a_g.DrawLine(Pens.Black, 270 - 45, 406, 270 - 45, VIRTUAL_BOTTOM)
+        a_g.DrawLine(Pens.Black, 270 - 45, TANK_BOTTOM, 270 - 45, VIRTUAL_BOTTOM)
         Using l_Up As Image = My.Resources.Arrow_Up, l_Down As Image = My.Resources.Arrow_Down
-            a_g.DrawImageUnscaled(l_Up, (270 - 45) - (l_Up.Width \ 2), 406)
+            a_g.DrawImageUnscaled(l_Up, (270 - 45) - (l_Up.Width \ 2), TANK_BOTTOM)
             a_g.DrawImageUnscaled(l_Down, (270 - 45) - (l_Down.Width \ 2), (VIRTUAL_BOTTOM - l_Down.Height))
         End Using
-        a_g.DrawLine(Pens.Black, TANK_BOTTOM_OFFSET, 406, RIGHT_SIDE_OF_HORIZONTAL_LINES, 406)
+        a_g.DrawLine(Pens.Black, TANK_BOTTOM_OFFSET, TANK_BOTTOM, RIGHT_SIDE_OF_HORIZONTAL_LINES, TANK_BOTTOM)
     End Sub
 
 #End Region
