@@ -838,10 +838,10 @@ Public Class CPVCLoadSave
 
 				Dim m_FileList As New System.Collections.ArrayList
 				Dim m_FilterList As New System.Collections.ArrayList
-				m_FileList.Add(CStr(a_Filename))
+				m_FileList.Add(a_Filename)
 				' The start file also goes into the seen-list, so links pointing back at it do not
 				' load it a second time.
-				m_FilterList.Add(CStr(a_Filename))
+				m_FilterList.Add(a_Filename)
 				Dim m_Path As String = System.IO.Path.GetDirectoryName(a_Filename)
 
 				While (m_FileList.Count <> 0)
@@ -865,8 +865,8 @@ Public Class CPVCLoadSave
 							' seen-list the walk would queue the same files again and never end.
 							' The check is a case-sensitive compare of the combined path strings.
 							If Not ListContainsString(m_FilterList, m_Link) Then
-								m_FileList.Add(CStr(m_Link))
-								m_FilterList.Add(CStr(m_Link))
+								m_FileList.Add(m_Link)
+								m_FilterList.Add(m_Link)
 							End If
 						Next
 					End If
