@@ -171,7 +171,7 @@ Public Class CQuickSetup
         ' the conical one, and other values draw no outline.
         Select Case Me.FunctionArguments(PARAM_DEVICE_TYPE).IntValue
 
-            Case C_STORAGE, C_PROCESS, C_FLAT_SURFACE, C_MEDIUM_CLOPE, C_STEEP_SLOPE
+            Case C_OW7400_24, C_OW7500_80, C_OW3500_80, C_OW5400_24, C_OW1400
                 g = Graphics.FromImage(bmp)
                 ' The mask is drawn after the liquid so it paints over the liquid around the tank
                 ' shape.
@@ -181,7 +181,7 @@ Public Class CQuickSetup
                 g.DrawImageUnscaled(My.Resources.Tank, 75, 145)
                 g.Dispose()
 
-            Case C_AGITATOR, C_STILLWELL
+            Case C_OW6400_24, C_OW6500_80
                 g = Graphics.FromImage(bmp)
                 g.DrawImageUnscaled(My.Resources.TankKonisch_Maske, 62, 152)
                 g.Dispose()
