@@ -690,9 +690,9 @@ Imports IKS.DTM.GUI.ParameterControl
     End Sub
 
     Private Sub ComAbortionEndedCorrect()
-        ' 4 equals OVERALL_UPDATE_MAX_STEPS, so the overall bar shows full on every ending,
-        ' whether successful or not.
-        ProgressBarOverallProgress.Value = 4
+        ' OVERALL_UPDATE_MAX_STEPS shows the overall bar full on every ending, whether
+        ' successful or not.
+        ProgressBarOverallProgress.Value = OVERALL_UPDATE_MAX_STEPS
         ' m_UserDecision keeps the last answer across runs and starts as RecordEmptySpectrum.
         ' Without private dialogs it is never changed, so the success label is shown.
         If m_UserDecision = UserDecision.RecordEmptySpectrum Then
@@ -705,7 +705,7 @@ Imports IKS.DTM.GUI.ParameterControl
     End Sub
 
     Private Sub ComAbortionEndedIncorrect()
-        ProgressBarOverallProgress.Value = 4
+        ProgressBarOverallProgress.Value = OVERALL_UPDATE_MAX_STEPS
         ResetStateMashine()
     End Sub
 
@@ -856,7 +856,7 @@ Imports IKS.DTM.GUI.ParameterControl
                     Dim argtextstartindex As Integer = ArgIndex(FunctionArguments, KEY_TEXT_COMMON_START)
                     AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(argtextstartindex + TEXT_DEVICE_FUNCTION_FAILED_INDEX).Value), "", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
                     ResetStateMashine()
-                    ProgressBarOverallProgress.Value = 4
+                    ProgressBarOverallProgress.Value = OVERALL_UPDATE_MAX_STEPS
                     Exit Sub
                 End If
             End If
