@@ -558,12 +558,12 @@ Imports IKS.DTM.GUI.ParameterControl
             'Ask user if he agrees to read the empty spectrum
 
             If m_privateDialogsAllowed = True Then
-                Dim m_ReturnFromCalibrationPointCalibrationSelection As System.Windows.Forms.DialogResult
+                Dim m_ReturnFromLoadPreviewQuestion As System.Windows.Forms.DialogResult
                 Dim m_ReturnFromQuestionAcceptRecordedEmptySpectrum As System.Windows.Forms.DialogResult
 
-                m_ReturnFromCalibrationPointCalibrationSelection = AppEnvironment.ShowMessage(m_UserQuestionLoadEmptySpectrum, "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
+                m_ReturnFromLoadPreviewQuestion = AppEnvironment.ShowMessage(m_UserQuestionLoadEmptySpectrum, "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
 
-                If m_ReturnFromCalibrationPointCalibrationSelection = Windows.Forms.DialogResult.Yes Then
+                If m_ReturnFromLoadPreviewQuestion = Windows.Forms.DialogResult.Yes Then
 
                     LabelReadingEmptySpectrumPreview.Visible = True
                     ProgressBarReadingPreview.Visible = True
