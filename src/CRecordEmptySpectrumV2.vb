@@ -137,8 +137,8 @@ Imports InterlockBlockDataTransfer
     ''' </summary>
     Public Sub SetLanguagePartialDistanceUnit()
         Dim LengthUnitArrayIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_LENGTH_UNIT_START)
-        Dim LengthUnitDisplayList() As String = MyBase.FunctionArguments(LengthUnitArrayIndex + 1).RawDisplayList
-        Dim LengthUnitValue As String = MyBase.FunctionArguments(LengthUnitArrayIndex + 1).Value
+        Dim LengthUnitDisplayList() As String = MyBase.FunctionArguments(LengthUnitArrayIndex + LENGTH_UNIT_INDEX).RawDisplayList
+        Dim LengthUnitValue As String = MyBase.FunctionArguments(LengthUnitArrayIndex + LENGTH_UNIT_INDEX).Value
 
         Dim i As Integer
         For i = 0 To LengthUnitDisplayList.Length - 1
@@ -289,15 +289,13 @@ Imports InterlockBlockDataTransfer
         m_MyStateMachineStatus = MyStateMachine.InitialReading
         Dim LengthUnitArrayIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_LENGTH_UNIT_START)
         Dim ComIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_COM_START)
-        ' Slots 21, 14 and 15 are MEASURED_DISTANCE, PREVIEW_REFERENCE_OFFSET and
-        ' PREVIEW_TANK_HEIGHT. The InitialReading branch of the dispatcher reads the results
-        ' from those slots.
+        ' The InitialReading branch of the dispatcher reads the results from these slots.
         Dim arg(4) As IFunctionArgument
         arg(0) = MyBase.FunctionArguments(ComIndex + PARAMETER_EMPTY_SPECTRUM_ENABLED)
-        arg(1) = MyBase.FunctionArguments(LengthUnitArrayIndex + 1)
-        arg(2) = MyBase.FunctionArguments(ComIndex + 21)
-        arg(3) = MyBase.FunctionArguments(ComIndex + 14)
-        arg(4) = MyBase.FunctionArguments(ComIndex + 15)
+        arg(1) = MyBase.FunctionArguments(LengthUnitArrayIndex + LENGTH_UNIT_INDEX)
+        arg(2) = MyBase.FunctionArguments(ComIndex + MEASURED_DISTANCE)
+        arg(3) = MyBase.FunctionArguments(ComIndex + PREVIEW_REFERENCE_OFFSET)
+        arg(4) = MyBase.FunctionArguments(ComIndex + PREVIEW_TANK_HEIGHT)
         Me.ReadFromDevice(arg)
     End Sub
 
@@ -312,15 +310,15 @@ Imports InterlockBlockDataTransfer
 
             Dim ComIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_COM_START)
 
-            ' CreateCommunication_AbortRunningFunction keeps this order of 3, 1, 4, 2 for its
-            ' write.
+            ' CreateCommunication_AbortRunningFunction keeps this order of code, scope, step and
+            ' channel for its write.
             Dim arg(5) As IFunctionArgument
-            arg(0) = MyBase.FunctionArguments(ComIndex + 3)
-            arg(1) = MyBase.FunctionArguments(ComIndex + 1)
-            arg(2) = MyBase.FunctionArguments(ComIndex + 4)
-            arg(3) = MyBase.FunctionArguments(ComIndex + 2)
-            arg(4) = MyBase.FunctionArguments(ComIndex + 5)
-            arg(5) = MyBase.FunctionArguments(ComIndex + 6)
+            arg(0) = MyBase.FunctionArguments(ComIndex + FUNCTION_CODE_RENAME)
+            arg(1) = MyBase.FunctionArguments(ComIndex + FUNCTION_SCOPE_INDEX)
+            arg(2) = MyBase.FunctionArguments(ComIndex + FUNCTION_STEP_INDEX)
+            arg(3) = MyBase.FunctionArguments(ComIndex + FUNCTION_CHANNEL_INDEX)
+            arg(4) = MyBase.FunctionArguments(ComIndex + FUNCTION_STATE_INDEX)
+            arg(5) = MyBase.FunctionArguments(ComIndex + FUNCTION_TIME_INDEX)
 
             m_MyStateMachineStatus = MyStateMachine.CreateCommunication_CheckFunctionRunning
             Me.ReadFromDevice(arg)
@@ -342,11 +340,11 @@ Imports InterlockBlockDataTransfer
     ''' </summary>
     Private Sub CreateCommunication_CheckIfFunctionRunning()
         Dim ComIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_COM_START)
-        If MyBase.FunctionArguments(ComIndex + 3).IntValue = &HFB And _
-           MyBase.FunctionArguments(ComIndex + 1).IntValue = &HFB And _
-           MyBase.FunctionArguments(ComIndex + 4).IntValue = &HFB And _
-           MyBase.FunctionArguments(ComIndex + 2).IntValue = &HFA And _
-           MyBase.FunctionArguments(ComIndex + 5).IntValue = 0 Then
+        If MyBase.FunctionArguments(ComIndex + FUNCTION_CODE_RENAME).IntValue = &HFB And _
+           MyBase.FunctionArguments(ComIndex + FUNCTION_SCOPE_INDEX).IntValue = &HFB And _
+           MyBase.FunctionArguments(ComIndex + FUNCTION_STEP_INDEX).IntValue = &HFB And _
+           MyBase.FunctionArguments(ComIndex + FUNCTION_CHANNEL_INDEX).IntValue = &HFA And _
+           MyBase.FunctionArguments(ComIndex + FUNCTION_STATE_INDEX).IntValue = 0 Then
 
             'NO FUNCTION IS RUNNING 
             ResetStateMashine()
@@ -385,10 +383,10 @@ Imports InterlockBlockDataTransfer
     Private Sub CreateCommunication_AbortRunningFunction()
         Dim ComIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_COM_START)
         'adjust FunctionArguments for address cmd_00071b and write them to device 
-        MyBase.FunctionArguments(ComIndex + 3).IntValue = &HFB
-        MyBase.FunctionArguments(ComIndex + 1).IntValue = &HFB
-        MyBase.FunctionArguments(ComIndex + 4).IntValue = &HFB
-        MyBase.FunctionArguments(ComIndex + 2).IntValue = &HFA
+        MyBase.FunctionArguments(ComIndex + FUNCTION_CODE_RENAME).IntValue = &HFB
+        MyBase.FunctionArguments(ComIndex + FUNCTION_SCOPE_INDEX).IntValue = &HFB
+        MyBase.FunctionArguments(ComIndex + FUNCTION_STEP_INDEX).IntValue = &HFB
+        MyBase.FunctionArguments(ComIndex + FUNCTION_CHANNEL_INDEX).IntValue = &HFA
 
         If ICommunication Is Nothing Then
             ResetStateMashine()
@@ -396,10 +394,10 @@ Imports InterlockBlockDataTransfer
         End If
 
         Dim arg(3) As IFunctionArgument
-        arg(0) = MyBase.FunctionArguments(ComIndex + 3)
-        arg(1) = MyBase.FunctionArguments(ComIndex + 1)
-        arg(2) = MyBase.FunctionArguments(ComIndex + 4)
-        arg(3) = MyBase.FunctionArguments(ComIndex + 2)
+        arg(0) = MyBase.FunctionArguments(ComIndex + FUNCTION_CODE_RENAME)
+        arg(1) = MyBase.FunctionArguments(ComIndex + FUNCTION_SCOPE_INDEX)
+        arg(2) = MyBase.FunctionArguments(ComIndex + FUNCTION_STEP_INDEX)
+        arg(3) = MyBase.FunctionArguments(ComIndex + FUNCTION_CHANNEL_INDEX)
 
         ' Set before the write so its completion runs
         ' CreateCommunication_CheckIfFunctionTerminatingRunning.
@@ -418,12 +416,12 @@ Imports InterlockBlockDataTransfer
         End If
 
         Dim arg(5) As IFunctionArgument
-        arg(0) = MyBase.FunctionArguments(ComIndex + 1)
-        arg(1) = MyBase.FunctionArguments(ComIndex + 2)
-        arg(2) = MyBase.FunctionArguments(ComIndex + 3)
-        arg(3) = MyBase.FunctionArguments(ComIndex + 4)
-        arg(4) = MyBase.FunctionArguments(ComIndex + 5)
-        arg(5) = MyBase.FunctionArguments(ComIndex + 6)
+        arg(0) = MyBase.FunctionArguments(ComIndex + FUNCTION_SCOPE_INDEX)
+        arg(1) = MyBase.FunctionArguments(ComIndex + FUNCTION_CHANNEL_INDEX)
+        arg(2) = MyBase.FunctionArguments(ComIndex + FUNCTION_CODE_RENAME)
+        arg(3) = MyBase.FunctionArguments(ComIndex + FUNCTION_STEP_INDEX)
+        arg(4) = MyBase.FunctionArguments(ComIndex + FUNCTION_STATE_INDEX)
+        arg(5) = MyBase.FunctionArguments(ComIndex + FUNCTION_TIME_INDEX)
 
         m_MyStateMachineStatus = MyStateMachine.CreateCommunication_WaitingForFunctionTermination
         Me.ReadFromDevice(arg)
@@ -439,14 +437,14 @@ Imports InterlockBlockDataTransfer
         Dim ComIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_COM_START)
         ' Only state 3 with a positive time triggers a wait. State 0 continues to the
         ' recording and any other value gives up, as below.
-        If MyBase.FunctionArguments(ComIndex + 5).IntValue = 3 And Convert.ToDouble(MyBase.FunctionArguments(ComIndex + 6).Value) > 0 Then
+        If MyBase.FunctionArguments(ComIndex + FUNCTION_STATE_INDEX).IntValue = 3 And Convert.ToDouble(MyBase.FunctionArguments(ComIndex + FUNCTION_TIME_INDEX).Value) > 0 Then
             'Waiting for the device to complete the function
             Dim TimeForWaitCounter As Integer
             ' Function time in seconds, converted to milliseconds plus one, so a positive time
             ' always gives at least one loop pass. With the 1000 ms step below, the wait is
             ' rounded up to whole seconds: 2.5 s gives 2501 and three passes, 3 s in total.
             ' Convert.ToInt32 throws OverflowException if the product exceeds the Int32 range.
-            TimeForWaitCounter = Convert.ToInt32(Convert.ToDouble(MyBase.FunctionArguments(ComIndex + 6).Value) * 1000 + 1)
+            TimeForWaitCounter = Convert.ToInt32(Convert.ToDouble(MyBase.FunctionArguments(ComIndex + FUNCTION_TIME_INDEX).Value) * 1000 + 1)
             While TimeForWaitCounter > 0
                 System.Threading.Thread.Sleep(MILLISECONDS_FACTOR)
                 TimeForWaitCounter = TimeForWaitCounter - MILLISECONDS_FACTOR
@@ -472,7 +470,7 @@ Imports InterlockBlockDataTransfer
             CreateCommunication_CheckIfFunctionTerminatingRunning()
         Else
             'The function says function state is 0 or time is 0
-            If MyBase.FunctionArguments(ComIndex + 5).IntValue = 0 Then
+            If MyBase.FunctionArguments(ComIndex + FUNCTION_STATE_INDEX).IntValue = 0 Then
 
                 'Function was terminated correctly (or was not present) - so we are ready to start
                 ResetStateMashine()
@@ -493,9 +491,8 @@ Imports InterlockBlockDataTransfer
     End Sub
 
     ''' <summary>
-    ''' ComIndex + 4 is FUNCTION_STEP_INDEX. Step 1 is written here, step 2 by
-    ''' PerformMeasurementAveraging and step 3 by AcceptNewEmptySpectrum; the other three slots
-    ''' get the same values in each.
+    ''' Step 1 is written to FUNCTION_STEP_INDEX here, step 2 by PerformMeasurementAveraging and
+    ''' step 3 by AcceptNewEmptySpectrum; the other three slots get the same values in each.
     ''' </summary>
     Public Sub PerformCommunicationItself_FunctionStep1_WaitForParameters()
         '==========================================================================
@@ -506,15 +503,15 @@ Imports InterlockBlockDataTransfer
         Dim ComIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_COM_START)
         Dim arg(3) As IFunctionArgument
 
-        MyBase.FunctionArguments(ComIndex + 1).IntValue = &H0
-        MyBase.FunctionArguments(ComIndex + 2).IntValue = &HFA
-        MyBase.FunctionArguments(ComIndex + 3).IntValue = &H7
-        MyBase.FunctionArguments(ComIndex + 4).IntValue = &H1
+        MyBase.FunctionArguments(ComIndex + FUNCTION_SCOPE_INDEX).IntValue = &H0
+        MyBase.FunctionArguments(ComIndex + FUNCTION_CHANNEL_INDEX).IntValue = &HFA
+        MyBase.FunctionArguments(ComIndex + FUNCTION_CODE_RENAME).IntValue = &H7
+        MyBase.FunctionArguments(ComIndex + FUNCTION_STEP_INDEX).IntValue = &H1
 
-        arg(0) = MyBase.FunctionArguments(ComIndex + 1)
-        arg(1) = MyBase.FunctionArguments(ComIndex + 2)
-        arg(2) = MyBase.FunctionArguments(ComIndex + 3)
-        arg(3) = MyBase.FunctionArguments(ComIndex + 4)
+        arg(0) = MyBase.FunctionArguments(ComIndex + FUNCTION_SCOPE_INDEX)
+        arg(1) = MyBase.FunctionArguments(ComIndex + FUNCTION_CHANNEL_INDEX)
+        arg(2) = MyBase.FunctionArguments(ComIndex + FUNCTION_CODE_RENAME)
+        arg(3) = MyBase.FunctionArguments(ComIndex + FUNCTION_STEP_INDEX)
 
         m_MyStateMachineStatus = MyStateMachine.FunctionStep1_StartingFunction
         Me.WriteToDevice(arg)
@@ -529,15 +526,15 @@ Imports InterlockBlockDataTransfer
         Dim ComIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_COM_START)
         Dim arg(3) As IFunctionArgument
 
-        MyBase.FunctionArguments(ComIndex + 1).IntValue = &H0
-        MyBase.FunctionArguments(ComIndex + 2).IntValue = &HFA
-        MyBase.FunctionArguments(ComIndex + 3).IntValue = &H7
-        MyBase.FunctionArguments(ComIndex + 4).IntValue = &H1
+        MyBase.FunctionArguments(ComIndex + FUNCTION_SCOPE_INDEX).IntValue = &H0
+        MyBase.FunctionArguments(ComIndex + FUNCTION_CHANNEL_INDEX).IntValue = &HFA
+        MyBase.FunctionArguments(ComIndex + FUNCTION_CODE_RENAME).IntValue = &H7
+        MyBase.FunctionArguments(ComIndex + FUNCTION_STEP_INDEX).IntValue = &H1
 
-        arg(0) = MyBase.FunctionArguments(ComIndex + 1)
-        arg(1) = MyBase.FunctionArguments(ComIndex + 2)
-        arg(2) = MyBase.FunctionArguments(ComIndex + 3)
-        arg(3) = MyBase.FunctionArguments(ComIndex + 4)
+        arg(0) = MyBase.FunctionArguments(ComIndex + FUNCTION_SCOPE_INDEX)
+        arg(1) = MyBase.FunctionArguments(ComIndex + FUNCTION_CHANNEL_INDEX)
+        arg(2) = MyBase.FunctionArguments(ComIndex + FUNCTION_CODE_RENAME)
+        arg(3) = MyBase.FunctionArguments(ComIndex + FUNCTION_STEP_INDEX)
 
         m_MyStateMachineStatus = MyStateMachine.FunctionStep1_StartingFunction
         Me.WriteToDevice(arg)
@@ -553,28 +550,27 @@ Imports InterlockBlockDataTransfer
         Dim ComIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_COM_START)
 
 
-        ' ComIndex + 7 is the DEVICE_FUNCTION_EMPTY_SPECTRUM_UNIT_CLASS_CODE_INDEX slot. It
-        ' receives the length unit read with the initial values, the same unit the partial
-        ' distance text box and its range are expressed in.
-        MyBase.FunctionArguments(ComIndex + 7).IntValue = MyBase.FunctionArguments(LengthUnitArrayIndex + 1).IntValue
+        ' The unit class code slot receives the length unit read with the initial values, the
+        ' same unit the partial distance text box and its range are expressed in.
+        MyBase.FunctionArguments(ComIndex + DEVICE_FUNCTION_EMPTY_SPECTRUM_UNIT_CLASS_CODE_INDEX).IntValue = MyBase.FunctionArguments(LengthUnitArrayIndex + LENGTH_UNIT_INDEX).IntValue
         'ComboBox.SelectedIndex(0) = EMPTY_SPECTRUM_TYPE_FULL_MAX
-        MyBase.FunctionArguments(ComIndex + 9).IntValue = ComboBoxEmptySpectrumType.SelectedIndex
+        MyBase.FunctionArguments(ComIndex + DEVICE_FUNCTION_EMPTY_SPECTRUM_RECORDING_TYPE).IntValue = ComboBoxEmptySpectrumType.SelectedIndex
         Select Case ComboBoxEmptySpectrumType.SelectedIndex
             Case 0, 1
                 'Set partial distance = ReferenceOffset + TankHeight/2
-                MyBase.FunctionArguments(ComIndex + 8).DoubleValue = m_ReferenceOffset + m_TankHeight / 2
+                MyBase.FunctionArguments(ComIndex + DEVICE_FUNCTION_EMPTY_SPECTRUM_PARTIAL_DISTANCE).DoubleValue = m_ReferenceOffset + m_TankHeight / 2
             Case 2, 3
-                MyBase.FunctionArguments(ComIndex + 8).DoubleValue = TextBoxDoublePartialDistance.getDoubleValue()
+                MyBase.FunctionArguments(ComIndex + DEVICE_FUNCTION_EMPTY_SPECTRUM_PARTIAL_DISTANCE).DoubleValue = TextBoxDoublePartialDistance.getDoubleValue()
             Case Else
-                MyBase.FunctionArguments(ComIndex + 8).DoubleValue = TextBoxDoublePartialDistance.getDoubleValue()
+                MyBase.FunctionArguments(ComIndex + DEVICE_FUNCTION_EMPTY_SPECTRUM_PARTIAL_DISTANCE).DoubleValue = TextBoxDoublePartialDistance.getDoubleValue()
         End Select
 
         ' One write sends unit, partial distance and type together. Its completion moves on to
         ' PerformMeasurementAveraging.
         Dim arg(2) As IFunctionArgument
-        arg(0) = MyBase.FunctionArguments(ComIndex + 7)
-        arg(1) = MyBase.FunctionArguments(ComIndex + 8)
-        arg(2) = MyBase.FunctionArguments(ComIndex + 9)
+        arg(0) = MyBase.FunctionArguments(ComIndex + DEVICE_FUNCTION_EMPTY_SPECTRUM_UNIT_CLASS_CODE_INDEX)
+        arg(1) = MyBase.FunctionArguments(ComIndex + DEVICE_FUNCTION_EMPTY_SPECTRUM_PARTIAL_DISTANCE)
+        arg(2) = MyBase.FunctionArguments(ComIndex + DEVICE_FUNCTION_EMPTY_SPECTRUM_RECORDING_TYPE)
         Me.WriteToDevice(arg)
     End Sub
 
@@ -586,15 +582,15 @@ Imports InterlockBlockDataTransfer
         Dim ComIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_COM_START)
         Dim arg(4) As IFunctionArgument
 
-        MyBase.FunctionArguments(ComIndex + 1).IntValue = &H0
-        MyBase.FunctionArguments(ComIndex + 2).IntValue = &HFA
-        MyBase.FunctionArguments(ComIndex + 3).IntValue = &H7
-        MyBase.FunctionArguments(ComIndex + 4).IntValue = &H2
+        MyBase.FunctionArguments(ComIndex + FUNCTION_SCOPE_INDEX).IntValue = &H0
+        MyBase.FunctionArguments(ComIndex + FUNCTION_CHANNEL_INDEX).IntValue = &HFA
+        MyBase.FunctionArguments(ComIndex + FUNCTION_CODE_RENAME).IntValue = &H7
+        MyBase.FunctionArguments(ComIndex + FUNCTION_STEP_INDEX).IntValue = &H2
 
-        arg(0) = MyBase.FunctionArguments(ComIndex + 1)
-        arg(1) = MyBase.FunctionArguments(ComIndex + 2)
-        arg(2) = MyBase.FunctionArguments(ComIndex + 3)
-        arg(3) = MyBase.FunctionArguments(ComIndex + 4)
+        arg(0) = MyBase.FunctionArguments(ComIndex + FUNCTION_SCOPE_INDEX)
+        arg(1) = MyBase.FunctionArguments(ComIndex + FUNCTION_CHANNEL_INDEX)
+        arg(2) = MyBase.FunctionArguments(ComIndex + FUNCTION_CODE_RENAME)
+        arg(3) = MyBase.FunctionArguments(ComIndex + FUNCTION_STEP_INDEX)
         ' The enabled parameter is sent in the same write as step 2.
         arg(4) = MyBase.FunctionArguments(ComIndex + PARAMETER_EMPTY_SPECTRUM_ENABLED)
 
@@ -620,12 +616,12 @@ Imports InterlockBlockDataTransfer
         End If
 
         Dim arg(5) As IFunctionArgument
-        arg(0) = MyBase.FunctionArguments(ComIndex + 1)
-        arg(1) = MyBase.FunctionArguments(ComIndex + 2)
-        arg(2) = MyBase.FunctionArguments(ComIndex + 3)
-        arg(3) = MyBase.FunctionArguments(ComIndex + 4)
-        arg(4) = MyBase.FunctionArguments(ComIndex + 5)
-        arg(5) = MyBase.FunctionArguments(ComIndex + 6)
+        arg(0) = MyBase.FunctionArguments(ComIndex + FUNCTION_SCOPE_INDEX)
+        arg(1) = MyBase.FunctionArguments(ComIndex + FUNCTION_CHANNEL_INDEX)
+        arg(2) = MyBase.FunctionArguments(ComIndex + FUNCTION_CODE_RENAME)
+        arg(3) = MyBase.FunctionArguments(ComIndex + FUNCTION_STEP_INDEX)
+        arg(4) = MyBase.FunctionArguments(ComIndex + FUNCTION_STATE_INDEX)
+        arg(5) = MyBase.FunctionArguments(ComIndex + FUNCTION_TIME_INDEX)
 
         m_MyStateMachineStatus = MyStateMachine.FunctionStep2_A_Waiting_For_Function
         Me.ReadFromDevice(arg)
@@ -633,10 +629,10 @@ Imports InterlockBlockDataTransfer
 
     Public Sub Wait_Until_Recording_Is_Done()
         Dim ComIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_COM_START)
-        Dim currentState As Integer = MyBase.FunctionArguments(ComIndex + 5).IntValue
+        Dim currentState As Integer = MyBase.FunctionArguments(ComIndex + FUNCTION_STATE_INDEX).IntValue
         ' The function time is scaled by WAITING_FACTOR and used in milliseconds as the bar
         ' maximum: a function time of 10 s gives 14 s and a maximum of 14000.
-        Dim functionTime As Double = MyBase.FunctionArguments(ComIndex + 6).DoubleValue * WAITING_FACTOR
+        Dim functionTime As Double = MyBase.FunctionArguments(ComIndex + FUNCTION_TIME_INDEX).DoubleValue * WAITING_FACTOR
 
         ' Every state value other than 3 takes the finished branch.
         If currentState = 3 Then
@@ -766,14 +762,14 @@ Imports InterlockBlockDataTransfer
 
         Dim iaAdress(3) As IFunctionArgument
 
-        MyBase.FunctionArguments(iIndex + 1).IntValue = &H0
-        MyBase.FunctionArguments(iIndex + 2).IntValue = &HFA
-        MyBase.FunctionArguments(iIndex + 3).IntValue = &H7
-        MyBase.FunctionArguments(iIndex + 4).IntValue = &H3
-        iaAdress(0) = MyBase.FunctionArguments(iIndex + 1)
-        iaAdress(1) = MyBase.FunctionArguments(iIndex + 2)
-        iaAdress(2) = MyBase.FunctionArguments(iIndex + 3)
-        iaAdress(3) = MyBase.FunctionArguments(iIndex + 4)
+        MyBase.FunctionArguments(iIndex + FUNCTION_SCOPE_INDEX).IntValue = &H0
+        MyBase.FunctionArguments(iIndex + FUNCTION_CHANNEL_INDEX).IntValue = &HFA
+        MyBase.FunctionArguments(iIndex + FUNCTION_CODE_RENAME).IntValue = &H7
+        MyBase.FunctionArguments(iIndex + FUNCTION_STEP_INDEX).IntValue = &H3
+        iaAdress(0) = MyBase.FunctionArguments(iIndex + FUNCTION_SCOPE_INDEX)
+        iaAdress(1) = MyBase.FunctionArguments(iIndex + FUNCTION_CHANNEL_INDEX)
+        iaAdress(2) = MyBase.FunctionArguments(iIndex + FUNCTION_CODE_RENAME)
+        iaAdress(3) = MyBase.FunctionArguments(iIndex + FUNCTION_STEP_INDEX)
         m_MyStateMachineStatus = MyStateMachine.FunctionStep3_AcceptNewEmptySpectrum
         Me.WriteToDevice(iaAdress)
     End Sub
@@ -833,12 +829,12 @@ Imports InterlockBlockDataTransfer
         End If
 
         Dim arg(5) As IFunctionArgument
-        arg(0) = MyBase.FunctionArguments(iIndex + 1)
-        arg(1) = MyBase.FunctionArguments(iIndex + 2)
-        arg(2) = MyBase.FunctionArguments(iIndex + 3)
-        arg(3) = MyBase.FunctionArguments(iIndex + 4)
-        arg(4) = MyBase.FunctionArguments(iIndex + 5)
-        arg(5) = MyBase.FunctionArguments(iIndex + 6)
+        arg(0) = MyBase.FunctionArguments(iIndex + FUNCTION_SCOPE_INDEX)
+        arg(1) = MyBase.FunctionArguments(iIndex + FUNCTION_CHANNEL_INDEX)
+        arg(2) = MyBase.FunctionArguments(iIndex + FUNCTION_CODE_RENAME)
+        arg(3) = MyBase.FunctionArguments(iIndex + FUNCTION_STEP_INDEX)
+        arg(4) = MyBase.FunctionArguments(iIndex + FUNCTION_STATE_INDEX)
+        arg(5) = MyBase.FunctionArguments(iIndex + FUNCTION_TIME_INDEX)
         m_MyStateMachineStatus = MyStateMachine.AbortCommunication_WaitingForFunctionTermination
         Me.ReadFromDevice(arg)
     End Sub
@@ -847,12 +843,12 @@ Imports InterlockBlockDataTransfer
         Dim iIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_COM_START)
         ' Every other combination, including state 3 with a time of 0, proceeds to resetting
         ' the function step without further checks.
-        If MyBase.FunctionArguments(iIndex + 5).IntValue = 3 And Convert.ToDouble(MyBase.FunctionArguments(iIndex + 6).Value) > 0 Then
+        If MyBase.FunctionArguments(iIndex + FUNCTION_STATE_INDEX).IntValue = 3 And Convert.ToDouble(MyBase.FunctionArguments(iIndex + FUNCTION_TIME_INDEX).Value) > 0 Then
             'Wait for the function time read from the device, converted to milliseconds
             Dim TimeForWaitCounter As Integer
             ' Same conversion with 50 ms steps: 0.2 s gives 201 and five passes, 250 ms in
             ' total.
-            TimeForWaitCounter = Convert.ToInt32(Convert.ToDouble(MyBase.FunctionArguments(iIndex + 6).Value) * 1000 + 1)
+            TimeForWaitCounter = Convert.ToInt32(Convert.ToDouble(MyBase.FunctionArguments(iIndex + FUNCTION_TIME_INDEX).Value) * 1000 + 1)
             While TimeForWaitCounter > 0
                 System.Threading.Thread.Sleep(50)
                 TimeForWaitCounter = TimeForWaitCounter - 50
@@ -882,10 +878,10 @@ Imports InterlockBlockDataTransfer
     Private Sub AbortCommunication_ResetFunctionStep()
         Dim ComIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_COM_START)
         'adjust FunctionArguments for address cmd_00071b and write them to device 
-        MyBase.FunctionArguments(ComIndex + 3).IntValue = &HFB
-        MyBase.FunctionArguments(ComIndex + 1).IntValue = &HFB
-        MyBase.FunctionArguments(ComIndex + 4).IntValue = &HFB
-        MyBase.FunctionArguments(ComIndex + 2).IntValue = &HFA
+        MyBase.FunctionArguments(ComIndex + FUNCTION_CODE_RENAME).IntValue = &HFB
+        MyBase.FunctionArguments(ComIndex + FUNCTION_SCOPE_INDEX).IntValue = &HFB
+        MyBase.FunctionArguments(ComIndex + FUNCTION_STEP_INDEX).IntValue = &HFB
+        MyBase.FunctionArguments(ComIndex + FUNCTION_CHANNEL_INDEX).IntValue = &HFA
 
         If ICommunication Is Nothing Then
             ResetStateMashine()
@@ -893,10 +889,10 @@ Imports InterlockBlockDataTransfer
         End If
 
         Dim arg(3) As IFunctionArgument
-        arg(0) = MyBase.FunctionArguments(ComIndex + 3)
-        arg(1) = MyBase.FunctionArguments(ComIndex + 1)
-        arg(2) = MyBase.FunctionArguments(ComIndex + 4)
-        arg(3) = MyBase.FunctionArguments(ComIndex + 2)
+        arg(0) = MyBase.FunctionArguments(ComIndex + FUNCTION_CODE_RENAME)
+        arg(1) = MyBase.FunctionArguments(ComIndex + FUNCTION_SCOPE_INDEX)
+        arg(2) = MyBase.FunctionArguments(ComIndex + FUNCTION_STEP_INDEX)
+        arg(3) = MyBase.FunctionArguments(ComIndex + FUNCTION_CHANNEL_INDEX)
 
         m_MyStateMachineStatus = MyStateMachine.AbortCommunication_PerformingResetFunctionStep
         Me.WriteToDevice(arg)
@@ -913,11 +909,11 @@ Imports InterlockBlockDataTransfer
 
         'Read function state and function time
         Dim arg(4) As IFunctionArgument
-        arg(0) = MyBase.FunctionArguments(ComIndex + 1)
-        arg(1) = MyBase.FunctionArguments(ComIndex + 2)
-        arg(2) = MyBase.FunctionArguments(ComIndex + 3)
-        arg(3) = MyBase.FunctionArguments(ComIndex + 6)
-        arg(4) = MyBase.FunctionArguments(ComIndex + 5)
+        arg(0) = MyBase.FunctionArguments(ComIndex + FUNCTION_SCOPE_INDEX)
+        arg(1) = MyBase.FunctionArguments(ComIndex + FUNCTION_CHANNEL_INDEX)
+        arg(2) = MyBase.FunctionArguments(ComIndex + FUNCTION_CODE_RENAME)
+        arg(3) = MyBase.FunctionArguments(ComIndex + FUNCTION_TIME_INDEX)
+        arg(4) = MyBase.FunctionArguments(ComIndex + FUNCTION_STATE_INDEX)
 
         m_MyStateMachineStatus = MyStateMachine.AbortCommunication_WaitingForResetFunctionStep
         Me.ReadFromDevice(arg)
@@ -927,10 +923,10 @@ Imports InterlockBlockDataTransfer
         Dim iIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_COM_START)
         ' Every other combination ends the abort as completed, including state 3 with a time
         ' of 0.
-        If MyBase.FunctionArguments(iIndex + 5).IntValue = 3 And Convert.ToDouble(MyBase.FunctionArguments(iIndex + 6).Value) > 0 Then
+        If MyBase.FunctionArguments(iIndex + FUNCTION_STATE_INDEX).IntValue = 3 And Convert.ToDouble(MyBase.FunctionArguments(iIndex + FUNCTION_TIME_INDEX).Value) > 0 Then
             'Wait for the function time read from the device, converted to milliseconds
             Dim TimeForWaitCounter As Integer
-            TimeForWaitCounter = Convert.ToInt32(Convert.ToDouble(MyBase.FunctionArguments(iIndex + 6).Value) * 1000 + 1)
+            TimeForWaitCounter = Convert.ToInt32(Convert.ToDouble(MyBase.FunctionArguments(iIndex + FUNCTION_TIME_INDEX).Value) * 1000 + 1)
             While TimeForWaitCounter > 0
                 System.Threading.Thread.Sleep(50)
                 TimeForWaitCounter = TimeForWaitCounter - 50
@@ -974,10 +970,10 @@ Imports InterlockBlockDataTransfer
                 'Lesen der EMPTY_SPECTRUM_ENABLED
                 Me.ComboBoxSpectrumEnabled.SelectedIndex = MyBase.FunctionArguments(CommParams + PARAMETER_EMPTY_SPECTRUM_ENABLED).IntValue
                 'REFERENCE_OFFSET and TANK_HEIGHT limit the partial distance
-                Me.m_ReferenceOffset = MyBase.FunctionArguments(CommParams + 14).DoubleValue
-                Me.m_TankHeight = MyBase.FunctionArguments(CommParams + 15).DoubleValue
+                Me.m_ReferenceOffset = MyBase.FunctionArguments(CommParams + PREVIEW_REFERENCE_OFFSET).DoubleValue
+                Me.m_TankHeight = MyBase.FunctionArguments(CommParams + PREVIEW_TANK_HEIGHT).DoubleValue
                 ' Initial partial distance: measured distance minus half a meter, converted to the length unit
-                Dim dblInitialAvailablePartialDistance As Double = MyBase.FunctionArguments(CommParams + 21).DoubleValue - CSpectrumUnitConversion.ConvertValue(0.5, BASIC_LENGTH_UNIT, MyBase.FunctionArguments(LengthUnitArrayIndex + 1).IntValue)
+                Dim dblInitialAvailablePartialDistance As Double = MyBase.FunctionArguments(CommParams + MEASURED_DISTANCE).DoubleValue - CSpectrumUnitConversion.ConvertValue(0.5, BASIC_LENGTH_UNIT, MyBase.FunctionArguments(LengthUnitArrayIndex + LENGTH_UNIT_INDEX).IntValue)
                 If dblInitialAvailablePartialDistance < m_ReferenceOffset Then
                     dblInitialAvailablePartialDistance = m_ReferenceOffset
                 End If
@@ -997,7 +993,7 @@ Imports InterlockBlockDataTransfer
             ' Only the two states below react to this value here. In every other state it
             ' falls through to the normal dispatch and is handled like any other function
             ' state.
-            If MyBase.FunctionArguments(ComIndex + 5).IntValue = &HFF Then
+            If MyBase.FunctionArguments(ComIndex + FUNCTION_STATE_INDEX).IntValue = &HFF Then
                 'Reading the function state, function time errorcode raise error messagebox.
 
                 If m_MyStateMachineStatus = MyStateMachine.CreateCommunication_CheckFunctionRunning Then
@@ -1175,7 +1171,7 @@ Imports InterlockBlockDataTransfer
             Select Case ComboBoxEmptySpectrumType.SelectedIndex
                 Case 0, 1
                     'Set partial distance = ReferenceOffset + TankHeight/2
-                    MyBase.FunctionArguments(ComIndex + 8).DoubleValue = m_ReferenceOffset + m_TankHeight / 2
+                    MyBase.FunctionArguments(ComIndex + DEVICE_FUNCTION_EMPTY_SPECTRUM_PARTIAL_DISTANCE).DoubleValue = m_ReferenceOffset + m_TankHeight / 2
                 ' Partial types accept only distances from the reference offset up to the
                 ' reference offset plus the tank height, both ends included. With an offset of
                 ' 0.2 and a height of 12, that is 0.2 to 12.2. Out-of-range values stop here,
@@ -1191,10 +1187,10 @@ Imports InterlockBlockDataTransfer
                         AppEnvironment.ShowMessage(Translator.GetEntry(MyBase.FunctionArguments(TextArrayIndex + TXT_PARTIAL_DISTANCE_TOO_BIG).Value) & tankTopDistance.ToString & " " & Me.LabelPartialDIstanceUnit.Text, "", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information, System.Windows.Forms.MessageBoxDefaultButton.Button1)
                         Return
                     Else
-                        MyBase.FunctionArguments(ComIndex + 8).DoubleValue = Me.TextBoxDoublePartialDistance.getDoubleValue()
+                        MyBase.FunctionArguments(ComIndex + DEVICE_FUNCTION_EMPTY_SPECTRUM_PARTIAL_DISTANCE).DoubleValue = Me.TextBoxDoublePartialDistance.getDoubleValue()
                     End If
                 Case Else
-                    MyBase.FunctionArguments(ComIndex + 8).DoubleValue = TextBoxDoublePartialDistance.getDoubleValue()
+                    MyBase.FunctionArguments(ComIndex + DEVICE_FUNCTION_EMPTY_SPECTRUM_PARTIAL_DISTANCE).DoubleValue = TextBoxDoublePartialDistance.getDoubleValue()
             End Select
 
             ' Clears the previous preview before a new run.
