@@ -94,7 +94,7 @@ Imports InterlockBlockDataTransfer
         ' Overall progress runs from 0 to 4. It is 1 at function step 1, 2 when the recording
         ' is accepted, 3 when it is rejected or step 3 completes, and 4 when the abort
         ' sequence ends.
-        ProgressBarOverallProgress.Maximum = 4
+        ProgressBarOverallProgress.Maximum = OVERALL_UPDATE_MAX_STEPS
 
         ActivateWaitingForDeviceProgressBar(False)
         LabelComDone.Visible = False
@@ -437,14 +437,14 @@ Imports InterlockBlockDataTransfer
         Dim ComIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_COM_START)
         ' Only state 3 with a positive time triggers a wait. State 0 continues to the
         ' recording and any other value gives up, as below.
-        If MyBase.FunctionArguments(ComIndex + FUNCTION_STATE_INDEX).IntValue = 3 And Convert.ToDouble(MyBase.FunctionArguments(ComIndex + FUNCTION_TIME_INDEX).Value) > 0 Then
+        If MyBase.FunctionArguments(ComIndex + FUNCTION_STATE_INDEX).IntValue = FUNCTION_STATE_IN_PROGRESS And Convert.ToDouble(MyBase.FunctionArguments(ComIndex + FUNCTION_TIME_INDEX).Value) > 0 Then
             'Waiting for the device to complete the function
             Dim TimeForWaitCounter As Integer
             ' Function time in seconds, converted to milliseconds plus one, so a positive time
             ' always gives at least one loop pass. With the 1000 ms step below, the wait is
             ' rounded up to whole seconds: 2.5 s gives 2501 and three passes, 3 s in total.
             ' Convert.ToInt32 throws OverflowException if the product exceeds the Int32 range.
-            TimeForWaitCounter = Convert.ToInt32(Convert.ToDouble(MyBase.FunctionArguments(ComIndex + FUNCTION_TIME_INDEX).Value) * 1000 + 1)
+            TimeForWaitCounter = Convert.ToInt32(Convert.ToDouble(MyBase.FunctionArguments(ComIndex + FUNCTION_TIME_INDEX).Value) * MILLISECONDS_FACTOR + 1)
             While TimeForWaitCounter > 0
                 System.Threading.Thread.Sleep(MILLISECONDS_FACTOR)
                 TimeForWaitCounter = TimeForWaitCounter - MILLISECONDS_FACTOR
@@ -459,7 +459,7 @@ Imports InterlockBlockDataTransfer
             ' failed.
             m_StepsWaitedForFunctionTermination = m_StepsWaitedForFunctionTermination + 1
 
-            If m_StepsWaitedForFunctionTermination > 4 Then
+            If m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION Then
                 'Return to state machine
                 ResetStateMashine()
                 ComCreationEndedIncorrect()
@@ -635,7 +635,7 @@ Imports InterlockBlockDataTransfer
         Dim functionTime As Double = MyBase.FunctionArguments(ComIndex + FUNCTION_TIME_INDEX).DoubleValue * WAITING_FACTOR
 
         ' Every state value other than 3 takes the finished branch.
-        If currentState = 3 Then
+        If currentState = FUNCTION_STATE_IN_PROGRESS Then
             'cmd_00071B returns function state "Operation in progress" 
             ActivateWaitingForDeviceProgressBar(True)
             ' Each tick adds PROGRESS_BAR_UPDATE_SPEED, which is also the interval in
@@ -645,7 +645,7 @@ Imports InterlockBlockDataTransfer
             ' very first tick reads the state again.
             TimerProgressbarProgress.Enabled = True
             TimerProgressbarProgress.Interval = PROGRESS_BAR_UPDATE_SPEED
-            ProgressBarRequestingEmptySpectrum.Maximum = CInt(functionTime * 1000)
+            ProgressBarRequestingEmptySpectrum.Maximum = CInt(functionTime * MILLISECONDS_FACTOR)
             ProgressBarRequestingEmptySpectrum.Value = 0
             TimerProgressbarProgress.Start()
 
@@ -799,7 +799,7 @@ Imports InterlockBlockDataTransfer
     ''' releases the interlock operation.
     ''' </summary>
     Private Sub ComAbortionEndedCorrect()
-        ProgressBarOverallProgress.Value = 4
+        ProgressBarOverallProgress.Value = OVERALL_UPDATE_MAX_STEPS
         If Me.m_UserDecision = UserDecision.RecordEmptySpectrum Then
             Me.LabelComDone.Visible = True
         ElseIf m_UserDecision = UserDecision.NoRecordEmptySpectrum Then
@@ -815,7 +815,7 @@ Imports InterlockBlockDataTransfer
     ''' Ends without showing a result label.
     ''' </summary>
     Private Sub ComAbortionEndedIncorrect()
-        ProgressBarOverallProgress.Value = 4
+        ProgressBarOverallProgress.Value = OVERALL_UPDATE_MAX_STEPS
         interlockBDTManager.EndOperation(INTERLOCK_BDT_CONTROL_NAME)
         ResetStateMashine()
     End Sub
@@ -843,12 +843,12 @@ Imports InterlockBlockDataTransfer
         Dim iIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_COM_START)
         ' Every other combination, including state 3 with a time of 0, proceeds to resetting
         ' the function step without further checks.
-        If MyBase.FunctionArguments(iIndex + FUNCTION_STATE_INDEX).IntValue = 3 And Convert.ToDouble(MyBase.FunctionArguments(iIndex + FUNCTION_TIME_INDEX).Value) > 0 Then
+        If MyBase.FunctionArguments(iIndex + FUNCTION_STATE_INDEX).IntValue = FUNCTION_STATE_IN_PROGRESS And Convert.ToDouble(MyBase.FunctionArguments(iIndex + FUNCTION_TIME_INDEX).Value) > 0 Then
             'Wait for the function time read from the device, converted to milliseconds
             Dim TimeForWaitCounter As Integer
             ' Same conversion with 50 ms steps: 0.2 s gives 201 and five passes, 250 ms in
             ' total.
-            TimeForWaitCounter = Convert.ToInt32(Convert.ToDouble(MyBase.FunctionArguments(iIndex + FUNCTION_TIME_INDEX).Value) * 1000 + 1)
+            TimeForWaitCounter = Convert.ToInt32(Convert.ToDouble(MyBase.FunctionArguments(iIndex + FUNCTION_TIME_INDEX).Value) * MILLISECONDS_FACTOR + 1)
             While TimeForWaitCounter > 0
                 System.Threading.Thread.Sleep(50)
                 TimeForWaitCounter = TimeForWaitCounter - 50
@@ -857,7 +857,7 @@ Imports InterlockBlockDataTransfer
 
             m_StepsWaitedForFunctionTermination = m_StepsWaitedForFunctionTermination + 1
 
-            If m_StepsWaitedForFunctionTermination > 4 Then
+            If m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION Then
                 ResetStateMashine()
                 ComAbortionEndedIncorrect()
                 Return
@@ -923,10 +923,10 @@ Imports InterlockBlockDataTransfer
         Dim iIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_COM_START)
         ' Every other combination ends the abort as completed, including state 3 with a time
         ' of 0.
-        If MyBase.FunctionArguments(iIndex + FUNCTION_STATE_INDEX).IntValue = 3 And Convert.ToDouble(MyBase.FunctionArguments(iIndex + FUNCTION_TIME_INDEX).Value) > 0 Then
+        If MyBase.FunctionArguments(iIndex + FUNCTION_STATE_INDEX).IntValue = FUNCTION_STATE_IN_PROGRESS And Convert.ToDouble(MyBase.FunctionArguments(iIndex + FUNCTION_TIME_INDEX).Value) > 0 Then
             'Wait for the function time read from the device, converted to milliseconds
             Dim TimeForWaitCounter As Integer
-            TimeForWaitCounter = Convert.ToInt32(Convert.ToDouble(MyBase.FunctionArguments(iIndex + FUNCTION_TIME_INDEX).Value) * 1000 + 1)
+            TimeForWaitCounter = Convert.ToInt32(Convert.ToDouble(MyBase.FunctionArguments(iIndex + FUNCTION_TIME_INDEX).Value) * MILLISECONDS_FACTOR + 1)
             While TimeForWaitCounter > 0
                 System.Threading.Thread.Sleep(50)
                 TimeForWaitCounter = TimeForWaitCounter - 50
@@ -937,7 +937,7 @@ Imports InterlockBlockDataTransfer
             ' without resetting it.
             m_StepsWaitedForFunctionTermination = m_StepsWaitedForFunctionTermination + 1
 
-            If m_StepsWaitedForFunctionTermination > 4 Then
+            If m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION Then
                 ResetStateMashine()
                 ComAbortionEndedIncorrect()
                 Return
@@ -1011,7 +1011,7 @@ Imports InterlockBlockDataTransfer
                     'Reset into state machine
                     interlockBDTManager.EndOperation(INTERLOCK_BDT_CONTROL_NAME)
                     ResetStateMashine()
-                    ProgressBarOverallProgress.Value = 4
+                    ProgressBarOverallProgress.Value = OVERALL_UPDATE_MAX_STEPS
                     Return
                 End If
             End If
