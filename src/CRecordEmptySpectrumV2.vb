@@ -556,10 +556,10 @@ Imports InterlockBlockDataTransfer
         'ComboBox.SelectedIndex(0) = EMPTY_SPECTRUM_TYPE_FULL_MAX
         MyBase.FunctionArguments(ComIndex + DEVICE_FUNCTION_EMPTY_SPECTRUM_RECORDING_TYPE).IntValue = ComboBoxEmptySpectrumType.SelectedIndex
         Select Case ComboBoxEmptySpectrumType.SelectedIndex
-            Case 0, 1
+            Case FULL_MAX, FULL_AVERAGE
                 'Set partial distance = ReferenceOffset + TankHeight/2
                 MyBase.FunctionArguments(ComIndex + DEVICE_FUNCTION_EMPTY_SPECTRUM_PARTIAL_DISTANCE).DoubleValue = m_ReferenceOffset + m_TankHeight / 2
-            Case 2, 3
+            Case MAX_PARTIAL, PARTIAL_AVERAGE
                 MyBase.FunctionArguments(ComIndex + DEVICE_FUNCTION_EMPTY_SPECTRUM_PARTIAL_DISTANCE).DoubleValue = TextBoxDoublePartialDistance.getDoubleValue()
             Case Else
                 MyBase.FunctionArguments(ComIndex + DEVICE_FUNCTION_EMPTY_SPECTRUM_PARTIAL_DISTANCE).DoubleValue = TextBoxDoublePartialDistance.getDoubleValue()
@@ -1061,7 +1061,7 @@ Imports InterlockBlockDataTransfer
                 ' For the partial types the chart height follows the partial distance with 10
                 ' % headroom, so 4.0 gives 4.4. A negative distance is used unchanged. The
                 ' full types keep the tank height read with the preview parameters.
-                If Me.ComboBoxEmptySpectrumType.SelectedIndex = 2 Or Me.ComboBoxEmptySpectrumType.SelectedIndex = 3 Then
+                If Me.ComboBoxEmptySpectrumType.SelectedIndex = MAX_PARTIAL Or Me.ComboBoxEmptySpectrumType.SelectedIndex = PARTIAL_AVERAGE Then
                     If Me.TextBoxDoublePartialDistance.getDoubleValue() >= 0 Then
                         dblMaxDisplayHight = Me.TextBoxDoublePartialDistance.getDoubleValue() * 1.1
                     Else
@@ -1169,14 +1169,14 @@ Imports InterlockBlockDataTransfer
             Dim ComIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_COM_START)
             'ComboBox.SelectedIndex(0) = EMPTY_SPECTRUM_TYPE_FULL_MAX
             Select Case ComboBoxEmptySpectrumType.SelectedIndex
-                Case 0, 1
+                Case FULL_MAX, FULL_AVERAGE
                     'Set partial distance = ReferenceOffset + TankHeight/2
                     MyBase.FunctionArguments(ComIndex + DEVICE_FUNCTION_EMPTY_SPECTRUM_PARTIAL_DISTANCE).DoubleValue = m_ReferenceOffset + m_TankHeight / 2
                 ' Partial types accept only distances from the reference offset up to the
                 ' reference offset plus the tank height, both ends included. With an offset of
                 ' 0.2 and a height of 12, that is 0.2 to 12.2. Out-of-range values stop here,
                 ' before any device communication.
-                Case 2, 3
+                Case MAX_PARTIAL, PARTIAL_AVERAGE
                     'Partial distance must be within the valid range
                     Dim TextArrayIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_TEXT_COMMON_START)
                     If Me.TextBoxDoublePartialDistance.getDoubleValue() < Me.m_ReferenceOffset Then
@@ -1365,7 +1365,7 @@ Imports InterlockBlockDataTransfer
     ''' from the tank geometry when the recording starts, whatever the text box holds.
     ''' </summary>
     Private Sub ComboBoxEmptySpectrumType_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ComboBoxEmptySpectrumType.SelectedIndexChanged
-        If ComboBoxEmptySpectrumType.SelectedIndex = 2 Or ComboBoxEmptySpectrumType.SelectedIndex = 3 Then
+        If ComboBoxEmptySpectrumType.SelectedIndex = MAX_PARTIAL Or ComboBoxEmptySpectrumType.SelectedIndex = PARTIAL_AVERAGE Then
             'Partial Distance is only allowed and visible if ComboBoxSpectrumType.Selectedindex= 2 or 3
             LabelPartialDistance.Visible = True
             TextBoxDoublePartialDistance.Visible = True
