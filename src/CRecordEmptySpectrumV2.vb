@@ -1004,10 +1004,10 @@ Imports InterlockBlockDataTransfer
                 ElseIf m_MyStateMachineStatus = MyStateMachine.AbortCommunication_WaitingForFunctionTermination Then
                     'Abort processing
                     Dim TextArrayIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_TEXT_COMMON_START)
-                    Dim eckiss As String = Me.Translator.GetEntry(MyBase.FunctionArguments(TextArrayIndex + TEXT_EMPTY_SPECTRUM_TIMEOUT).Value)
+                    Dim timeoutText As String = Me.Translator.GetEntry(MyBase.FunctionArguments(TextArrayIndex + TEXT_EMPTY_SPECTRUM_TIMEOUT).Value)
                     ' A failed state read while waiting for the abort ends the sequence here,
                     ' with the timeout text and a full overall bar.
-                    AppEnvironment.ShowMessage(eckiss, "", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation, System.Windows.Forms.MessageBoxDefaultButton.Button1)
+                    AppEnvironment.ShowMessage(timeoutText, "", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation, System.Windows.Forms.MessageBoxDefaultButton.Button1)
                     'Reset into state machine
                     interlockBDTManager.EndOperation(INTERLOCK_BDT_CONTROL_NAME)
                     ResetStateMashine()
@@ -1263,8 +1263,8 @@ Imports InterlockBlockDataTransfer
     Private Sub m_BlockTransfer_CommErrorOccured(ByVal a_MessageKey As String) Handles m_BlockTransfer.CommErrorOccured
         If a_MessageKey = "BT_ErrorOpenPort" Then
             Dim TextArrayIndex As Integer = SimpleHelpFunctions.ArgIndex(MyBase.FunctionArguments, KEY_TEXT_COMMON_START)
-            Dim eckiss As String = Me.Translator.GetEntry(MyBase.FunctionArguments(TextArrayIndex + TEXT_EMPTY_SPECTRUM_TIMEOUT).Value)
-            AppEnvironment.ShowMessage(eckiss, "", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation, System.Windows.Forms.MessageBoxDefaultButton.Button1)
+            Dim timeoutText As String = Me.Translator.GetEntry(MyBase.FunctionArguments(TextArrayIndex + TEXT_EMPTY_SPECTRUM_TIMEOUT).Value)
+            AppEnvironment.ShowMessage(timeoutText, "", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation, System.Windows.Forms.MessageBoxDefaultButton.Button1)
         End If
         AppEnvironment.ShowMessage("Error: " + a_MessageKey, "", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation, System.Windows.Forms.MessageBoxDefaultButton.Button1)
         interlockBDTManager.EndOperation(INTERLOCK_BDT_CONTROL_NAME)
