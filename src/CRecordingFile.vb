@@ -415,10 +415,10 @@ Public Class COW7400RecordingFileTrend
 
     End Sub
 
-    Public Sub AddExtendedDataBlock(ByVal a_ProfibusSpecificBlock As CRecordingFileExtendedData)
+    Public Sub AddExtendedDataBlock(ByVal a_ExtendedDataBlock As CRecordingFileExtendedData)
 
         ReDim Preserve m_ExtendedDataBlocks(m_ExtendedDataBlocks.Length)
-        m_ExtendedDataBlocks(m_ExtendedDataBlocks.Length - 1) = a_ProfibusSpecificBlock
+        m_ExtendedDataBlocks(m_ExtendedDataBlocks.Length - 1) = a_ExtendedDataBlock
         m_Header.NumOfExtendedDataBlocks = CType(m_ExtendedDataBlocks.Length, Short)
 
     End Sub
