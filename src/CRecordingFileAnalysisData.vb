@@ -383,10 +383,10 @@ Public Class CRecordingFileAnalysisData : Inherits CRecordingFileBlock
         ' to address compressed spectrum data until last of the
         ' analysis data.
 
-        If ((a_ByteArrayAnalysisSpectrumData.Length - 128) > 0) Then
+        If ((a_ByteArrayAnalysisSpectrumData.Length - ANALYSE_SPECTRUM_SPECTRUM_DATA_BLOCKTRANSFER_OFFSET) > 0) Then
             ' Everything from 128 to the end is the compressed spectrum. With 128 bytes or
             ' fewer, the spectrum stays empty.
-            Dim l_CompressedSpectrumData As Byte() = GetSubArray(a_ByteArrayAnalysisSpectrumData, 128, a_ByteArrayAnalysisSpectrumData.Length - 128)
+            Dim l_CompressedSpectrumData As Byte() = GetSubArray(a_ByteArrayAnalysisSpectrumData, ANALYSE_SPECTRUM_SPECTRUM_DATA_BLOCKTRANSFER_OFFSET, a_ByteArrayAnalysisSpectrumData.Length - ANALYSE_SPECTRUM_SPECTRUM_DATA_BLOCKTRANSFER_OFFSET)
 
             If Not l_CompressedSpectrumData Is Nothing AndAlso l_CompressedSpectrumData.Length > 0 Then
                 ' Decompression fills a fresh 1024-line array. Lines the compressed data does
