@@ -17,17 +17,17 @@ Public MustInherit Class CRecordingFileBlock
 
     ' abstract class 
     Public Sub New(ByVal a_ByteArray As Byte())
-        m_BlkId = CByteArrayHelperRecordingFile.ByteArrayToInt16(CByteArrayHelperRecordingFile.GetSubArray(a_ByteArray, 0, 2))
-        m_TimeStampTime = CByteArrayHelperRecordingFile.ByteArrayToInt32(CByteArrayHelperRecordingFile.GetSubArray(a_ByteArray, 2, 4))
-        m_TimeStampDate = CByteArrayHelperRecordingFile.ByteArrayToInt32(CByteArrayHelperRecordingFile.GetSubArray(a_ByteArray, 6, 4))
-        m_DataPortionLength = CByteArrayHelperRecordingFile.ByteArrayToInt16(CByteArrayHelperRecordingFile.GetSubArray(a_ByteArray, 10, 2))
+        m_BlkId = CByteArrayHelperRecordingFile.ByteArrayToInt16(CByteArrayHelperRecordingFile.GetSubArray(a_ByteArray, OFFSET_BLK_ID, 2))
+        m_TimeStampTime = CByteArrayHelperRecordingFile.ByteArrayToInt32(CByteArrayHelperRecordingFile.GetSubArray(a_ByteArray, OFFSET_TIME_PORTION, 4))
+        m_TimeStampDate = CByteArrayHelperRecordingFile.ByteArrayToInt32(CByteArrayHelperRecordingFile.GetSubArray(a_ByteArray, OFFSET_DATE_PORTION, 4))
+        m_DataPortionLength = CByteArrayHelperRecordingFile.ByteArrayToInt16(CByteArrayHelperRecordingFile.GetSubArray(a_ByteArray, OFFSET_DATA_PORTION_LENGTH, 2))
 
         If (DataPortionLength > 0) Then
             ' Copies exactly DataPortionLength bytes, starting right after the 16-byte header.
             ' For example, a length of 5 copies bytes 16 to 20. The input must hold at least
             ' 16 + length bytes, or the index runs past its end. A length of zero or a
             ' negative length copies nothing.
-            For idx As Integer = 16 To (16 + m_DataPortionLength) - 1
+            For idx As Integer = OFFSET_DATA_PORTION To (OFFSET_DATA_PORTION + m_DataPortionLength) - 1
                 ReDim Preserve m_DataPortion(0 To m_DataPortion.Length)
                 m_DataPortion(m_DataPortion.Length - 1) = a_ByteArray(idx)
             Next
@@ -169,7 +169,7 @@ Public MustInherit Class CRecordingFileBlock
         Get
             ' Uses the actual array length, not the length field, so the two can differ after
             ' DataPortionLength is set directly.
-            Return 16 + m_DataPortion.Length
+            Return OFFSET_DATA_PORTION + m_DataPortion.Length
         End Get
     End Property
 
