@@ -193,7 +193,7 @@ Public Class CRecordingFileConfigData
 
         ' conversion
         '
-        m_TAG = CByteArrayHelperRecordingFile.ByteArrayToString(CByteArrayHelperRecordingFile.GetSubArray(tempBytes, OFFSET_TAG_NAME, MAX_LEN_TAG + 2))
+        m_TAG = CByteArrayHelperRecordingFile.ByteArrayToString(CByteArrayHelperRecordingFile.GetSubArray(tempBytes, OFFSET_TAG_NAME, MAX_LEN_TEXT_CFG_FILE))
         ' TAG and LongTAG are not trimmed, unlike the version 2 strings. Whatever
         ' ByteArrayToString returns for the fill bytes stays in the value. TAG takes all 10 bytes
         ' of its field, while the TAG getter returns at most 8 characters.
@@ -377,11 +377,11 @@ Public Class CRecordingFileConfigData
         ' constructor left.
         Dim typeSpecificByteArray(-1) As Byte
 
-        ' The widths here are literals and must equal the OFFSET_ steps: 10 for TAG, 32 for
-        ' LongTAG, 64 for the three version 2 strings and 32 for the revision.
-        typeSpecificByteArray = CByteArrayHelperRecordingFile.StrToByteArrSpaceFill(Me.m_TAG, 10)
+        ' The widths here must equal the OFFSET_ steps: 10 for TAG, 32 for LongTAG, 64 for the
+        ' three version 2 strings and 32 for the revision.
+        typeSpecificByteArray = CByteArrayHelperRecordingFile.StrToByteArrSpaceFill(Me.m_TAG, MAX_LEN_TEXT_CFG_FILE)
         tempBytes = CByteArrayHelperRecordingFile.ByteArrCon(tempBytes, typeSpecificByteArray)
-        typeSpecificByteArray = CByteArrayHelperRecordingFile.StrToByteArrSpaceFill(Me.m_LongTAG, 32)
+        typeSpecificByteArray = CByteArrayHelperRecordingFile.StrToByteArrSpaceFill(Me.m_LongTAG, MAX_LEN_LONG_TAG)
         tempBytes = CByteArrayHelperRecordingFile.ByteArrCon(tempBytes, typeSpecificByteArray)
         typeSpecificByteArray = CByteArrayHelperRecordingFile.UInt16ToByteArray(Me.m_LengthUnitClassUnitCode)
         tempBytes = CByteArrayHelperRecordingFile.ByteArrCon(tempBytes, typeSpecificByteArray)
@@ -472,13 +472,13 @@ Public Class CRecordingFileConfigData
         typeSpecificByteArray = CByteArrayHelperRecordingFile.UInt16ToByteArray(Me.m_HighPassFilterType)
         tempBytes = CByteArrayHelperRecordingFile.ByteArrCon(tempBytes, typeSpecificByteArray)
         ' From here on the version 2 fields are written, even when m_version2DataExists is False.
-        typeSpecificByteArray = CByteArrayHelperRecordingFile.StrToByteArrSpaceFill(Me.m_VNumber, 64)
+        typeSpecificByteArray = CByteArrayHelperRecordingFile.StrToByteArrSpaceFill(Me.m_VNumber, MAX_LEN_VNUMBER)
         tempBytes = CByteArrayHelperRecordingFile.ByteArrCon(tempBytes, typeSpecificByteArray)
-        typeSpecificByteArray = CByteArrayHelperRecordingFile.StrToByteArrSpaceFill(Me.m_ProductionDate, 64)
+        typeSpecificByteArray = CByteArrayHelperRecordingFile.StrToByteArrSpaceFill(Me.m_ProductionDate, MAX_LEN_PRODUCTIONDATE)
         tempBytes = CByteArrayHelperRecordingFile.ByteArrCon(tempBytes, typeSpecificByteArray)
-        typeSpecificByteArray = CByteArrayHelperRecordingFile.StrToByteArrSpaceFill(Me.m_CalibrationDate, 64)
+        typeSpecificByteArray = CByteArrayHelperRecordingFile.StrToByteArrSpaceFill(Me.m_CalibrationDate, MAX_LEN_CALIBRATIONDATE)
         tempBytes = CByteArrayHelperRecordingFile.ByteArrCon(tempBytes, typeSpecificByteArray)
-        typeSpecificByteArray = CByteArrayHelperRecordingFile.StrToByteArrSpaceFill(Me.m_ElectronicRevision, 32)
+        typeSpecificByteArray = CByteArrayHelperRecordingFile.StrToByteArrSpaceFill(Me.m_ElectronicRevision, MAX_LEN_ELECTRONICREVISION)
         tempBytes = CByteArrayHelperRecordingFile.ByteArrCon(tempBytes, typeSpecificByteArray)
         typeSpecificByteArray = CByteArrayHelperRecordingFile.UInt32ToByteArray(Me.m_ElectronicSerial)
         tempBytes = CByteArrayHelperRecordingFile.ByteArrCon(tempBytes, typeSpecificByteArray)
