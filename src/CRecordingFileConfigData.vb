@@ -495,13 +495,9 @@ Public Class CRecordingFileConfigData
     ' get block data
     '
     Public Overrides Function GetBlockData() As Byte()
-        Dim tempBytes(-1) As Byte
-
         ' The header comes first, then DataPortion as last assigned. A field value reaches this
         ' output only through a setter, because only the setters rebuild DataPortion.
-        tempBytes = CByteArrayHelperRecordingFile.ByteArrCon(GetBlockHeader(), DataPortion)
-
-        Return tempBytes
+        Return CByteArrayHelperRecordingFile.ByteArrCon(GetBlockHeader(), DataPortion)
     End Function
 
     ''' <summary>

@@ -47,8 +47,7 @@ Public Class CRecordingFileLinkData
 
     Private Sub SetDataPortion()
         'Hart-Specs for filename says: "must end with the termination number " 0" 
-        Dim l_DataPortion As Byte() = CByteArrayHelperRecordingFile.StrToByteArrWithTerminationZeroInEveryCase(Me.m_filename, -1, True)
-        Me.DataPortion = l_DataPortion
+        Me.DataPortion = CByteArrayHelperRecordingFile.StrToByteArrWithTerminationZeroInEveryCase(Me.m_filename, -1, True)
     End Sub
 
     Public Overrides Function IsValidBlock() As Boolean
