@@ -116,7 +116,7 @@ Public Class CRecordingFileHeader
 
 
         Me.m_Comment = CByteArrayHelperRecordingFile.ByteArrayToString(CByteArrayHelperRecordingFile.GetSubArray(a_ByteStream, 16, CRecordingFileHeader.MAX_LEN_COMMENT))
-        Me.m_Description = CByteArrayHelperRecordingFile.ByteArrayToString(CByteArrayHelperRecordingFile.GetSubArray(a_ByteStream, 48, 16))
+        Me.m_Description = CByteArrayHelperRecordingFile.ByteArrayToString(CByteArrayHelperRecordingFile.GetSubArray(a_ByteStream, 48, CRecordingFileHeader.MAX_LEN_DESCRIPTION))
         Me.m_FirmwareVersion = CByteArrayHelperRecordingFile.ByteArrayToString(CByteArrayHelperRecordingFile.GetSubArray(a_ByteStream, 64, CRecordingFileHeader.MAX_LEN_FIRMWARE_VERSION))
 
         Me.m_SerialNumber = CByteArrayHelperRecordingFile.ByteArrayToString(CByteArrayHelperRecordingFile.GetSubArray(a_ByteStream, 88, CRecordingFileHeader.MAX_LEN_SERIAL_NUMBER))
@@ -235,7 +235,7 @@ Public Class CRecordingFileHeader
         End Get
         Set(ByVal Value As String)
             ' The limit 16 equals MAX_LEN_DESCRIPTION and the header field width.
-            If Value.Length <= 16 Then
+            If Value.Length <= CRecordingFileHeader.MAX_LEN_DESCRIPTION Then
                 m_Description = Value
             Else
                 Throw New System.ArgumentException("Value for CRecordingFileHeader.Description is too long. Maximum string length = 16.")
@@ -250,7 +250,7 @@ Public Class CRecordingFileHeader
         Set(ByVal Value As String)
             ' The limit 24 equals MAX_LEN_FIRMWARE_VERSION and the field width; the serial number
             ' uses the same width.
-            If Value.Length <= 24 Then
+            If Value.Length <= CRecordingFileHeader.MAX_LEN_FIRMWARE_VERSION Then
                 m_FirmwareVersion = Value
             Else
                 Throw New System.ArgumentException("Value for CRecordingFileHeader.FirmwareVersion is too long. Maximum string length = 24.")
@@ -263,7 +263,7 @@ Public Class CRecordingFileHeader
             SerialNumber = m_SerialNumber
         End Get
         Set(ByVal Value As String)
-            If Value.Length <= 24 Then
+            If Value.Length <= CRecordingFileHeader.MAX_LEN_SERIAL_NUMBER Then
                 m_SerialNumber = Value
             Else
                 Throw New System.ArgumentException("Value for CRecordingFileHeader.SerialNumber is too long. Maximum string length = 24.")
