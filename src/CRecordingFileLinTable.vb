@@ -114,9 +114,9 @@ Public Class CRecordingFileLinTable
             ' Each array grows by one element per point, so both end with m_NumOfPoints
             ' entries.
             ReDim Preserve m_MeasuredDistance(m_MeasuredDistance.Length)
-            m_MeasuredDistance(m_MeasuredDistance.Length - 1) = CByteArrayHelperRecordingFile.ByteArrayToSingle(CByteArrayHelperRecordingFile.GetSubArray(valueBlock, 0, 4))
+            m_MeasuredDistance(m_MeasuredDistance.Length - 1) = CByteArrayHelperRecordingFile.ByteArrayToSingle(CByteArrayHelperRecordingFile.GetSubArray(valueBlock, 0, SINGLE_VALUE_SIZE))
             ReDim Preserve m_LinearizedDistance(m_LinearizedDistance.Length)
-            m_LinearizedDistance(m_LinearizedDistance.Length - 1) = CByteArrayHelperRecordingFile.ByteArrayToSingle(CByteArrayHelperRecordingFile.GetSubArray(valueBlock, 4, 4))
+            m_LinearizedDistance(m_LinearizedDistance.Length - 1) = CByteArrayHelperRecordingFile.ByteArrayToSingle(CByteArrayHelperRecordingFile.GetSubArray(valueBlock, SINGLE_VALUE_SIZE, SINGLE_VALUE_SIZE))
         Next
 
     End Sub
