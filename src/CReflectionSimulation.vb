@@ -46,7 +46,7 @@ Friend Class CReflectionSimulation
     Private Sub CTempSimulation_SimulationStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStart
         ' The value is sent only after the user answers Yes. The question text is the dictionary
         ' entry named by the value of argument 18.
-        If AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(18).Value), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
+        If AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(WARNING_TEXT).Value), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
             SetSimulationValue(m_SimCtrl.SimulationValue)
         End If
     End Sub

@@ -60,7 +60,7 @@ Partial Class CSensorValueSimulation
 
         ' The chosen value is passed on only when the operator answers Yes; on No the simulation
         ' is not started. The prompt text is the translator entry named by argument 17.
-        If AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(17).Value), "", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question, System.Windows.Forms.MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
+        If AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(WARNING_TEXT).Value), "", System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Question, System.Windows.Forms.MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
             Me.SetSimulationValue(m_SimCtrl.SimulationValue)
         End If
 
