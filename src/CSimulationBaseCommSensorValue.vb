@@ -97,7 +97,7 @@ Partial Class CSimulationBaseCommSensorValue
         Dim oArgsWrite(iReadSize) As IFunctionArgument
         oArgsRead(0) = FunctionArguments(PARAM_DEVICE_VARIABLE)
 
-        oArgsWrite(0) = FunctionArguments(2)
+        oArgsWrite(0) = FunctionArguments(PARAM_UNIT_CODE)
 
         Dim iIndex As Integer = 1
         oArgsWrite(iIndex) = FunctionArguments(PARAM_TANK_TYPE)
@@ -112,7 +112,7 @@ Partial Class CSimulationBaseCommSensorValue
         iIndex = iIndex + 1
 
         If FunctionArguments(PARAM_READ_LOWER_TRANSDUCER_LIMIT).IntValue = 1 Then
-            oArgsWrite(iIndex) = FunctionArguments(6)
+            oArgsWrite(iIndex) = FunctionArguments(PARAM_TANK_BOTTOM)
         End If
 
         ' The tail is placed relative to iReadSize, so its last five entries always come in this
