@@ -123,7 +123,7 @@ Partial Class CSimulationBaseComm
         ' Add any initialization after the InitializeComponent() call.
         m_UseOffset = a_UseOffset
         ' Argument 0 is the active flag that Close clears to 0 again.
-        a_args(0).IntValue = 1 ' set sim status to active, otherwise ev. unwanted message
+        a_args(PARAM_SUPPRESS_FRAME_MESSAGES).IntValue = 1 ' set sim status to active, otherwise ev. unwanted message
 
         MyInitialize()
 
@@ -580,8 +580,8 @@ Partial Class CSimulationBaseComm
                     If Not FunctionArguments Is Nothing Then
 
                         ' Stop is always possible, clear active flag
-                        If Not FunctionArguments(0) Is Nothing Then
-                            FunctionArguments(0).IntValue = 0
+                        If Not FunctionArguments(PARAM_SUPPRESS_FRAME_MESSAGES) Is Nothing Then
+                            FunctionArguments(PARAM_SUPPRESS_FRAME_MESSAGES).IntValue = 0
                         End If
 
                     End If
@@ -615,8 +615,8 @@ Partial Class CSimulationBaseComm
                         If Not Me.FunctionArguments Is Nothing Then
 
                             ' Stop is always possible, clear active flag
-                            If Not FunctionArguments(0) Is Nothing Then
-                                Me.FunctionArguments(0).IntValue = 0
+                            If Not FunctionArguments(PARAM_SUPPRESS_FRAME_MESSAGES) Is Nothing Then
+                                Me.FunctionArguments(PARAM_SUPPRESS_FRAME_MESSAGES).IntValue = 0
                             End If
 
                         End If

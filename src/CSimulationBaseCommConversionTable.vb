@@ -123,7 +123,7 @@ Partial Friend Class CSimulationBaseCommConversionTable
         'Add any initialization after the InitializeComponent() call.
 
         'this instance is not for configure so I set the GUI into simulation mode
-        a_args(0).IntValue = 1
+        a_args(PARAM_SUPPRESS_FRAME_MESSAGES).IntValue = 1
         MyInitialize()
     End Sub
 

@@ -49,7 +49,7 @@ Partial Class CSimulationBaseCommSensorValue
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        a_args(0).IntValue = 1
+        a_args(PARAM_SUPPRESS_FRAME_MESSAGES).IntValue = 1
         MyInitialize()
     End Sub
 
@@ -326,8 +326,8 @@ Partial Class CSimulationBaseCommSensorValue
                         End If
                     End If
                     ' This resets the flag that the constructor set to 1.
-                    If FunctionArguments IsNot Nothing AndAlso FunctionArguments(0) IsNot Nothing Then
-                        FunctionArguments(0).IntValue = 0
+                    If FunctionArguments IsNot Nothing AndAlso FunctionArguments(PARAM_SUPPRESS_FRAME_MESSAGES) IsNot Nothing Then
+                        FunctionArguments(PARAM_SUPPRESS_FRAME_MESSAGES).IntValue = 0
                     End If
 
                     RaiseUpdateDataEvent()
@@ -344,8 +344,8 @@ Partial Class CSimulationBaseCommSensorValue
                         If ICommunication IsNot Nothing Then
                             ICommunication.closeConnection()
                         End If
-                        If FunctionArguments IsNot Nothing AndAlso FunctionArguments(0) IsNot Nothing Then
-                            FunctionArguments(0).IntValue = 0
+                        If FunctionArguments IsNot Nothing AndAlso FunctionArguments(PARAM_SUPPRESS_FRAME_MESSAGES) IsNot Nothing Then
+                            FunctionArguments(PARAM_SUPPRESS_FRAME_MESSAGES).IntValue = 0
                         End If
 
                         RaiseUpdateDataEvent()
