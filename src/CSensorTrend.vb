@@ -204,11 +204,11 @@ Partial Public Class CSensorTrend
         ' returns empty text or Nothing for its other members.
         Dim lAppEnv As IKS.DTM.PrivateFunctions.IAppEnvironment = New MyAppEnvironment
         Dim unitText As String
-        Dim Norm As Integer
+        Dim unitCode As Integer
         ' The unit code packs two bytes: the high byte goes in as the first argument and the low
-        ' byte as Norm. For example, &H0A2F gives 10 and 47.
-        Norm = a_UnitCode And &HFF
-        unitText = CSimulationUnits.GetUnitText((a_UnitCode And &HFF00) >> 8, Norm, lAppEnv)
+        ' byte as unitCode. For example, &H0A2F gives 10 and 47.
+        unitCode = a_UnitCode And &HFF
+        unitText = CSimulationUnits.GetUnitText((a_UnitCode And &HFF00) >> 8, unitCode, lAppEnv)
         Return unitText
     End Function
 
