@@ -203,13 +203,11 @@ Partial Public Class CSensorTrend
         ' A new stub environment is built on every call. It always reports language "eng" and
         ' returns empty text or Nothing for its other members.
         Dim lAppEnv As IKS.DTM.PrivateFunctions.IAppEnvironment = New MyAppEnvironment
-        Dim unitText As String
         Dim unitCode As Integer
         ' The unit code packs two bytes: the high byte goes in as the first argument and the low
         ' byte as unitCode. For example, &H0A2F gives 10 and 47.
         unitCode = a_UnitCode And &HFF
-        unitText = CSimulationUnits.GetUnitText((a_UnitCode And &HFF00) >> 8, unitCode, lAppEnv)
-        Return unitText
+        Return CSimulationUnits.GetUnitText((a_UnitCode And &HFF00) >> 8, unitCode, lAppEnv)
     End Function
 
     Protected Overridable Sub SetConfig(ByVal a_TrendConfigCtrl As CDeviceVariablesConfigCtrl)
