@@ -233,9 +233,8 @@ Partial Friend Class CSensorValueSimulationCtrl
         If (Double.TryParse(PrepareStringForParsing(tbx_SimulationValue.Text), value)) Then
             'check limits
             If ((UpperTransducerLimit - LowerTransducerLimit) > 0.0) Then
-                Dim pos As Double = value
                 'valid range
-                If ((pos <= UpperTransducerLimit) And (pos >= LowerTransducerLimit)) Then
+                If ((value <= UpperTransducerLimit) And (value >= LowerTransducerLimit)) Then
                     m_SimulationValue = value
                     ' Example: lower 0, upper 200 and value 50 give 25, so the slider is set to
                     ' 75. CInt rounds halves to even.
