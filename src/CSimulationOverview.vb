@@ -296,25 +296,24 @@ Public Class CSimulationOverview
 
             'stop the simulation and make a re-reading
             Dim StartIndex As Integer = SimpleHelpFunctions.ArgIndex(Me.FunctionArguments, KEY_STOP_COMMANDS_START)
-            ' This local array shadows the member, so the member must be reached through Me.
-            Dim FunctionArguments(4) As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
-            FunctionArguments(0) = Me.FunctionArguments(StartIndex + PARAM_DEVICE_VARIABLE)
-            FunctionArguments(1) = Me.FunctionArguments(StartIndex + PARAM_DEVICE_VARIABLE_CMD_CODE)
-            FunctionArguments(2) = Me.FunctionArguments(StartIndex + PARAM_UNIT_CODE)
-            FunctionArguments(3) = Me.FunctionArguments(StartIndex + PARAM_DEVICE_VARIABLE_VALUE)
-            FunctionArguments(4) = Me.FunctionArguments(StartIndex + PARAM_DEVICE_VARIABLE_STATUS)
+            Dim StopArguments(4) As MIDETRA.DTM.PrivateFunctions.IFunctionArgument
+            StopArguments(0) = Me.FunctionArguments(StartIndex + PARAM_DEVICE_VARIABLE)
+            StopArguments(1) = Me.FunctionArguments(StartIndex + PARAM_DEVICE_VARIABLE_CMD_CODE)
+            StopArguments(2) = Me.FunctionArguments(StartIndex + PARAM_UNIT_CODE)
+            StopArguments(3) = Me.FunctionArguments(StartIndex + PARAM_DEVICE_VARIABLE_VALUE)
+            StopArguments(4) = Me.FunctionArguments(StartIndex + PARAM_DEVICE_VARIABLE_STATUS)
 
             'disable the simulation
-            FunctionArguments(1).IntValue = 0
+            StopArguments(1).IntValue = 0
 
             ' m_ClosingElementID was set by ReadDeviceVariableUnitCodeForSimulationStop in the
             ' preceding step.
-            FunctionArguments(0).IntValue = CType(m_ParameterCollection.Item(m_ClosingElementID), DeviceVariableInfo).DeviceVariableIndex
-            'FunctionArguments(2).IntValue -> remains X
-            FunctionArguments(3).DoubleValue = 0
-            FunctionArguments(4).IntValue = 0
+            StopArguments(0).IntValue = CType(m_ParameterCollection.Item(m_ClosingElementID), DeviceVariableInfo).DeviceVariableIndex
+            'StopArguments(2).IntValue -> remains X
+            StopArguments(3).DoubleValue = 0
+            StopArguments(4).IntValue = 0
 
-            WriteToDevice(FunctionArguments)
+            WriteToDevice(StopArguments)
 
         End If
     End Sub
