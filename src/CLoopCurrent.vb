@@ -160,8 +160,8 @@ Public Class CLoopCurrent
         appEnv = New MyAppEnvironment()
         ' High byte is the unit class and low byte the unit code, e.g. &H0C20 gives class 12 and
         ' unit 32. Bits above 16 are dropped.
-        Dim ClassCode As Integer = CInt((a_UnitCode And &HFF00) >> 8)
-        Dim UnitCode As Integer = CInt(a_UnitCode And &HFF)
+        Dim ClassCode As Integer = (a_UnitCode And &HFF00) >> 8
+        Dim UnitCode As Integer = a_UnitCode And &HFF
         Return HART7.CSimulationUnits.GetUnitText(ClassCode, UnitCode, appEnv)
     End Function
 
@@ -530,7 +530,7 @@ End Class
     Public Class CTemperature
         Inherits CLoopCurrent
 
-        Private Const LOOP_CURRENT As String = "Trend.Temperature"
+        Private Const TEMPERATURE As String = "Trend.Temperature"
         Private Const NAME_GROUP As String = "Trend.GroupNameTrendGraphs"
         Private Const CONVERTER_TEMPERATURE As String = "Trends.ConverterTemperature"
         Private Const SENSOR_TEMPERATURE As String = "Trends.SensorTemperature"
@@ -597,7 +597,7 @@ End Class
             ' Does not call the base, so the configuration name and panel language are not set
             ' here.
             m_GroupName = a_Translator.GetEntry(NAME_GROUP)
-            m_ControlName = a_Translator.GetEntry(LOOP_CURRENT)
+            m_ControlName = a_Translator.GetEntry(TEMPERATURE)
             m_ConverterTemperature = a_Translator.GetEntry(CONVERTER_TEMPERATURE)
             m_SensorTemperature = a_Translator.GetEntry(SENSOR_TEMPERATURE)
             m_TrendCtrl.YAxisText = "[UNIT]"

@@ -153,24 +153,24 @@ Partial Public Class CMeasurementTankVisualization
     End Sub
 
     Private Sub UpdateDistanceLabelText(ByVal a_DistanceInPercent As Double, ByVal a_DistanceInLengthUnit As Double, ByVal a_TankOffset As Double, ByVal a_UnitText As String, ByVal a_Precision As String)
-        Dim _Input1 As String
-        Dim _Input2 As String
-        _Input1 = CAnsiCFormatter.formatString(a_Precision, a_DistanceInLengthUnit) + " " + a_UnitText
-        _Input2 = CAnsiCFormatter.formatString(a_Precision, a_TankOffset) + " " + a_UnitText
+        Dim _ResultText As String
+        Dim _OffsetText As String
+        _ResultText = CAnsiCFormatter.formatString(a_Precision, a_DistanceInLengthUnit) + " " + a_UnitText
+        _OffsetText = CAnsiCFormatter.formatString(a_Precision, a_TankOffset) + " " + a_UnitText
 
-        LabelResult.Text = _Input1
-        LabelReferenceOffset.Text = _Input2
+        LabelResult.Text = _ResultText
+        LabelReferenceOffset.Text = _OffsetText
     End Sub
 
 
     Private Sub UpdateLevelLabelText(ByVal a_LevelInPercent As Double, ByVal a_LevelInLengthUnit As Double, ByVal a_TankOffset As Double, ByVal a_UnitText As String, ByVal a_Precision As String)
-        Dim _Input1 As String
-        Dim _Input2 As String
-        _Input1 = CAnsiCFormatter.formatString(a_Precision, a_LevelInLengthUnit) + " " + a_UnitText
-        _Input2 = CAnsiCFormatter.formatString(a_Precision, a_TankOffset) + " " + a_UnitText
+        Dim _ResultText As String
+        Dim _OffsetText As String
+        _ResultText = CAnsiCFormatter.formatString(a_Precision, a_LevelInLengthUnit) + " " + a_UnitText
+        _OffsetText = CAnsiCFormatter.formatString(a_Precision, a_TankOffset) + " " + a_UnitText
 
-        LabelResult.Text = _Input1
-        LabelTankBottomOffset.Text = _Input2
+        LabelResult.Text = _ResultText
+        LabelTankBottomOffset.Text = _OffsetText
     End Sub
 
     ''' <summary>
@@ -231,7 +231,7 @@ Partial Public Class CMeasurementTankVisualization
         End If
         ' Types 2 and 3 are the solid devices and get the grey fill. Device types outside 0 to 5
         ' get no fill at all.
-        If m_DeviceType = 2 Or m_DeviceType = 3 Then
+        If m_DeviceType = OPTIWAVE_6400_24_GHZ_SOLID Or m_DeviceType = OPTIWAVE_6500_80_GHZ_SOLID Then
             a_graphics.FillRectangle(SolidBrushColorSolidGrey, 74, CInt(146 + _100PercentValue * _Level), _FluidWidth, _TankHeight + 12 - CInt(_100PercentValue * _Level))
         End If
 
@@ -261,7 +261,7 @@ Partial Public Class CMeasurementTankVisualization
             a_graphics.FillRectangle(SolidBrushColorLiquidBlue, 74, CInt(146 + _100PercentValue * _Level), _FluidWidth, _TankHeight + 12 - CInt(_100PercentValue * _Level))
 
         End If
-        If m_DeviceType = 2 Or m_DeviceType = 3 Then
+        If m_DeviceType = OPTIWAVE_6400_24_GHZ_SOLID Or m_DeviceType = OPTIWAVE_6500_80_GHZ_SOLID Then
             a_graphics.FillRectangle(SolidBrushColorSolidGrey, 74, CInt(146 + _100PercentValue * _Level), _FluidWidth, _TankHeight + 12 - CInt(_100PercentValue * _Level))
         End If
 

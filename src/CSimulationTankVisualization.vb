@@ -8,8 +8,7 @@ Public Class CSimulationTankVisualization
 #Region " Instance Constants "
 
     ''' <summary>
-    ''' Values of m_DeviceType. The fill code compares m_DeviceType against the literals 0 to 5, not
-    ''' these names, so changing a value here does not change which fill branch runs.
+    ''' Values of m_DeviceType, which the fill code compares against.
     ''' </summary>
     Const OPTIWAVE_7400_24_GHZ_LIQUIDS As Integer = 0 'for a_Type = 0
     Const OPTIWAVE_7500_80_GHZ_LIQUIDS As Integer = 1 'for a_Type = 0
@@ -257,7 +256,7 @@ Public Class CSimulationTankVisualization
             l_FluidWidth = l_Fluid.Width
         End Using
 
-        If ((m_DeviceType = 0) Or (m_DeviceType = 1) Or (m_DeviceType = 4) Or (m_DeviceType = 5)) Then
+        If ((m_DeviceType = OPTIWAVE_7400_24_GHZ_LIQUIDS) Or (m_DeviceType = OPTIWAVE_7500_80_GHZ_LIQUIDS) Or (m_DeviceType = OPTIWAVE_3500_80_GHz_LIQUIDS) Or (m_DeviceType = OPTIWAVE_5400_24_GHz_LIQUIDS)) Then
             ' The top is 146 + 2.6 × percent and the height is 272 - CInt(2.6 × percent), so the
             ' bottom always stays at 418. Example: distance 25 % gives a top of 211 and a height
             ' of 207.
@@ -266,7 +265,7 @@ Public Class CSimulationTankVisualization
 
         End If
 
-        If ((m_DeviceType = 2) Or (m_DeviceType = 3)) Then
+        If ((m_DeviceType = OPTIWAVE_6400_24_GHZ_SOLID) Or (m_DeviceType = OPTIWAVE_6500_80_GHZ_SOLID)) Then
             a_graphics.FillRectangle(SolidBrushColorSolidGrey, 74, CInt(146 + ((l_PercentageScaling * l_FillPercentage))), l_FluidWidth, _
                                         (l_TankHeightUnscaled + 12) - CInt((l_PercentageScaling * l_FillPercentage)))
         End If
@@ -302,22 +301,22 @@ Public Class CSimulationTankVisualization
             l_FluidWidth = l_Fluid.Width
         End Using
 
-        If ((m_DeviceType = 0) Or (m_DeviceType = 1) Or (m_DeviceType = 4) Or (m_DeviceType = 5)) Then
+        If ((m_DeviceType = OPTIWAVE_7400_24_GHZ_LIQUIDS) Or (m_DeviceType = OPTIWAVE_7500_80_GHZ_LIQUIDS) Or (m_DeviceType = OPTIWAVE_3500_80_GHz_LIQUIDS) Or (m_DeviceType = OPTIWAVE_5400_24_GHz_LIQUIDS)) Then
             a_graphics.FillRectangle(SolidBrushColorLiquidBlue, 74, CInt(146 + ((l_PercentageScaling * l_FillPercentage))), l_FluidWidth, _
                                         (l_TankHeightUnscaled + 12) - CInt((l_PercentageScaling * l_FillPercentage)))
 
         End If
 
-        If ((m_DeviceType = 2) Or (m_DeviceType = 3)) Then
+        If ((m_DeviceType = OPTIWAVE_6400_24_GHZ_SOLID) Or (m_DeviceType = OPTIWAVE_6500_80_GHZ_SOLID)) Then
             a_graphics.FillRectangle(SolidBrushColorSolidGrey, 74, CInt(146 + ((l_PercentageScaling * l_FillPercentage))), l_FluidWidth, _
                                         (l_TankHeightUnscaled + 12) - CInt((l_PercentageScaling * l_FillPercentage)))
         End If
 
         UpdateLevelLabelLocation(TANK_BOTTOM, BOTTOM_OF_FLANGE, TANK_BOTTOM - CInt((l_PercentageScaling * a_LevelInPercent)))
         UpdateLevelLabelText(a_LevelInLengthUnit, a_LevelInLengthUnit, a_TankOffset, a_UnitText, a_Precision)
-        ' 46 + 360 = 406, the tank bottom, so the arrow tip is at the level surface. At 100 % it
+        ' Measured up from TANK_BOTTOM, so the arrow tip is at the level surface. At 100 % it
         ' reaches 146, the top of the fill.
-        DrawDirectionHintLevel(a_graphics, 46 + 360 - CInt((l_PercentageScaling * a_LevelInPercent)))
+        DrawDirectionHintLevel(a_graphics, TANK_BOTTOM - CInt((l_PercentageScaling * a_LevelInPercent)))
     End Sub
 
 
@@ -328,7 +327,7 @@ Public Class CSimulationTankVisualization
     Private Sub DrawOffsetTop(ByRef a_g As Graphics)
         ' A double arrow at x = 225 from 22 to 146 shows the reference offset. The horizontal line
         ' at y = 146 marks where the distance measurement starts.
-        a_g.DrawLine(Pens.Black, CInt(270 - 45), VIRTUAL_TOP, CInt(270 - 45), 146)
+        a_g.DrawLine(Pens.Black, 270 - 45, VIRTUAL_TOP, 270 - 45, 146)
         Using l_Up As Image = My.Resources.Arrow_Up, l_Down As Image = My.Resources.Arrow_Down
             a_g.DrawImageUnscaled(l_Up, (270 - 45) - (l_Up.Width \ 2), 23)
             a_g.DrawImageUnscaled(l_Down, (270 - 45) - (l_Down.Width \ 2), (146 - l_Down.Height))
@@ -342,12 +341,12 @@ Public Class CSimulationTankVisualization
     Private Sub DrawOffsetBottom(ByRef a_g As Graphics)
         ' A double arrow at x = 225 from the tank bottom (406) to 454 shows the tank bottom offset
         ' below the measured range.
-        a_g.DrawLine(Pens.Black, CInt(270 - 45), CInt(406), CInt(270 - 45), VIRTUAL_BOTTOM)
+        a_g.DrawLine(Pens.Black, 270 - 45, TANK_BOTTOM, 270 - 45, VIRTUAL_BOTTOM)
         Using l_Up As Image = My.Resources.Arrow_Up, l_Down As Image = My.Resources.Arrow_Down
-            a_g.DrawImageUnscaled(l_Up, (270 - 45) - (l_Up.Width \ 2), CInt(406))
+            a_g.DrawImageUnscaled(l_Up, (270 - 45) - (l_Up.Width \ 2), TANK_BOTTOM)
             a_g.DrawImageUnscaled(l_Down, (270 - 45) - (l_Down.Width \ 2), (VIRTUAL_BOTTOM - l_Down.Height))
         End Using
-        a_g.DrawLine(Pens.Black, TANK_BOTTOM_OFFSET, CInt(406), RIGHT_SIDE_OF_HORIZONTAL_LINES, CInt(406))
+        a_g.DrawLine(Pens.Black, TANK_BOTTOM_OFFSET, TANK_BOTTOM, RIGHT_SIDE_OF_HORIZONTAL_LINES, TANK_BOTTOM)
     End Sub
 
 #End Region
