@@ -1106,7 +1106,7 @@ Partial Public Class CConversionFunctionEdit
         Return True
 
     End Function
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonRemoveTable.Click
+    Private Sub ButtonRemoveTable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonRemoveTable.Click
 
         Dim startindex As Integer = ArgIndex(FunctionArguments, KEY_TEXT_START)
 

@@ -156,7 +156,7 @@ Public Class CConversionFunctionInputWet
     ''' Re-evaluated after each data update; the control stays disabled while no communication
     ''' exists.
     ''' </summary>
-    Private Sub CHARTCurrentOutputCalibration_UpdateDataToExternalControlFinished() Handles Me.UpdateDataToExternalControlFinished
+    Private Sub CConversionFunctionInputWet_UpdateDataToExternalControlFinished() Handles Me.UpdateDataToExternalControlFinished
         If AppEnvironment.Communication Is Nothing Then
             Me.Enabled = False
         Else

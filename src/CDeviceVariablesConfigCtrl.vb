@@ -181,7 +181,7 @@ Public Class CDeviceVariablesConfigCtrl
     ''' Each colour picker has its own handler, and all of them raise the same event. A picker added
     ''' without a Handles clause would change colour without notifying the chart.
     ''' </summary>
-    Private Sub CColorPicker1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CColorPickerDistanceLin.SelectedIndexChanged
+    Private Sub CColorPickerDistanceLin_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CColorPickerDistanceLin.SelectedIndexChanged
         RaiseEvent ConfigDataChanged(Me, New EventArgs())
     End Sub
 

@@ -44,7 +44,7 @@ Friend Class CDistanceSimulation
         End If
     End Sub
 
-    Private Sub CTempSimulation_SimulationStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStart
+    Private Sub CDistanceSimulation_SimulationStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStart
 
         'show confirmation message
         If AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(WARNING_TEXT).Value), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
@@ -54,11 +54,11 @@ Friend Class CDistanceSimulation
         End If
     End Sub
 
-    Private Sub CTempSimulation_SimulationStop(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStop
+    Private Sub CDistanceSimulation_SimulationStop(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStop
         StopSimulation()
     End Sub
 
-    Private Sub CFlowSimulation_StateChanged(ByVal a_sender As Object, ByVal a_NewState As CSimulationBaseComm.eState) Handles Me.StateChanged
+    Private Sub CDistanceSimulation_StateChanged(ByVal a_sender As Object, ByVal a_NewState As CSimulationBaseComm.eState) Handles Me.StateChanged
         ' Limits, units, offset and device type reach the control only when the base state turns
         ' Ready.
         If a_NewState = CSimulationBaseComm.eState.Ready Then

@@ -244,7 +244,7 @@ Friend Class CDistanceSimulationCtrl
     '======================================================================
     '= Event handlers
     '======================================================================
-    Private Sub CFlowSimulationCtrl_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SizeChanged
+    Private Sub CDistanceSimulationCtrl_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SizeChanged
         CenterControl()
     End Sub
 
@@ -341,7 +341,7 @@ Friend Class CDistanceSimulationCtrl
     End Sub
 
 
-    Private Sub tbx_SimulationValue_TextChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbx_SimulationValue.KeyDown
+    Private Sub tbx_SimulationValue_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbx_SimulationValue.KeyDown
         If e.KeyCode = Keys.Enter Then
             'Enter key has been pressed in text box > Apply textbox content as simulation value
             e.Handled = True
@@ -352,7 +352,7 @@ Friend Class CDistanceSimulationCtrl
         End If
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSet.Click
+    Private Sub ButtonSet_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSet.Click
         ' Both flags must be set before UpdateSimulationValue. The slider's ValueChanged then
         ' skips its work and clears the first flag itself.
         m_SupressSimulationValueChanged = True

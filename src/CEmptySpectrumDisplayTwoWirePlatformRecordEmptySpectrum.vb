@@ -368,7 +368,7 @@ Partial Public Class CEmptySpectrumDisplayTwoWirePlatformRecordEmptySpectrum
         End Set
     End Property
 
-    Private Sub CSpectrumDisplayOpt_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub CEmptySpectrumDisplayTwoWirePlatformRecordEmptySpectrum_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize
         DrawSpectrum(Nothing)
     End Sub
 

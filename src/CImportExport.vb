@@ -1586,7 +1586,7 @@ Public Class CImportExport
     ''' The rows are rebuilt only when the presence of a communication object changes. The
     ''' conversion and empty spectrum rows depend on it.
     ''' </summary>
-    Private Sub CHARTCurrentOutputCalibration_UpdateDataToExternalControlFinished() Handles MyBase.UpdateDataToExternalControlFinished
+    Private Sub CImportExport_UpdateDataToExternalControlFinished() Handles MyBase.UpdateDataToExternalControlFinished
         Dim l_isConnected As Boolean
         l_isConnected = False
 

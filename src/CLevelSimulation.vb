@@ -48,7 +48,7 @@ Friend Class CLevelSimulation
 
 #End Region
 
-    Private Sub CTempSimulation_SimulationStart(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.SimulationStart
+    Private Sub CLevelSimulation_SimulationStart(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.SimulationStart
         ' Request confirmation from the user to ensure that the device does no longer control the current value.
         Dim l_Answer As DialogResult
 
@@ -62,11 +62,11 @@ Friend Class CLevelSimulation
         End If
     End Sub
 
-    Private Sub CTempSimulation_SimulationStop(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.SimulationStop
+    Private Sub CLevelSimulation_SimulationStop(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.SimulationStop
         Call StopSimulation()
     End Sub
 
-    Private Sub CFlowSimulation_StateChanged(ByVal a_sender As Object, ByVal a_NewState As CSimulationBaseComm.eState) Handles Me.StateChanged
+    Private Sub CLevelSimulation_StateChanged(ByVal a_sender As Object, ByVal a_NewState As CSimulationBaseComm.eState) Handles Me.StateChanged
         ' Limits, unit and offset are copied only once the state is Ready.
         If a_NewState = eState.Ready Then
             m_SimCtrl.UpperTransducerLimit = UpperTransducerLimit

@@ -220,7 +220,7 @@ Friend Class CLevelSimulationCtrl
 
 #Region "event handler"
 
-    Private Sub CFlowSimulationCtrl_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
+    Private Sub CLevelSimulationCtrl_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
         CenterControl()
     End Sub
 
@@ -324,7 +324,7 @@ Friend Class CLevelSimulationCtrl
     End Sub
 
     'catch the return key and do the action and not refresh the whole screen
-    Private Sub tbx_SimulationValue_TextChanged(ByVal sender As Object, ByVal e As KeyEventArgs) Handles tbx_SimulationValue.KeyDown
+    Private Sub tbx_SimulationValue_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles tbx_SimulationValue.KeyDown
         If e.KeyCode = Keys.Enter Then
             e.Handled = True 'Marks the event as handled; otherwise the event will be passed one control down.
             e.SuppressKeyPress = True 'Stops the event from being passed to the text box.
@@ -333,7 +333,7 @@ Friend Class CLevelSimulationCtrl
         End If
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonSet.Click
+    Private Sub ButtonSet_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonSet.Click
 
         'For NE53/NE107 the value from NE53/NE107 must not updated in the text box in case of 
         'an other device type. A workaround over 2 update cycles is neseary to achieve this

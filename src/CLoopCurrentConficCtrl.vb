@@ -175,7 +175,7 @@ Public Class CLoopCurrentConficCtrl
         RaiseEvent ConfigDataChanged(Me, New EventArgs)
     End Sub
 
-    Private Sub CColorPicker1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _
+    Private Sub CColorPickerCurrentOut1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _
             CColorPickerCurrentOut1.SelectedIndexChanged
         RaiseEvent ConfigDataChanged(Me, New EventArgs)
     End Sub

@@ -43,18 +43,18 @@ Friend Class CReflectionSimulation
     End Sub
 
 
-    Private Sub CTempSimulation_SimulationStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStart
+    Private Sub CReflectionSimulation_SimulationStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStart
         ' The value is sent only after the user answers Yes. The question text is the dictionary
         ' entry named by the value of argument 18.
         If AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(WARNING_TEXT).Value), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
             SetSimulationValue(m_SimCtrl.SimulationValue)
         End If
     End Sub
-    Private Sub CTempSimulation_SimulationStop(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStop
+    Private Sub CReflectionSimulation_SimulationStop(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStop
         StopSimulation()
     End Sub
 
-    Private Sub CFlowSimulation_StateChanged(ByVal a_sender As Object, ByVal a_NewState As CSimulationBaseComm.eState) Handles Me.StateChanged
+    Private Sub CReflectionSimulation_StateChanged(ByVal a_sender As Object, ByVal a_NewState As CSimulationBaseComm.eState) Handles Me.StateChanged
         If (a_NewState = CSimulationBaseComm.eState.Ready) Then
             ' initialize controls
             m_SimCtrl.UpperTransducerLimit = UpperTransducerLimit

@@ -208,7 +208,7 @@ Friend Class CReflectionSimulationCtrl
 
 #End Region
 
-    Private Sub CFlowSimulationCtrl_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
+    Private Sub CReflectionSimulationCtrl_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
 
         CenterControl()
 
@@ -333,7 +333,7 @@ Friend Class CReflectionSimulationCtrl
     ''' <summary>
     ''' Handles KeyDown, not TextChanged.
     ''' </summary>
-    Private Sub tbx_SimulationValue_TextChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbx_SimulationValue.KeyDown
+    Private Sub tbx_SimulationValue_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbx_SimulationValue.KeyDown
 
         ' Is it the return key ?
         If (e.KeyCode = Keys.Return) Then
@@ -350,7 +350,7 @@ Friend Class CReflectionSimulationCtrl
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSet.Click
+    Private Sub ButtonSet_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSet.Click
 
         UpdateSimulationValue()
 

@@ -56,7 +56,7 @@ Partial Class CSensorValueSimulation
 #End Region 'Hilfsmethoden
 
 #Region "Reaktionsroutinen auf eigene Events"
-    Private Sub CTempSimulation_SimulationStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStart
+    Private Sub CSensorValueSimulation_SimulationStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStart
 
         ' The chosen value is passed on only when the operator answers Yes; on No the simulation
         ' is not started. The prompt text is the translator entry named by argument 17.
@@ -65,7 +65,7 @@ Partial Class CSensorValueSimulation
         End If
 
     End Sub
-    Private Sub CTempSimulation_SimulationStop(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStop
+    Private Sub CSensorValueSimulation_SimulationStop(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStop
 
         Me.StopSimulation()
 
@@ -73,7 +73,7 @@ Partial Class CSensorValueSimulation
 #End Region 'Reaktionsroutinen auf eigene Events
 
 #Region "Reaktionsroutinen auf fremde Events"
-    Private Sub CFlowSimulation_StateChanged(ByVal a_sender As Object, ByVal a_NewState As CSimulationBaseCommSensorValue.eState) Handles Me.StateChanged
+    Private Sub CSensorValueSimulation_StateChanged(ByVal a_sender As Object, ByVal a_NewState As CSimulationBaseCommSensorValue.eState) Handles Me.StateChanged
 
 
         ' Limits, unit and device type are copied only on Ready; other states leave the control

@@ -181,7 +181,7 @@ Partial Friend Class CSensorValueSimulationCtrl
 #End Region
 
 #Region "Callbacks"
-    Private Sub CFlowSimulationCtrl_SizeChanged(sender As Object, e As EventArgs) Handles Me.SizeChanged
+    Private Sub CSensorValueSimulationCtrl_SizeChanged(sender As Object, e As EventArgs) Handles Me.SizeChanged
         CenterControl()
     End Sub
 #End Region
@@ -265,7 +265,7 @@ Partial Friend Class CSensorValueSimulationCtrl
         m_TextChanged = False
     End Sub
 
-    Private Sub tbx_SimulationValue_TextChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbx_SimulationValue.KeyDown
+    Private Sub tbx_SimulationValue_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbx_SimulationValue.KeyDown
         If (e.KeyCode = Keys.Return) Then
             e.Handled = True
             ' Enter commits the value and is not passed on to the text box.
@@ -274,7 +274,7 @@ Partial Friend Class CSensorValueSimulationCtrl
         End If
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles ButtonSet.Click
+    Private Sub ButtonSet_Click(sender As Object, e As EventArgs) Handles ButtonSet.Click
         UpdateSimulationValue()
     End Sub
 End Class

@@ -201,13 +201,13 @@ Public Class CTankViewDistance
         End Try
     End Sub
 
-    Private Sub CMeasurementTankVisualization_Resize(ByVal sender As System.Object, _
+    Private Sub CTankViewDistance_Resize(ByVal sender As System.Object, _
        ByVal e As System.EventArgs) Handles MyBase.Resize
         SetControlPositions()
     End Sub
 
 
-    Private Sub CMeasurementValue_UpdateDataToExternalControlFinished() Handles MyBase.UpdateDataToExternalControlFinished
+    Private Sub CTankViewDistance_UpdateDataToExternalControlFinished() Handles MyBase.UpdateDataToExternalControlFinished
         SetLanguage(AppEnvironment.Language)
 
         UpdateGUI()
@@ -230,7 +230,7 @@ Public Class CTankViewDistance
         End If
     End Sub
 
-    Private Sub CMeasurementValue_CommTransactionsFinished() Handles MyBase.CommTransactionsFinished
+    Private Sub CTankViewDistance_CommTransactionsFinished() Handles MyBase.CommTransactionsFinished
         ' Once disposal has begun, a late transaction result changes nothing and raises no event.
         If (Disposing = False And IsDisposed = False) Then
             Select Case m_CurrentState
@@ -257,7 +257,7 @@ Public Class CTankViewDistance
         End If
     End Sub
 
-    Private Sub CMeasurementValue_CommTransactionsFinishedWithError(ByVal a_args As ICommunicationItemEventArgs) Handles MyBase.CommTransactionsFinishedWithError
+    Private Sub CTankViewDistance_CommTransactionsFinishedWithError(ByVal a_args As ICommunicationItemEventArgs) Handles MyBase.CommTransactionsFinishedWithError
         m_CurrentState = eState.CommunicationDisturbed
 
         PerformTimer()

@@ -211,13 +211,13 @@ Public Class CTankViewLevel
         End Try
     End Sub
 
-    Private Sub CMeasurementTankVisualization_Resize(ByVal sender As System.Object, _
+    Private Sub CTankViewLevel_Resize(ByVal sender As System.Object, _
        ByVal e As System.EventArgs) Handles MyBase.Resize
         SetControlPositions()
     End Sub
 
 
-    Private Sub CMeasurementValue_UpdateDataToExternalControlFinished() Handles MyBase.UpdateDataToExternalControlFinished
+    Private Sub CTankViewLevel_UpdateDataToExternalControlFinished() Handles MyBase.UpdateDataToExternalControlFinished
         SetLanguage(AppEnvironment.Language)
 
         UpdateGUI()
@@ -240,7 +240,7 @@ Public Class CTankViewLevel
         End If
     End Sub
 
-    Private Sub CMeasurementValue_CommTransactionsFinished() Handles MyBase.CommTransactionsFinished
+    Private Sub CTankViewLevel_CommTransactionsFinished() Handles MyBase.CommTransactionsFinished
         ' Transactions can finish after disposal has begun. In that case nothing is updated and no
         ' event is raised.
         If (Disposing = False And IsDisposed = False) Then
@@ -268,7 +268,7 @@ Public Class CTankViewLevel
         End If
     End Sub
 
-    Private Sub CMeasurementValue_CommTransactionsFinishedWithError(ByVal a_args As ICommunicationItemEventArgs) Handles MyBase.CommTransactionsFinishedWithError
+    Private Sub CTankViewLevel_CommTransactionsFinishedWithError(ByVal a_args As ICommunicationItemEventArgs) Handles MyBase.CommTransactionsFinishedWithError
         m_CurrentState = eState.CommunicationDisturbed
 
         PerformTimer()

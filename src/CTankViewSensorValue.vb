@@ -286,7 +286,7 @@ Partial Public Class CTankViewSensorValue
 
   End Sub
 
-  Private Sub CMeasurementTankVisualization_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize
+  Private Sub CTankViewSensorValue_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize
     SetControlPositions()
   End Sub
 
@@ -295,7 +295,7 @@ Partial Public Class CTankViewSensorValue
   ''' The timers which were stopped, can be started again at this point (If required).
   ''' </summary>
   ''' <remarks></remarks>
-  Private Sub CMeasurementValue_UpdateDataToExternalControlFinished() Handles Me.UpdateDataToExternalControlFinished
+  Private Sub CTankViewSensorValue_UpdateDataToExternalControlFinished() Handles Me.UpdateDataToExternalControlFinished
     SetLanguage(AppEnvironment.Language)
 
     UpdateGUI()
@@ -331,7 +331,7 @@ Partial Public Class CTankViewSensorValue
   ''' Communication finished successfully, now update the control GUI.
   ''' </summary>
   ''' <remarks></remarks>
-  Private Sub CMeasurementValue_CommTransactionsFinished() Handles Me.CommTransactionsFinished
+  Private Sub CTankViewSensorValue_CommTransactionsFinished() Handles Me.CommTransactionsFinished
 
     ' Transactions can finish after the control is closed, so a disposed control is not updated.
     If Not Me.Disposing And Not Me.IsDisposed Then
@@ -360,7 +360,7 @@ Partial Public Class CTankViewSensorValue
   ''' </summary>
   ''' <param name="a_args"></param>
   ''' <remarks></remarks>
-  Private Sub CMeasurementValue_CommTransactionsFinishedWithError(ByVal a_args As IKS.DTM.PrivateFunctions.ICommunicationItemEventArgs) Handles Me.CommTransactionsFinishedWithError
+  Private Sub CTankViewSensorValue_CommTransactionsFinishedWithError(ByVal a_args As IKS.DTM.PrivateFunctions.ICommunicationItemEventArgs) Handles Me.CommTransactionsFinishedWithError
     ' No handler resumes reading from CommunicationDisturbed; only the retry timer leaves this
     ' state.
     m_CurrentState = eState.CommunicationDisturbed

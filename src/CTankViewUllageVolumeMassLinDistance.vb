@@ -298,7 +298,7 @@ Public Class CTankViewUllageVolumeMassLinDistance
     ''' </summary>
     ''' <param name="sender">sender object</param>
     ''' <param name="e">event data</param>
-    Private Sub CMeasurementTankVisualization_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
+    Private Sub CTankViewUllageVolumeMassLinDistance_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
 
         ' set control positions
         Call Me.SetControlPositions()
@@ -308,7 +308,7 @@ Public Class CTankViewUllageVolumeMassLinDistance
     ''' <summary>
     ''' after updating the data model
     ''' </summary>
-    Private Sub CMeasurementValue_UpdateDataToExternalControlFinished() Handles Me.UpdateDataToExternalControlFinished
+    Private Sub CTankViewUllageVolumeMassLinDistance_UpdateDataToExternalControlFinished() Handles Me.UpdateDataToExternalControlFinished
 
         ' Set language strings
         Call Me.SetLanguage(Me.m_AppEnvironment.Language)
@@ -392,7 +392,7 @@ Public Class CTankViewUllageVolumeMassLinDistance
     ''' <summary>
     ''' Handler for data transfer finished 
     ''' </summary>
-    Private Sub CMeasurementValue_CommTransactionsFinished() Handles Me.CommTransactionsFinished
+    Private Sub CTankViewUllageVolumeMassLinDistance_CommTransactionsFinished() Handles Me.CommTransactionsFinished
 
         ' Communication events can still arrive while the control is being disposed. They are
         ' ignored then.
@@ -464,7 +464,7 @@ Public Class CTankViewUllageVolumeMassLinDistance
     ''' Handler for data transfer finished with error
     ''' </summary>
     ''' <param name="a_args">communication event args</param>
-    Private Sub CMeasurementValue_CommTransactionsFinishedWithError(ByVal a_args As PrivateFunctions.ICommunicationItemEventArgs) Handles Me.CommTransactionsFinishedWithError
+    Private Sub CTankViewUllageVolumeMassLinDistance_CommTransactionsFinishedWithError(ByVal a_args As PrivateFunctions.ICommunicationItemEventArgs) Handles Me.CommTransactionsFinishedWithError
 
         ' After an error, the retry resets the stored counter so that the next pass reads the
         ' table again.

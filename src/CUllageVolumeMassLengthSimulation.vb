@@ -61,7 +61,7 @@ Partial Friend Class CUllageVolumeMassLengthSimulation
         End If
     End Sub
 
-    Private Sub CTempSimulation_SimulationStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStart
+    Private Sub CUllageVolumeMassLengthSimulation_SimulationStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStart
         ' The tenth function argument is the translation key for the confirmation text. The
         ' value is sent only if the user answers Yes.
         If Me.AppEnvironment.ShowMessage(Me.Translator.GetEntry(Me.FunctionArguments(WARNING_TEXT).Value), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
@@ -70,11 +70,11 @@ Partial Friend Class CUllageVolumeMassLengthSimulation
 
     End Sub
 
-    Private Sub CTempSimulation_SimulationStop(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStop
+    Private Sub CUllageVolumeMassLengthSimulation_SimulationStop(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SimulationStop
         StopSimulation()
     End Sub
 
-    Private Sub CFlowSimulation_StateChanged(ByVal a_sender As Object, ByVal a_NewState As CSimulationBaseCommConversionTable.eState) Handles Me.StateChanged
+    Private Sub CUllageVolumeMassLengthSimulation_StateChanged(ByVal a_sender As Object, ByVal a_NewState As CSimulationBaseCommConversionTable.eState) Handles Me.StateChanged
         ' Limits, units and device type are copied only in the Ready state. Before that, the
         ' child control keeps its earlier values.
         If a_NewState = CSimulationBaseCommConversionTable.eState.Ready Then

@@ -183,7 +183,7 @@ Public Property DeviceType() As Int32
 #End Region
 
 #Region "Event handling"
-    Private Sub CFlowSimulationCtrl_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SizeChanged
+    Private Sub CUllageVolumeMassLengthSimulationCtrl_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SizeChanged
         CenterControl()
     End Sub
     ''' <summary>
@@ -275,7 +275,7 @@ Public Property DeviceType() As Int32
 
     End Sub
 
-    Private Sub tbx_SimulationValue_TextChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbx_SimulationValue.KeyDown
+    Private Sub tbx_SimulationValue_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbx_SimulationValue.KeyDown
         If e.KeyCode = Keys.Return Then
             e.Handled = True
             ' This keeps the Enter key from reaching the single-line text box.
@@ -284,7 +284,7 @@ Public Property DeviceType() As Int32
         End If
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSet.Click
+    Private Sub ButtonSet_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSet.Click
         UpdateSimulationValue()
     End Sub
 #End Region

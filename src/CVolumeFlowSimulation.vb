@@ -64,7 +64,7 @@ Friend Class CVolumeFlowSimulation
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub CTempSimulation_SimulationStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SimulationStart
+    Private Sub CVolumeFlowSimulation_SimulationStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SimulationStart
         'ask if realy safe
         If Me.AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(WARNING_TEXT).Value), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, _
         MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
@@ -76,11 +76,11 @@ Friend Class CVolumeFlowSimulation
     End Sub
 
 
-    Private Sub CTempSimulation_SimulationStop(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SimulationStop
+    Private Sub CVolumeFlowSimulation_SimulationStop(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SimulationStop
         Me.StopSimulation()
     End Sub
 
-    Private Sub CFlowSimulation_StateChanged(ByVal a_sender As Object, ByVal a_NewState As CSimulationBaseComm.eState) Handles MyBase.StateChanged
+    Private Sub CVolumeFlowSimulation_StateChanged(ByVal a_sender As Object, ByVal a_NewState As CSimulationBaseComm.eState) Handles MyBase.StateChanged
         ' The control gets the limits and units only when the device reports Ready.
         If a_NewState = CSimulationBaseComm.eState.Ready Then
             'Get necessary parameter

@@ -176,7 +176,7 @@ Friend Class CVolumeFlowSimulationCtrl
 
     Public Event NewSimulationValueAvailable(ByVal sender As Object, ByVal e As EventArgs)
 
-    Private Sub CFlowSimulationCtrl_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
+    Private Sub CVolumeFlowSimulationCtrl_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
         CenterControl()
 
     End Sub
@@ -250,7 +250,7 @@ Friend Class CVolumeFlowSimulationCtrl
     ''' Enter commits the text just like the Set button. The key press is suppressed so the text box
     ''' does not process it.
     ''' </summary>
-    Private Sub tbx_SimulationValue_TextChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbx_SimulationValue.KeyDown
+    Private Sub tbx_SimulationValue_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbx_SimulationValue.KeyDown
         If e.KeyCode = Keys.Enter Then
             e.Handled = True
             e.SuppressKeyPress = True
@@ -259,7 +259,7 @@ Friend Class CVolumeFlowSimulationCtrl
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonSet.Click
+    Private Sub ButtonSet_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonSet.Click
         UpdateSimulationValue()
     End Sub
 

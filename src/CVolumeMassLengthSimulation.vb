@@ -58,14 +58,14 @@ Partial Friend Class CVolumeMassLengthSimulation
     ''' Nothing is sent unless the operator answers Yes. The prompt text is the translated entry
     ''' named by function argument 9.
     ''' </summary>
-    Private Sub CTempSimulation_SimulationStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SimulationStart
+    Private Sub CVolumeMassLengthSimulation_SimulationStart(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SimulationStart
         ' first ask user if he really wants to run sim on device:
         If AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(WARNING_TEXT).Value), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
             SetSimulationValue(m_SimCtrl.SimulationValue)
         End If
     End Sub
 
-    Private Sub CTempSimulation_SimulationStop(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SimulationStop
+    Private Sub CVolumeMassLengthSimulation_SimulationStop(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SimulationStop
         StopSimulation()
     End Sub
 
@@ -74,7 +74,7 @@ Partial Friend Class CVolumeMassLengthSimulation
     ''' Limits, units and device type are copied to the control only on the change to Ready, so
     ''' until then it shows none from the device.
     ''' </summary>
-    Private Sub CFlowSimulation_StateChanged(ByVal a_sender As Object, ByVal a_NewState As CSimulationBaseCommConversionTable.eState) Handles MyBase.StateChanged
+    Private Sub CVolumeMassLengthSimulation_StateChanged(ByVal a_sender As Object, ByVal a_NewState As CSimulationBaseCommConversionTable.eState) Handles MyBase.StateChanged
         If a_NewState = CSimulationBaseCommConversionTable.eState.Ready Then
             m_SimCtrl.UpperTransducerLimit = Me.UpperTransducerLimit
             m_SimCtrl.LowerTransducerLimit = Me.LowerTransducerLimit

@@ -297,7 +297,7 @@ Friend Class CVolumeMassLengthSimulationCtrl
 
 #Region " Handlers for UI events "
 
-    Private Sub CFlowSimulationCtrl_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SizeChanged
+    Private Sub CVolumeMassLengthSimulationCtrl_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SizeChanged
         CenterControl()
     End Sub
 
@@ -414,7 +414,7 @@ Friend Class CVolumeMassLengthSimulationCtrl
     ''' <summary>
     ''' Runs on KeyDown. Only Return commits the typed value; other keys only edit the text.
     ''' </summary>
-    Private Sub tbx_SimulationValue_TextChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbx_SimulationValue.KeyDown
+    Private Sub tbx_SimulationValue_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbx_SimulationValue.KeyDown
         If e.KeyCode = Keys.Return Then
 
             'Stop the pling sound when ENTER is pressed
@@ -430,7 +430,7 @@ Friend Class CVolumeMassLengthSimulationCtrl
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSet.Click
+    Private Sub ButtonSet_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSet.Click
         UpdateSimulationValue()
     End Sub
 

@@ -314,7 +314,7 @@ Public Class LockDevice
         SetStateToInitial()
     End Sub
 
-    Private Sub CHARTCurrentOutputCalibration_UpdateDataToExternalControlFinished() Handles Me.UpdateDataToExternalControlFinished
+    Private Sub LockDevice_UpdateDataToExternalControlFinished() Handles Me.UpdateDataToExternalControlFinished
         If (AppEnvironment.Communication Is Nothing) Then
             Me.Enabled = False
             m_MyState = MyState.NotConnected

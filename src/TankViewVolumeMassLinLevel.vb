@@ -269,11 +269,11 @@ Public Class CTankViewVolumeMassLinLevel
         End Try
     End Sub
 
-    Private Sub CMeasurementTankVisualization_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub CTankViewVolumeMassLinLevel_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         SetControlPositions()
     End Sub
 
-    Private Sub CMeasurementValue_UpdateDataToExternalControlFinished() Handles MyBase.UpdateDataToExternalControlFinished
+    Private Sub CTankViewVolumeMassLinLevel_UpdateDataToExternalControlFinished() Handles MyBase.UpdateDataToExternalControlFinished
         SetLanguage(AppEnvironment.Language)
         UpdateGUI()
         ' Continuous polling: each finished data model update starts the next step 1 read.
@@ -327,7 +327,7 @@ Public Class CTankViewVolumeMassLinLevel
         ReadFromDevice(args)
     End Sub
 
-    Private Sub CMeasurementValue_CommTransactionsFinished() Handles MyBase.CommTransactionsFinished
+    Private Sub CTankViewVolumeMassLinLevel_CommTransactionsFinished() Handles MyBase.CommTransactionsFinished
         If Not Me.Disposing And Not Me.IsDisposed Then
             Select Case m_CurrentState
                 Case eState.ReadMeasurementValues_Step1
@@ -373,7 +373,7 @@ Public Class CTankViewVolumeMassLinLevel
         End If
     End Sub
 
-    Private Sub CMeasurementValue_CommTransactionsFinishedWithError(ByVal a_args As IKS.DTM.PrivateFunctions.ICommunicationItemEventArgs) Handles MyBase.CommTransactionsFinishedWithError
+    Private Sub CTankViewVolumeMassLinLevel_CommTransactionsFinishedWithError(ByVal a_args As IKS.DTM.PrivateFunctions.ICommunicationItemEventArgs) Handles MyBase.CommTransactionsFinishedWithError
         ' Any communication error drops into the retry loop. The GUI still redraws with the last
         ' argument values, and the status shows "---".
         m_CurrentState = eState.CommunicationDisturbed

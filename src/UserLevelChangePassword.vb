@@ -297,7 +297,7 @@ Public Class UserLevelChangePassword
 
     End Sub
 
-    Private Sub CHARTCurrentOutputCalibration_UpdateDataToExternalControlFinished() Handles Me.UpdateDataToExternalControlFinished
+    Private Sub UserLevelChangePassword_UpdateDataToExternalControlFinished() Handles Me.UpdateDataToExternalControlFinished
         If (MyBase.AppEnvironment.Communication Is Nothing) Then
             Me.Enabled = False
             Me.m_MyState = MyState.NotConnected

@@ -420,7 +420,7 @@ Public Class UserLevelLoginFunction
            
     End Sub
 
-    Private Sub CHARTCurrentOutputCalibration_UpdateDataToExternalControlFinished() Handles MyBase.UpdateDataToExternalControlFinished
+    Private Sub UserLevelLoginFunction_UpdateDataToExternalControlFinished() Handles MyBase.UpdateDataToExternalControlFinished
 
         If AppEnvironment.Communication Is Nothing Then
             Me.Enabled = False

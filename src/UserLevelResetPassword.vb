@@ -292,7 +292,7 @@ Public Class UserLevelResetPassword : Inherits JALDETO.GUI.CJaldetoAuxPrivateGUI
         SetStateToInitial()
     End Sub
 
-    Private Sub CHARTCurrentOutputCalibration_UpdateDataToExternalControlFinished() Handles Me.UpdateDataToExternalControlFinished
+    Private Sub UserLevelResetPassword_UpdateDataToExternalControlFinished() Handles Me.UpdateDataToExternalControlFinished
         If Me.AppEnvironment.Communication Is Nothing Then
             Me.Enabled = False
             m_MyState = MyState.NotConnected
