@@ -230,9 +230,7 @@ Public Class CDistanceLinValue
                                 m_TrendCtrl.AddValues(TrendData.TimeStamp, New Double() {UnitConversionForTrendControls.ConvertLengthUnitToTargetUnit(TrendData.MeasurementValues.DistanceLinUnitCode, LatestUnitCode, TrendData.MeasurementValues.DistanceLinValue)})
                                 ' Lets queued UI messages run between records during a long
                                 ' catch-up.
-                                Dim plottedCount As Integer = m_TrendCtrl.Count
-                                Application.DoEvents()
-                                If m_TrendCtrl.Count <> plottedCount Then Exit Sub
+                                If Not m_TrendCtrl.DoEventsKeepsPoints() Then Exit Sub
                             End If
                         End If
                     Next

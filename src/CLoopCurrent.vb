@@ -364,9 +364,7 @@ Public Class CLoopCurrent
                                               New Double() {TD.MeasurementValues.Current})
                         ' Lets the window repaint during a long catch-up. Events handled here can
                         ' run while the loop is still appending.
-                        Dim plottedCount As Integer = m_TrendCtrl.Count
-                        Application.DoEvents()
-                        If m_TrendCtrl.Count <> plottedCount Then Exit Sub
+                        If Not m_TrendCtrl.DoEventsKeepsPoints() Then Exit Sub
                     End If
                 End If
             Next
@@ -490,9 +488,7 @@ End Class
                         If Not TD Is Nothing Then
                             m_TrendCtrl.AddValues(TD.TimeStamp, _
                                                   New Double() {System.Math.Sqrt(TD.AnalysisData.MaximumPeakAmplitude) * TD.FullConfiguration.AmplitudeScalingFactor})
-                            Dim plottedCount As Integer = m_TrendCtrl.Count
-                            Application.DoEvents()
-                            If m_TrendCtrl.Count <> plottedCount Then Exit Sub
+                            If Not m_TrendCtrl.DoEventsKeepsPoints() Then Exit Sub
                         End If
                     End If
                 Next
@@ -710,9 +706,7 @@ End Class
                                 m_TrendCtrl.AutoScale()
                                 m_TrendCtrl.UnitText = currunit
                                 m_TrendCtrl.YAxisText = "[UNIT]"
-                                Dim plottedCount As Integer = m_TrendCtrl.Count
-                                Application.DoEvents()
-                                If m_TrendCtrl.Count <> plottedCount Then Exit Sub
+                                If Not m_TrendCtrl.DoEventsKeepsPoints() Then Exit Sub
                             End If
                         End If
                     Next

@@ -277,9 +277,7 @@ Public Class CMassValue
                                 ' Lets pending window messages run between points so the
                                 ' window keeps painting during a long append. Other event
                                 ' handlers may run before the loop finishes.
-                                Dim plottedCount As Integer = m_TrendCtrl.Count
-                                System.Windows.Forms.Application.DoEvents()
-                                If m_TrendCtrl.Count <> plottedCount Then Exit Sub
+                                If Not m_TrendCtrl.DoEventsKeepsPoints() Then Exit Sub
                             End If
                         End If
                     Next

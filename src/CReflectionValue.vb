@@ -132,9 +132,7 @@ Public Class CReflectionValue
                         m_TrendCtrl.AddValues(aTrendData.TimeStamp, New Double() {aTrendData.MeasurementValues.ReflectionValue})
                         ' DoEvents keeps the UI responsive during long appends, but it lets other
                         ' handlers run in between.
-                        Dim plottedCount As Integer = m_TrendCtrl.Count
-                        Application.DoEvents()
-                        If m_TrendCtrl.Count <> plottedCount Then Exit Sub
+                        If Not m_TrendCtrl.DoEventsKeepsPoints() Then Exit Sub
                     End If
                 Else
                     m_SkippedIndices.Add(i)

@@ -437,9 +437,7 @@ Partial Public Class CSensorTrend
                             ' DoEvents lets other UI events, including further update calls, run
                             ' inside this loop. A call that changed the chart meanwhile has left
                             ' it in its own state, which is kept.
-                            Dim plottedCount As Integer = m_TrendCtrl.Count
-                            Application.DoEvents()
-                            If m_TrendCtrl.Count <> plottedCount Then Exit Sub
+                            If Not m_TrendCtrl.DoEventsKeepsPoints() Then Exit Sub
                         End If
                     End If
                 Next

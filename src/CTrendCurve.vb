@@ -290,6 +290,17 @@ Partial Public Class CTrendCurve
         End Get
     End Property
 
+    ''' <summary>
+    ''' Lets pending window messages run, as an append loop does between points. Returns False
+    ''' when an update that ran meanwhile changed the number of points, so the loop stops and
+    ''' leaves the curve as that update set it.
+    ''' </summary>
+    Public Function DoEventsKeepsPoints() As Boolean
+        Dim plottedCount As Integer = Count
+        Application.DoEvents()
+        Return Count = plottedCount
+    End Function
+
     Public Property YMin() As Double
         Get
             Return Chart1.ChartArea.AxisY.Min

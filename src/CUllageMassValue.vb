@@ -396,9 +396,7 @@ Public Class CUllageMassValue
                                     New Double() {UnitConversionForTrendControls.ConvertMassUnitToTargetUnit(nextdata.MeasurementValues.UllageMassUnitCode, unitcode, nextdata.MeasurementValues.UllageMassValue)})
                                 ' This lets the window keep handling messages while a long history
                                 ' is added point by point.
-                                Dim plottedCount As Integer = m_TrendCtrl.Count
-                                Application.DoEvents()
-                                If m_TrendCtrl.Count <> plottedCount Then Exit Sub
+                                If Not m_TrendCtrl.DoEventsKeepsPoints() Then Exit Sub
                             End If
                         End If
                     Next

@@ -379,9 +379,7 @@ Public Class CUllageVolumeValue
                                     New Double() {UnitConversionForTrendControls.ConvertVolumeUnitToTargetUnit(nextdata.MeasurementValues.UllageVolumeUnitCode, unitcode, nextdata.MeasurementValues.UllageVolumeValue)})
                                 ' The window keeps processing messages while a long history is
                                 ' added point by point.
-                                Dim plottedCount As Integer = m_TrendCtrl.Count
-                                Application.DoEvents()
-                                If m_TrendCtrl.Count <> plottedCount Then Exit Sub
+                                If Not m_TrendCtrl.DoEventsKeepsPoints() Then Exit Sub
                             End If
                         End If
                     Next

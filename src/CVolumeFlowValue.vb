@@ -222,9 +222,7 @@ Public Class CVolumeFlowValue
                                 ' Lets pending window messages run between points so the
                                 ' window keeps painting during a long rebuild. Other event
                                 ' handlers may run before the loop finishes.
-                                Dim plottedCount As Integer = m_TrendCtrl.Count
-                                Application.DoEvents()
-                                If m_TrendCtrl.Count <> plottedCount Then Exit Sub
+                                If Not m_TrendCtrl.DoEventsKeepsPoints() Then Exit Sub
                             End If
 
                         Next

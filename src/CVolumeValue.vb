@@ -314,9 +314,7 @@ Public Class CVolumeValue
                                                               New Double() {UnitConversionForTrendControls.ConvertVolumeUnitToTargetUnit(.MeasurementValues.VolumeUnitCode, unitcode, .MeasurementValues.VolumeValue)})
                                         ' This keeps the window responsive while the whole history
                                         ' is converted and added.
-                                        Dim plottedCount As Integer = m_TrendCtrl.Count
-                                        Application.DoEvents()
-                                        If m_TrendCtrl.Count <> plottedCount Then Exit Sub
+                                        If Not m_TrendCtrl.DoEventsKeepsPoints() Then Exit Sub
                                     End With
                                 End If
                             Next

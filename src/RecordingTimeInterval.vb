@@ -191,9 +191,7 @@ Public Class RecordingTimeInterval
                             m_TrendCtrl.AddValues(l_CurrentTrendData.TimeStamp, _
                                                   New Double() {l_LengthInMs / 1000.0})
 
-                            Dim plottedCount As Integer = m_TrendCtrl.Count
-                            Application.DoEvents()
-                            If m_TrendCtrl.Count <> plottedCount Then Exit Sub
+                            If Not m_TrendCtrl.DoEventsKeepsPoints() Then Exit Sub
                         End If
 
                     End If
