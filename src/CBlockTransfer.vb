@@ -362,6 +362,18 @@ Public Class CBlockTransfer
     End Sub 'ResetPort
 
     ''' <summary>
+    ''' Resets the next listed port, or opens the port again after the last one.
+    ''' </summary>
+    Private Sub ResetNextPortOrOpenPort()
+        If m_IndexOfCurrentlyResettingPort < m_AllPossiblePorts.Length - 1 Then
+            m_IndexOfCurrentlyResettingPort += 1
+            ResetPort()
+        Else
+            OpenPort()
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Close port.
     ''' </summary>
     ''' <remarks></remarks>
@@ -571,12 +583,7 @@ Public Class CBlockTransfer
             Case eCurrentState.ResetPort
                 If m_TransactionManager.AreReadItemsAllUpdated() Then
                     ' After the last listed port has been reset, the port is opened again.
-                    If m_IndexOfCurrentlyResettingPort < m_AllPossiblePorts.Length - 1 Then
-                        m_IndexOfCurrentlyResettingPort += 1
-                        ResetPort()
-                    Else
-                        OpenPort()
-                    End If
+                    ResetNextPortOrOpenPort()
                 End If
 
             Case eCurrentState.ReadBlocks
@@ -730,12 +737,7 @@ Public Class CBlockTransfer
                     If a_args.ResponseCode.Length > 0 AndAlso ((a_args.ResponseCode(0) = CMD_111_RESP_CODE_PORT_IN_USE) Or (a_args.ResponseCode(0) = CMD_111_RESP_CODE_ALL_PORTS_IN_USE)) Then
                         'continue with the next port, or open the port again after the last one
                         m_ICommunication.abortAllAsync()
-                        If m_IndexOfCurrentlyResettingPort < m_AllPossiblePorts.Length - 1 Then
-                            m_IndexOfCurrentlyResettingPort += 1
-                            ResetPort()
-                        Else
-                            OpenPort()
-                        End If
+                        ResetNextPortOrOpenPort()
                     Else
                         AbortCommunication(True)
                         ' After this the ports on the device are not closed, because only the

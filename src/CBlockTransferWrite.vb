@@ -221,6 +221,18 @@ Public Class CBlockTransferWrite
 
         m_ICommunication.readAsyncGroup(CMD_111_REQUEST_COMM_ITEMS, CMD_111_REQUEST_COMM_ITEMS_VALUES, CMD_111_REQUESTED_COMM_ITEMS)
     End Sub
+
+    ''' <summary>
+    ''' Resets the next listed port, or opens the port again after the last one.
+    ''' </summary>
+    Private Sub ResetNextPortOrOpenPort()
+        If m_IndexOfCurrentlyResettingPort < m_AllPossiblePorts.Length - 1 Then
+            m_IndexOfCurrentlyResettingPort += 1
+            ResetPort()
+        Else
+            OpenPort()
+        End If
+    End Sub
 #End Region
 
 #Region "Close Port"
@@ -390,12 +402,7 @@ Public Class CBlockTransferWrite
                 If m_TransactionManager.AreReadItemsAllUpdated Then
                     ' Ports are reset one by one in list order. After the last one, the port
                     ' for this sequence is opened again.
-                    If m_IndexOfCurrentlyResettingPort < m_AllPossiblePorts.Length - 1 Then
-                        m_IndexOfCurrentlyResettingPort += 1
-                        ResetPort()
-                    Else
-                        OpenPort()
-                    End If
+                    ResetNextPortOrOpenPort()
                 End If
             Case eCurrentState.WriteBlocks
                 If m_TransactionManager.AreReadItemsAllUpdated Then
@@ -458,12 +465,7 @@ Public Class CBlockTransferWrite
                             'If this occurs the Port is certainly already reset
                             m_TransactionManager.UpdateReadTransaction(a_args.Item, Nothing)
                             If m_TransactionManager.AreReadItemsAllUpdated Then
-                                If m_IndexOfCurrentlyResettingPort < m_AllPossiblePorts.Length - 1 Then
-                                    m_IndexOfCurrentlyResettingPort += 1
-                                    ResetPort()
-                                Else
-                                    OpenPort()
-                                End If
+                                ResetNextPortOrOpenPort()
                             End If
                         Else
                             AbortCommunication(True)
