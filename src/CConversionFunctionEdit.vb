@@ -1114,12 +1114,12 @@ Partial Public Class CConversionFunctionEdit
 
         Dim result As DialogResult = AppEnvironment.ShowMessage(Translator.GetEntry(FunctionArguments(startindex + REMOVE_TABLE_QUESTION).Value), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
 
-        ' The completion handler reads this to run the delete after the helper read and reset. The
-        ' full delete path is: read help parameters, reset them, delete the table, then restore
-        ' them.
-        m_UserAction = UserAction.DeleteTable
-
         If result = DialogResult.Yes Then
+
+            ' The completion handler reads this to run the delete after the helper read and reset.
+            ' The full delete path is: read help parameters, reset them, delete the table, then
+            ' restore them.
+            m_UserAction = UserAction.DeleteTable
 
             Me.ButtonRemoveTable.Enabled = False
 
@@ -1994,9 +1994,11 @@ Partial Public Class CConversionFunctionEdit
         End If
 
         ' The two checks are independent. A failure during activation, sending, the final flag
-        ' read, or a helper reset or restore ends the write and enables all buttons.
+        ' read, the delete command, or a helper reset or restore ends the write and enables all
+        ' buttons.
         If (Me.m_ComState = MyStateMachine.ActivateTable _
                    Or Me.m_ComState = MyStateMachine.SendDataPairs _
+                   Or Me.m_ComState = MyStateMachine.DeleteTable _
                    Or Me.m_ComState = MyStateMachine.UpdateSelectConversionAndConversionValidAfterWriting _
                    Or Me.m_conversionTableHelper.CurrentState = ConversionTableHelper.State.Restore _
                    Or Me.m_conversionTableHelper.CurrentState = ConversionTableHelper.State.Reset) Then

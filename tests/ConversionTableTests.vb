@@ -194,6 +194,32 @@ Public Class ConversionTableTests
     End Sub
 
     <Fact>
+    Public Sub ConversionEditTable_NoToTheRemoveQuestionLeavesTheTableToTheNextRead()
+        Dim l_Host As Host = NewHost()
+        ' A host that hands in arguments for the helper reset around the table's exchanges.
+        l_Host.Data.Jobs("ConversionEditTable").AddRange({"CURRENT_OUTPUT_START", "@8050", "CURRENT_OUTPUT_END"})
+        Dim l_Form As Form = Show(l_Host, "ConversionEditTable")
+        l_Host.Environment.Answers.Enqueue(DialogResult.No)
+        Click(l_Form, "ButtonRemoveTable")
+        ReadTable(l_Form)
+        Assert.Equal({"0/0", "5/500"}, Table(l_Host).PairTexts())
+        Assert.Equal({"0/0", "5/500"}, {Row(EditGrid(l_Form), 1), Row(EditGrid(l_Form), 2)})
+        CloseForm(l_Form)
+    End Sub
+
+    <Fact>
+    Public Sub ConversionEditTable_AFailedRemoveEndsTheDelete()
+        Dim l_Host As Host = NewHost()
+        Dim l_Form As Form = Show(l_Host, "ConversionEditTable")
+        ReadTable(l_Form)
+        l_Host.Device.Behaviours.Add(New FailingItem With {.Item = "ConversionTableType"})
+        Click(l_Form, "ButtonRemoveTable")
+        Assert.True(WaitFor(Function() Find(Of Button)(l_Form, "ButtonRemoveTable").Enabled))
+        Assert.False(l_Host.Device.IsConnected)
+        CloseForm(l_Form)
+    End Sub
+
+    <Fact>
     Public Sub ConversionEditTable_ExportsTheTableToCsvAndImportsItAgain()
         WithFixedFile(".csv",
             Sub(a_File As String)

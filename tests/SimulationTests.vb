@@ -314,21 +314,6 @@ Public Class SimulationTests
         End Using
     End Sub
 
-    ''' <summary>The device answers an item with an error response.</summary>
-    Private Class FailingItem
-        Implements IDeviceBehaviour
-
-        Public Item As String
-
-        Public Sub AfterWrite(ByVal a_Device As DeviceStandIn, ByVal a_Items() As String, ByVal a_Values() As String) Implements IDeviceBehaviour.AfterWrite
-        End Sub
-
-        Public Function BeforeRead(ByVal a_Device As DeviceStandIn, ByVal a_Item As String) As Byte Implements IDeviceBehaviour.BeforeRead
-            Return If(a_Item = Item, CByte(7), CByte(0))
-        End Function
-
-    End Class
-
     ''' <summary>
     ''' A failed read at the start leaves the screen disabled with the start-failed message; a failed
     ''' simulation write shows the communication message and leaves the screen usable, not active.

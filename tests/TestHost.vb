@@ -1,4 +1,5 @@
-' Test helpers: a scripted host stand-in, and waiting while the UI thread's messages run.
+' Test helpers: a scripted host stand-in, waiting while the UI thread's messages run, and a device
+' item that answers with an error.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Module TestHost
@@ -24,3 +25,18 @@ Public Module TestHost
     End Function
 
 End Module
+
+''' <summary>The device answers an item with an error response.</summary>
+Public Class FailingItem
+    Implements IDeviceBehaviour
+
+    Public Item As String
+
+    Public Sub AfterWrite(ByVal a_Device As DeviceStandIn, ByVal a_Items() As String, ByVal a_Values() As String) Implements IDeviceBehaviour.AfterWrite
+    End Sub
+
+    Public Function BeforeRead(ByVal a_Device As DeviceStandIn, ByVal a_Item As String) As Byte Implements IDeviceBehaviour.BeforeRead
+        Return If(a_Item = Item, CByte(7), CByte(0))
+    End Function
+
+End Class
