@@ -11,7 +11,8 @@ Imports IKS.Conversion
 ''' Wizard page that talks to the device through a chain of asynchronous reads and writes. Each step
 ''' stores the reply it expects in m_MyState and then starts a transaction.
 ''' UserControl_CommTransactionsFinished picks the next step from that state. Closing is signalled
-''' through OnReadyToBeClosed, either from the read-all callback or from the error handler.
+''' through OnReadyToBeClosed, from the read-all callback, the error handler, or any step that ends
+''' the sequence early.
 ''' </summary>
 Public Class CWizardParameterViewWithCommunication
 
@@ -194,6 +195,7 @@ Public Class CWizardParameterViewWithCommunication
     'in a first step, we need to find out, if the function is running
     If ICommunication Is Nothing Then
       ResetStateMashine()
+      OnReadyToBeClosed()
       Exit Sub
     End If
     'as the first step check if the function is already running in the device
@@ -249,6 +251,7 @@ Public Class CWizardParameterViewWithCommunication
 
     If ICommunication Is Nothing Then
       ResetStateMashine()
+      OnReadyToBeClosed()
       Exit Sub
     End If
 
@@ -266,6 +269,7 @@ Public Class CWizardParameterViewWithCommunication
 
     If ICommunication Is Nothing Then
       ResetStateMashine()
+      OnReadyToBeClosed()
       Exit Sub
     End If
 
@@ -301,7 +305,7 @@ Public Class CWizardParameterViewWithCommunication
       End While
       m_StepsWaitedForFunctionTermination += 1   ' wait exactly max x steps
       If (m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
-        ResetStateMashine() : Exit Sub
+        ResetStateMashine() : OnReadyToBeClosed() : Exit Sub
       End If
       CreateCommunication_CheckIfFunctionTerminatingRunning()
       Exit Sub
@@ -313,6 +317,7 @@ Public Class CWizardParameterViewWithCommunication
     End If
     'something went wrong..
     ResetStateMashine()
+    OnReadyToBeClosed()
   End Sub
 
   ''' <summary>
@@ -333,6 +338,7 @@ Public Class CWizardParameterViewWithCommunication
 
     If ICommunication Is Nothing Then
       ResetStateMashine()
+      OnReadyToBeClosed()
       Exit Sub
     End If
 
@@ -364,6 +370,7 @@ Public Class CWizardParameterViewWithCommunication
 
     If ICommunication Is Nothing Then
       ResetStateMashine()
+      OnReadyToBeClosed()
       Exit Sub
     End If
 
@@ -400,7 +407,7 @@ Public Class CWizardParameterViewWithCommunication
       End While
       m_StepsWaitedForFunctionTermination += 1   ' wait exactly max x steps
       If (m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
-        ResetStateMashine() : Exit Sub
+        ResetStateMashine() : OnReadyToBeClosed() : Exit Sub
       End If
       AbortCommunication_CheckIfFunctionIsRunning()
       Exit Sub
@@ -432,6 +439,7 @@ Public Class CWizardParameterViewWithCommunication
 
     If ICommunication Is Nothing Then
       ResetStateMashine()
+      OnReadyToBeClosed()
       Exit Sub
     End If
 
@@ -488,7 +496,7 @@ Public Class CWizardParameterViewWithCommunication
       End While
       m_StepsWaitedForFunctionTermination += 1   ' wait exactly max x steps
       If (m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
-        ResetStateMashine() : Exit Sub
+        ResetStateMashine() : OnReadyToBeClosed() : Exit Sub
       End If
       AbortCommunication_CheckFunctionResetState()
       Exit Sub
@@ -503,6 +511,7 @@ Public Class CWizardParameterViewWithCommunication
 
     If ICommunication Is Nothing Then
       ResetStateMashine()
+      OnReadyToBeClosed()
       Exit Sub
     End If
 

@@ -398,9 +398,24 @@ Public Class DeviceFunctionTests
         Dim l_Form As Form = Show(l_Host, "WizardParameterViewWithCommunication")
         Dim l_Answers As Integer = 0
         AddHandler CType(Page(l_Form), CJaldetoAuxPrivateGUIComm).CommTransactionsFinished, Sub() l_Answers += 1
+        Dim l_Ready As Boolean = False
+        AddHandler CType(Page(l_Form), CWizardParameterView).ReadyToBeClosed, Sub(s, e) l_Ready = True
         l_Form.Close()
         ' The state read, the start write, then six busy reads with a wait after each.
         Assert.Equal(8, l_Answers)
+        Assert.True(l_Ready)
+        l_Form.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub WizardParameterViewWithCommunication_OfflineReportsReadyToBeClosed()
+        Dim l_Host As Host = NewHost(False)
+        l_Host.PrepareTimeout = 800
+        Dim l_Form As Form = Show(l_Host, "WizardParameterViewWithCommunication")
+        Dim l_Ready As Boolean = False
+        AddHandler CType(Page(l_Form), CWizardParameterView).ReadyToBeClosed, Sub(s, e) l_Ready = True
+        l_Form.Close()
+        Assert.True(l_Ready)
         l_Form.Dispose()
     End Sub
 
