@@ -103,11 +103,11 @@ Public Class CTankViewDistance
             ICommunication.abortAllAsync()
             ICommunication.closeConnection()
             ComCreated = False
-            If Not FunctionArguments.Item(SUPPRESS_FRAME_MESSAGES_INDEX) Is Nothing Then
-                ' Undoes the value 1 written in the constructor and reports the change.
-                FunctionArguments.Item(SUPPRESS_FRAME_MESSAGES_INDEX).IntValue = 0
-                RaiseUpdateDataEvent()
-            End If
+        End If
+        If Not FunctionArguments.Item(SUPPRESS_FRAME_MESSAGES_INDEX) Is Nothing Then
+            ' Undoes the value 1 written in the constructor and reports the change.
+            FunctionArguments.Item(SUPPRESS_FRAME_MESSAGES_INDEX).IntValue = 0
+            RaiseUpdateDataEvent()
         End If
         MyBase.Close()
         Return True

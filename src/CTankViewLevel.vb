@@ -105,11 +105,11 @@ Public Class CTankViewLevel
             ICommunication.abortAllAsync()
             ICommunication.closeConnection()
             ComCreated = False
-            If Not FunctionArguments.Item(SUPPRESS_FRAME_MESSAGES_INDEX) Is Nothing Then
-                ' Resets the flag the constructor set to 1 and publishes it to the host.
-                FunctionArguments.Item(SUPPRESS_FRAME_MESSAGES_INDEX).IntValue = 0
-                RaiseUpdateDataEvent()
-            End If
+        End If
+        If Not FunctionArguments.Item(SUPPRESS_FRAME_MESSAGES_INDEX) Is Nothing Then
+            ' Resets the flag the constructor set to 1 and publishes it to the host.
+            FunctionArguments.Item(SUPPRESS_FRAME_MESSAGES_INDEX).IntValue = 0
+            RaiseUpdateDataEvent()
         End If
         MyBase.Close()
         Return True

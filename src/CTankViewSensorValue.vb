@@ -178,12 +178,11 @@ Partial Public Class CTankViewSensorValue
       ICommunication.abortAllAsync()
       ICommunication.closeConnection()
       ComCreated = False
-      ' The suppression flag is reset and published only if this control had opened the
-      ' connection.
-      If Me.FunctionArguments(SUPPRESS_FRAME_MESSAGES_INDEX) IsNot Nothing Then
-        Me.FunctionArguments(SUPPRESS_FRAME_MESSAGES_INDEX).IntValue = 0
-        RaiseUpdateDataEvent()
-      End If
+    End If
+    ' The suppression flag is reset and published, also when no connection was opened.
+    If Me.FunctionArguments(SUPPRESS_FRAME_MESSAGES_INDEX) IsNot Nothing Then
+      Me.FunctionArguments(SUPPRESS_FRAME_MESSAGES_INDEX).IntValue = 0
+      RaiseUpdateDataEvent()
     End If
 
     MyBase.Close()

@@ -155,23 +155,23 @@ Public Class CTankViewUllageVolumeMassLinDistance
     Public Overrides Function Close() As Boolean
 
         ' The retry timer is stopped before communication is aborted and closed, so no retry
-        ' starts new reads during closing. The steps only run if a connection was opened.
+        ' starts new reads during closing. Abort and close only run if a connection was opened.
         SyncLock messagesLock
+            If (Me.m_CommErrorRetryTimer IsNot Nothing) Then
+                Call Me.m_CommErrorRetryTimer.Stop()
+            End If
             If ComCreated Then
-                If (Me.m_CommErrorRetryTimer IsNot Nothing) Then
-                    Call Me.m_CommErrorRetryTimer.Stop()
-                End If
                 If MyBase.ICommunication IsNot Nothing Then
                     Call MyBase.ICommunication.abortAllAsync()
                 End If
                 If MyBase.ICommunication IsNot Nothing Then
                     Call MyBase.ICommunication.closeConnection()
                 End If
-                If (MyBase.FunctionArguments IsNot Nothing) AndAlso (MyBase.FunctionArguments(SUPPRESS_FRAME_MESSAGES_INDEX) IsNot Nothing) Then
-                    MyBase.FunctionArguments(SUPPRESS_FRAME_MESSAGES_INDEX).IntValue = 0
-                    Call Me.RaiseUpdateDataEvent()
-                End If
                 ComCreated = False
+            End If
+            If (MyBase.FunctionArguments IsNot Nothing) AndAlso (MyBase.FunctionArguments(SUPPRESS_FRAME_MESSAGES_INDEX) IsNot Nothing) Then
+                MyBase.FunctionArguments(SUPPRESS_FRAME_MESSAGES_INDEX).IntValue = 0
+                Call Me.RaiseUpdateDataEvent()
             End If
         End SyncLock
 

@@ -156,30 +156,30 @@ Public Class CTankViewVolumeMassLinLevel
 
     '-------------------------------------------------------------------------------------------------
     Public Overrides Function Close() As Boolean
-        If ComCreated Then
-            ' Close communication in case of closing the dtm running in
-            ' this function to ensure closing it anyway
-            '---------------------------------------------------------------------------------------------
-            SyncLock messagesLock
-                ' The timer is stopped before the connection is aborted and closed, so a pending
-                ' retry cannot start a new read during teardown.
-                If Not m_CommErrorRetryTimer Is Nothing Then
-                    m_CommErrorRetryTimer.Stop()
-                End If
+        SyncLock messagesLock
+            ' The timer is stopped before the connection is aborted and closed, so a pending
+            ' retry cannot start a new read during teardown.
+            If Not m_CommErrorRetryTimer Is Nothing Then
+                m_CommErrorRetryTimer.Stop()
+            End If
+            If ComCreated Then
+                ' Close communication in case of closing the dtm running in
+                ' this function to ensure closing it anyway
+                '---------------------------------------------------------------------------------------------
                 If Not ICommunication Is Nothing Then
                     ICommunication.abortAllAsync()
                 End If
                 If Not ICommunication Is Nothing Then
                     ICommunication.closeConnection()
                 End If
+            End If
 
-                ' Set suppress frame messages
-                If Not FunctionArguments Is Nothing AndAlso Not FunctionArguments(SUPPRESS_FRAME_MESSAGES_INDEX) Is Nothing Then
-                    FunctionArguments(SUPPRESS_FRAME_MESSAGES_INDEX).IntValue = 0
-                    RaiseUpdateDataEvent()
-                End If
-            End SyncLock
-        End If
+            ' Set suppress frame messages
+            If Not FunctionArguments Is Nothing AndAlso Not FunctionArguments(SUPPRESS_FRAME_MESSAGES_INDEX) Is Nothing Then
+                FunctionArguments(SUPPRESS_FRAME_MESSAGES_INDEX).IntValue = 0
+                RaiseUpdateDataEvent()
+            End If
+        End SyncLock
         MyBase.Close()
         Return True
     End Function

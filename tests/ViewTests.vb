@@ -230,6 +230,23 @@ Public Class ViewTests
         l_Form.Dispose()
     End Sub
 
+    <Theory>
+    <InlineData("TankViewDistance")>
+    <InlineData("TankViewLevel")>
+    <InlineData("TankViewSensorValue")>
+    <InlineData("TankViewVolumeMassLinLevel")>
+    <InlineData("TankViewUllageVolumeMassLinDistance")>
+    Public Sub TankViews_ClosingOfflineStopsTheRetryAndEndsTheSuppression(ByVal a_Job As String)
+        Dim l_Host As Host = NewHost(False)
+        Dim l_Form As Form = Nothing
+        Dim l_View = Show(l_Host, a_Job, l_Form)
+        Assert.Equal(1, l_Host.Arguments(0).IntValue)
+        l_Form.Close()
+        Assert.False(CType(Field(l_View, "m_CommErrorRetryTimer"), Timers.Timer).Enabled)
+        Assert.Equal(0, l_Host.Arguments(0).IntValue)
+        l_Form.Dispose()
+    End Sub
+
 #End Region
 
 #Region "Measurement page"
