@@ -604,11 +604,21 @@ Partial Class CSimulationBaseComm
                         MessageBoxButtons.YesNo, MessageBoxIcon.Question, _
                         MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
 
-                        ' Stop it
-                        StopSimulation()
+                        ' Stop it: a pending write is answered first, so that the stop can
+                        ' start; the connection is closed once the stop is answered too.
+                        Do While m_State = eState.SetSimulationValue Or m_State = eState.StopSimulation
+                            System.Threading.Thread.Sleep(50)
+                            System.Windows.Forms.Application.DoEvents()
+                        Loop
+                        If m_SimulationActive AndAlso StopSimulation() Then
+                            Do While m_State = eState.StopSimulation
+                                System.Threading.Thread.Sleep(50)
+                                System.Windows.Forms.Application.DoEvents()
+                            Loop
+                        End If
 
                         ' Close connection
-                        If Not ICommunication Is Nothing Then
+                        If m_ConnectionState AndAlso Not ICommunication Is Nothing Then
                             ICommunication.closeConnection()
                         End If
 

@@ -405,10 +405,19 @@ Partial Friend Class CSimulationBaseCommConversionTable
                                    MessageBoxDefaultButton.Button2)
 
                     If Res = DialogResult.Yes Then
-                        ' The return value is not checked. The connection is closed right after,
-                        ' without waiting for the write to complete.
-                        StopSimulation()
-                        If Not (ICommunication Is Nothing) Then
+                        ' A pending write is answered first, so that the stop can start; the
+                        ' connection is closed once the stop is answered too.
+                        Do While m_State = eState.SetSimulationValue Or m_State = eState.StopSimulation
+                            System.Threading.Thread.Sleep(50)
+                            System.Windows.Forms.Application.DoEvents()
+                        Loop
+                        If m_SimulationActive AndAlso StopSimulation() Then
+                            Do While m_State = eState.StopSimulation
+                                System.Threading.Thread.Sleep(50)
+                                System.Windows.Forms.Application.DoEvents()
+                            Loop
+                        End If
+                        If m_ConnectionState AndAlso Not (ICommunication Is Nothing) Then
                             ICommunication.closeConnection()
                         End If
 

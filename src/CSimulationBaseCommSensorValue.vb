@@ -340,8 +340,19 @@ Partial Class CSimulationBaseCommSensorValue
                     ' The default button is No, so confirming with Enter keeps the panel open with
                     ' the simulation running.
                     If AppEnvironment.ShowMessage(Translator.GetEntry(NAME_MESSAGE_SIMULATION_STILL_RUNNING), Translator.GetEntry(NAME_CAPTION_SIMULATION), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
-                        StopSimulation()
-                        If ICommunication IsNot Nothing Then
+                        ' A pending write is answered first, so that the stop can start; the
+                        ' connection is closed once the stop is answered too.
+                        Do While m_State = eState.SetSimulationValue Or m_State = eState.StopSimulation
+                            System.Threading.Thread.Sleep(50)
+                            System.Windows.Forms.Application.DoEvents()
+                        Loop
+                        If m_SimulationActive AndAlso StopSimulation() Then
+                            Do While m_State = eState.StopSimulation
+                                System.Threading.Thread.Sleep(50)
+                                System.Windows.Forms.Application.DoEvents()
+                            Loop
+                        End If
+                        If m_ConnectionState AndAlso ICommunication IsNot Nothing Then
                             ICommunication.closeConnection()
                         End If
                         If FunctionArguments IsNot Nothing AndAlso FunctionArguments(PARAM_SUPPRESS_FRAME_MESSAGES) IsNot Nothing Then

@@ -314,6 +314,26 @@ Public Class SimulationTests
         End Using
     End Sub
 
+    ''' <summary>Yes to the closing question right after a Set: the Set is answered, then the stop is sent.</summary>
+    <Theory>
+    <InlineData("DistanceSimulation", 1)>
+    <InlineData("SensorValueSimulation", 5)>
+    <InlineData("VolumeMassLengthSimulation", 2)>
+    Public Sub ClosingRightAfterASetStillStopsTheSimulation(ByVal a_Job As String, ByVal a_Code As Integer)
+        Using l_Screen As New Screen(a_Job)
+            l_Screen.WaitReady()
+            l_Screen.ClickStartStop()
+            Assert.True(WaitFor(Function() IsSimulated(l_Screen.Host, a_Code) AndAlso l_Screen.Control.Enabled))
+            l_Screen.SetValue("3")
+            l_Screen.Host.Environment.Answers.Enqueue(DialogResult.Yes)
+            l_Screen.Form.Close()
+            Assert.False(l_Screen.Form.Visible)
+            l_Screen.Host.HandleQueuedAnswers()
+            Assert.False(IsSimulated(l_Screen.Host, a_Code))
+            Assert.False(l_Screen.Host.Device.IsConnected)
+        End Using
+    End Sub
+
     ''' <summary>
     ''' A failed read at the start leaves the screen disabled with the start-failed message; a failed
     ''' simulation write shows the communication message and leaves the screen usable, not active.
