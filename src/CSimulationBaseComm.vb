@@ -606,15 +606,9 @@ Partial Class CSimulationBaseComm
 
                         ' Stop it: a pending write is answered first, so that the stop can
                         ' start; the connection is closed once the stop is answered too.
-                        Do While m_State = eState.SetSimulationValue Or m_State = eState.StopSimulation
-                            System.Threading.Thread.Sleep(50)
-                            System.Windows.Forms.Application.DoEvents()
-                        Loop
+                        SimpleHelpFunctions.WaitWhile(Function() m_State = eState.SetSimulationValue Or m_State = eState.StopSimulation)
                         If m_SimulationActive AndAlso StopSimulation() Then
-                            Do While m_State = eState.StopSimulation
-                                System.Threading.Thread.Sleep(50)
-                                System.Windows.Forms.Application.DoEvents()
-                            Loop
+                            SimpleHelpFunctions.WaitWhile(Function() m_State = eState.StopSimulation)
                         End If
 
                         ' Close connection

@@ -407,15 +407,9 @@ Partial Friend Class CSimulationBaseCommConversionTable
                     If Res = DialogResult.Yes Then
                         ' A pending write is answered first, so that the stop can start; the
                         ' connection is closed once the stop is answered too.
-                        Do While m_State = eState.SetSimulationValue Or m_State = eState.StopSimulation
-                            System.Threading.Thread.Sleep(50)
-                            System.Windows.Forms.Application.DoEvents()
-                        Loop
+                        SimpleHelpFunctions.WaitWhile(Function() m_State = eState.SetSimulationValue Or m_State = eState.StopSimulation)
                         If m_SimulationActive AndAlso StopSimulation() Then
-                            Do While m_State = eState.StopSimulation
-                                System.Threading.Thread.Sleep(50)
-                                System.Windows.Forms.Application.DoEvents()
-                            Loop
+                            SimpleHelpFunctions.WaitWhile(Function() m_State = eState.StopSimulation)
                         End If
                         If m_ConnectionState AndAlso Not (ICommunication Is Nothing) Then
                             ICommunication.closeConnection()

@@ -342,15 +342,9 @@ Partial Class CSimulationBaseCommSensorValue
                     If AppEnvironment.ShowMessage(Translator.GetEntry(NAME_MESSAGE_SIMULATION_STILL_RUNNING), Translator.GetEntry(NAME_CAPTION_SIMULATION), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
                         ' A pending write is answered first, so that the stop can start; the
                         ' connection is closed once the stop is answered too.
-                        Do While m_State = eState.SetSimulationValue Or m_State = eState.StopSimulation
-                            System.Threading.Thread.Sleep(50)
-                            System.Windows.Forms.Application.DoEvents()
-                        Loop
+                        SimpleHelpFunctions.WaitWhile(Function() m_State = eState.SetSimulationValue Or m_State = eState.StopSimulation)
                         If m_SimulationActive AndAlso StopSimulation() Then
-                            Do While m_State = eState.StopSimulation
-                                System.Threading.Thread.Sleep(50)
-                                System.Windows.Forms.Application.DoEvents()
-                            Loop
+                            SimpleHelpFunctions.WaitWhile(Function() m_State = eState.StopSimulation)
                         End If
                         If m_ConnectionState AndAlso ICommunication IsNot Nothing Then
                             ICommunication.closeConnection()

@@ -2,9 +2,21 @@ Imports IKS.DTM.PrivateFunctions
 
 
 ''' <summary>
-''' Shared helpers for argument lookup, string tables, byte conversion and spectrum packing.
+''' Shared helpers for argument lookup, string tables, byte conversion, spectrum packing and
+''' waiting with the UI running.
 ''' </summary>
 Public Class SimpleHelpFunctions
+
+    ''' <summary>
+    ''' Runs the UI thread's messages, in 50 ms steps, while the condition holds; an answer that
+    ''' arrives as a posted message can end the wait.
+    ''' </summary>
+    Public Shared Sub WaitWhile(ByVal a_Condition As Func(Of Boolean))
+        Do While a_Condition()
+            System.Threading.Thread.Sleep(50)
+            System.Windows.Forms.Application.DoEvents()
+        Loop
+    End Sub
 
     Public Shared Function ArgIndex(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal ParamValue As String) As Integer
 
