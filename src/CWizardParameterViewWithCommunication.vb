@@ -11,8 +11,7 @@ Imports IKS.Conversion
 ''' Wizard page that talks to the device through a chain of asynchronous reads and writes. Each step
 ''' stores the reply it expects in m_MyState and then starts a transaction.
 ''' UserControl_CommTransactionsFinished picks the next step from that state. Closing is signalled
-''' through OnReadyToBeClosed, from the read-all callback, the error handler, or any step that ends
-''' the sequence early.
+''' through OnReadyToBeClosed, which ResetStateMashine calls wherever the sequence ends.
 ''' </summary>
 Public Class CWizardParameterViewWithCommunication
 
@@ -126,10 +125,11 @@ Public Class CWizardParameterViewWithCommunication
 
   ''' <summary>
   ''' Going back to DoNothing makes later finished events do nothing and allows a new sequence to
-  ''' start.
+  ''' start. Every call ends the close sequence, so the page then reports that it may close.
   ''' </summary>
   Private Sub ResetStateMashine()
     m_MyState = MyStateMachine.DoNothing
+    OnReadyToBeClosed()
   End Sub
 
   ''' <summary>
@@ -195,7 +195,6 @@ Public Class CWizardParameterViewWithCommunication
     'in a first step, we need to find out, if the function is running
     If ICommunication Is Nothing Then
       ResetStateMashine()
-      OnReadyToBeClosed()
       Exit Sub
     End If
     'as the first step check if the function is already running in the device
@@ -251,7 +250,6 @@ Public Class CWizardParameterViewWithCommunication
 
     If ICommunication Is Nothing Then
       ResetStateMashine()
-      OnReadyToBeClosed()
       Exit Sub
     End If
 
@@ -269,7 +267,6 @@ Public Class CWizardParameterViewWithCommunication
 
     If ICommunication Is Nothing Then
       ResetStateMashine()
-      OnReadyToBeClosed()
       Exit Sub
     End If
 
@@ -305,7 +302,7 @@ Public Class CWizardParameterViewWithCommunication
       End While
       m_StepsWaitedForFunctionTermination += 1   ' wait exactly max x steps
       If (m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
-        ResetStateMashine() : OnReadyToBeClosed() : Exit Sub
+        ResetStateMashine() : Exit Sub
       End If
       CreateCommunication_CheckIfFunctionTerminatingRunning()
       Exit Sub
@@ -317,7 +314,6 @@ Public Class CWizardParameterViewWithCommunication
     End If
     'something went wrong..
     ResetStateMashine()
-    OnReadyToBeClosed()
   End Sub
 
   ''' <summary>
@@ -338,7 +334,6 @@ Public Class CWizardParameterViewWithCommunication
 
     If ICommunication Is Nothing Then
       ResetStateMashine()
-      OnReadyToBeClosed()
       Exit Sub
     End If
 
@@ -370,7 +365,6 @@ Public Class CWizardParameterViewWithCommunication
 
     If ICommunication Is Nothing Then
       ResetStateMashine()
-      OnReadyToBeClosed()
       Exit Sub
     End If
 
@@ -407,7 +401,7 @@ Public Class CWizardParameterViewWithCommunication
       End While
       m_StepsWaitedForFunctionTermination += 1   ' wait exactly max x steps
       If (m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
-        ResetStateMashine() : OnReadyToBeClosed() : Exit Sub
+        ResetStateMashine() : Exit Sub
       End If
       AbortCommunication_CheckIfFunctionIsRunning()
       Exit Sub
@@ -439,7 +433,6 @@ Public Class CWizardParameterViewWithCommunication
 
     If ICommunication Is Nothing Then
       ResetStateMashine()
-      OnReadyToBeClosed()
       Exit Sub
     End If
 
@@ -459,12 +452,10 @@ Public Class CWizardParameterViewWithCommunication
     If String.IsNullOrEmpty(a_strErrorMsg) = False Then
       'an Error during communication
       ResetStateMashine()
-      OnReadyToBeClosed()
       Exit Sub
     End If
     If a_nProgressPercent >= 100 Then
       ResetStateMashine()
-      OnReadyToBeClosed()
     End If
   End Sub
   Private Sub PerformReadAllParameters()
@@ -496,7 +487,7 @@ Public Class CWizardParameterViewWithCommunication
       End While
       m_StepsWaitedForFunctionTermination += 1   ' wait exactly max x steps
       If (m_StepsWaitedForFunctionTermination > MAX_STEPS_TO_WAIT_FOR_FUNCTION_TERMINATION) Then
-        ResetStateMashine() : OnReadyToBeClosed() : Exit Sub
+        ResetStateMashine() : Exit Sub
       End If
       AbortCommunication_CheckFunctionResetState()
       Exit Sub
@@ -511,7 +502,6 @@ Public Class CWizardParameterViewWithCommunication
 
     If ICommunication Is Nothing Then
       ResetStateMashine()
-      OnReadyToBeClosed()
       Exit Sub
     End If
 
@@ -591,11 +581,9 @@ Public Class CWizardParameterViewWithCommunication
       strTitle = Me.Translator.GetEntry("TXT_CPT_CONNECTION_NOT_ESTABLISHED")
       AppEnvironment.ShowMessage(strMessage, strTitle, MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
       ResetStateMashine()
-      OnReadyToBeClosed()
       Exit Sub
     End If
     ResetStateMashine()
-    Me.OnReadyToBeClosed()
   End Sub
 #End Region
 
